@@ -1,0 +1,42 @@
+Namespace GUI.MRU
+  <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+  Partial Class EH_MRU_Label
+    Inherits System.Windows.Forms.UserControl
+
+    'Component overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+      Try
+        If disposing AndAlso components IsNot Nothing Then
+          components.Dispose()
+        End If
+      Finally
+        MyBase.Dispose(disposing)
+      End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+      Me.SuspendLayout()
+      '
+      'EH_MRU_Label
+      '
+      Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+      Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+      Me.DoubleBuffered = True
+      Me.Name = "EH_MRU_Label"
+      Me.Padding = New System.Windows.Forms.Padding(4, 2, 4, 2)
+      Me.Size = New System.Drawing.Size(137, 98)
+      Me.ResumeLayout(False)
+
+    End Sub
+
+  End Class
+
+End Namespace
