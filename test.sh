@@ -6,6 +6,8 @@ cd "$(dirname "$0")"
 export MONO_IOMAP=all
 projects=(
   GH_IO/GH_IO.vbproj
+  004_Grasshopper/src/Grasshopper.vbproj
+  stubs/RhinoHost/RhinoHost.csproj
 )
 tests=(
   tests/GH_IO.Tests/GH_IO.Tests.vbproj

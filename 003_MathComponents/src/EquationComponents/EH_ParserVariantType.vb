@@ -98,6 +98,42 @@ Namespace EquationComponents
       End If
       Return Nothing
     End Function
+    ''' <summary>
+    ''' Converts data to a parser variant: variants are duplicated, generic data is unwrapped,
+    ''' booleans, integers, numbers, strings, points, vectors and planes get their VAR_ type, and
+    ''' anything else that converts to a number becomes a VAR_Double. Nothing when it can't.
+    ''' </summary>
+    Public Shared Function ToVariant(ByVal source As Object) As IEH_ParserVariant
+      If (source Is Nothing) Then Return Nothing
+      If (TypeOf source Is IEH_ParserVariant) Then Return DirectCast(source, IEH_ParserVariant).DuplicateVariant()
+      If (TypeOf source Is EH_ParserVariantType) Then
+        Dim var As IEH_ParserVariant = DirectCast(source, EH_ParserVariantType).m_var
+        If (var Is Nothing) Then Return Nothing
+        Return var.DuplicateVariant()
+      End If
+      If (TypeOf source Is EH_Object) Then Return ToVariant(DirectCast(source, EH_Object).Value)
+
+      If (TypeOf source Is EH_Boolean) Then Return New VAR_Boolean(DirectCast(source, EH_Boolean).Value)
+      If (TypeOf source Is Boolean) Then Return New VAR_Boolean(CBool(source))
+      If (TypeOf source Is EH_Integer) Then Return New VAR_Integer(DirectCast(source, EH_Integer).Value)
+      If (TypeOf source Is Integer OrElse TypeOf source Is Short OrElse TypeOf source Is Byte) Then Return New VAR_Integer(CInt(source))
+      If (TypeOf source Is EH_Number) Then Return New VAR_Double(DirectCast(source, EH_Number).Value)
+      If (TypeOf source Is Double OrElse TypeOf source Is Single OrElse TypeOf source Is Decimal OrElse TypeOf source Is Long) Then Return New VAR_Double(CDbl(source))
+      If (TypeOf source Is EH_String) Then Return New VAR_String(DirectCast(source, EH_String).Value)
+      If (TypeOf source Is String) Then Return New VAR_String(DirectCast(source, String))
+
+      If (TypeOf source Is EH_Point) Then Return New VAR_Point(DirectCast(source, EH_Point).Point)
+      If (TypeOf source Is RMA.OpenNURBS.IOn3dPoint) Then Return New VAR_Point(DirectCast(source, RMA.OpenNURBS.IOn3dPoint))
+      If (TypeOf source Is RMA.OpenNURBS.IOn3dVector) Then
+        Dim v As RMA.OpenNURBS.IOn3dVector = DirectCast(source, RMA.OpenNURBS.IOn3dVector)
+        Return New VAR_Point(v.x, v.y, v.z)
+      End If
+      If (TypeOf source Is RMA.OpenNURBS.IOnPlane) Then Return New VAR_Plane(DirectCast(source, RMA.OpenNURBS.IOnPlane))
+
+      Dim d As Double
+      If (EH_DataConverter.ToDouble(source, d)) Then Return New VAR_Double(d)
+      Return Nothing
+    End Function
 #End Region
 
   End Class

@@ -101,11 +101,11 @@ Public Class EH_ArchiveChunk
     If m_Name Is Nothing Then m_Name = ""
     If m_Name.Length = 0 Then m_Name = "----"
   End Sub
-  Public Function Name() As String Implements IEH_ArchiveWriter.Name
+  Public Function Name() As String Implements IEH_ArchiveWriter.Name, IEH_ArchiveReader.Name
     Return m_Name
   End Function
 
-  Public ReadOnly Property Archive() As EH_Archive Implements IEH_ArchiveReader.Archive
+  Public ReadOnly Property Archive() As EH_Archive Implements IEH_ArchiveReader.Archive, IEH_ArchiveWriter.Archive
     Get
       Return m_Archive
     End Get

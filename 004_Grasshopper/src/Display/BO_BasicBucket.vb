@@ -623,6 +623,7 @@ Namespace Display
         Protected m_point_bucket As EH_PointBucket
         Protected m_plane_bucket As EH_PlaneBucket
         Protected m_curve_bucket As EH_CurveBucket
+        Protected m_box_bucket As EH_BoxBucket
 
 #End Region
 

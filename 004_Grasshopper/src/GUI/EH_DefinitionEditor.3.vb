@@ -214,7 +214,7 @@ Partial Public Class EH_DefinitionEditor
     Private Sub mnuStoreCurrentView_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuStoreCurrentView.Click
         If Not Plugin.EH_InstanceServer.DefinitionServer.IsActiveDefinition Then Exit Sub
 
-        Dim nView As New Canvas.EH_NamedView()
+        Dim nView As New Canvas.EH_NamedView(String.Empty, PointF.Empty)
         ' The view is captured before the dialog opens. It is added to the list only if the dialog
         ' returns OK.
         nView.LoadViewFromViewport(Plugin.EH_InstanceServer.ActiveCanvas.Viewport, False)

@@ -13,6 +13,8 @@ Namespace GUI
     ''' </summary>
     Public Class EH_DoubleSliderPopup
 
+        Protected m_Owner As EH_NumberSlider
+
 #Region " Form Initialisation and Events "
 
         Private Sub EH_DoubleSliderPopup_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load

@@ -184,6 +184,15 @@ Namespace GUI
     Protected Sub SetOffsetCache()
       s_offset_cache = s_offset
     End Sub
+    ''' <summary>
+    ''' Stacks the items from the top, one ItemHeight each, across the full width.
+    ''' </summary>
+    Protected Sub RebuildItemRegions()
+      Dim h As Int32 = ItemHeight
+      For i As Int32 = 0 To m_Items.Count - 1
+        m_Items(i).m_region = New Rectangle(0, i * h, ClientSize.Width, h)
+      Next i
+    End Sub
 
 #End Region
 

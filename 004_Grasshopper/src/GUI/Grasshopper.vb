@@ -46,6 +46,15 @@ Namespace GUI
 
     End Sub
     ''' <summary>
+    ''' Hides the tooltip and forgets its owner and tag.
+    ''' </summary>
+    Public Shared Sub Clear()
+      m_AltTimer.Enabled = False
+      If m_ToolTipForm.Visible Then m_ToolTipForm.Hide()
+      m_Owner = Nothing
+      m_Tag = Nothing
+    End Sub
+    ''' <summary>
     ''' Clears the active tooltip when the Alt key is pressed.
     ''' </summary>
     ''' <param name="sender"></param>

@@ -40,6 +40,15 @@ Namespace Kernel
 #End Region 'Members
 
         Public MustOverride Function DependsOn(ByVal PotentialSource As IEH_ActiveObject) As Boolean Implements IEH_ActiveObject.DependsOn
+        ''' <summary>
+        ''' True for objects that supply data of their own rather than only pass on what they get.
+        ''' False unless a derived class says otherwise.
+        ''' </summary>
+        Public Overridable ReadOnly Property IsDataProvider() As Boolean Implements IEH_ActiveObject.IsDataProvider
+            Get
+                Return False
+            End Get
+        End Property
 
 #Region " Constructors "
 
@@ -61,7 +70,7 @@ Namespace Kernel
         ''' Overriders can overwrite this method, but needs to call it before doing anything else.
         ''' </summary>
         ''' <remarks>Default behaviour is to clear the preview conduit of this document or definition</remarks>
-        Public Overridable Sub OnPreviewExpired()
+        Public Overridable Sub OnPreviewExpired() Implements IEH_ActiveObject.OnPreviewExpired
             ' Does nothing unless IsDefinition is true, so preview geometry is only cleared
             ' through the definition's conduit.
             If Not IsDefinition Then Return
@@ -81,7 +90,7 @@ Namespace Kernel
         ''' Default behaviours marks the solution for recomputation if the instance is bound to a
         ''' Grasshopper document through its definition.
         ''' </summary>
-        Public Overridable Sub OnSolutionExpired(ByVal bAutoRecompute As Boolean)
+        Public Overridable Sub OnSolutionExpired(ByVal bAutoRecompute As Boolean) Implements IEH_ActiveObject.OnSolutionExpired
 
             ' Unbound instances have no definition to notify, so an expiry is ignored.
             If Definition Is Nothing Then Return
@@ -116,7 +125,7 @@ Namespace Kernel
         ''' <summary>
         ''' Gets the progress status of this instance during the last solution in which it participated
         ''' </summary>
-        Public ReadOnly Property Phase() As EH_SolutionPhase Implements IEH_ActiveObject.Phase
+        Public Overridable ReadOnly Property Phase() As EH_SolutionPhase Implements IEH_ActiveObject.Phase
             Get
                 Return m_Phase
             End Get
@@ -365,7 +374,7 @@ Namespace Kernel
         ''' <summary>
         ''' Returns true only if this object has direct preview elements.
         ''' </summary>
-        Public Overridable ReadOnly Property PreviewCapable() As Boolean
+        Public Overridable ReadOnly Property PreviewCapable() As Boolean Implements IEH_ActiveObject.PreviewCapable
             Get
                 ' Returns False by default, so the preview toggle is hidden unless a derived class
                 ' overrides this.
@@ -373,7 +382,7 @@ Namespace Kernel
             End Get
         End Property
 
-        Public Overridable Property PreviewGeometry() As Boolean
+        Public Overridable Property PreviewGeometry() As Boolean Implements IEH_ActiveObject.PreviewGeometry
             Get
                 Return m_Preview
             End Get
@@ -387,7 +396,7 @@ Namespace Kernel
         ''' and determines that the preview geometry needs to be recalculated.
         ''' Override this method to draw custom geometry.
         ''' </summary>
-        Public Overridable Sub BakePreview(ByVal iConduit As EH_Conduit)
+        Public Overridable Sub BakePreview(ByVal iConduit As EH_Conduit) Implements IEH_ActiveObject.BakePreview
 
         End Sub
 
@@ -399,7 +408,7 @@ Namespace Kernel
         ''' <remarks>
         ''' Default behaviour is nothing at all.
         ''' </remarks>
-        Public Overridable Sub ClearPreviewGeometry(ByVal iConduit As EH_Conduit)
+        Public Overridable Sub ClearPreviewGeometry(ByVal iConduit As EH_Conduit) Implements IEH_ActiveObject.ClearPreviewGeometry
 
         End Sub
 
@@ -413,7 +422,7 @@ Namespace Kernel
         ''' </summary>
         Public Overridable Sub BakeGeometry( _
             ByVal iDoc As MRhinoDoc, _
-            Optional ByVal obj_att As IRhinoObjectAttributes = Nothing)
+            Optional ByVal obj_att As IRhinoObjectAttributes = Nothing) Implements IEH_ActiveObject.BakeGeometry
 
         End Sub
 

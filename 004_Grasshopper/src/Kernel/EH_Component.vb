@@ -257,7 +257,7 @@ Namespace Kernel
 #End Region 'messaging
 
 #Region "data_objects"
-    Public NotOverridable Overrides ReadOnly Property IsDataProvider() As Boolean Implements IEH_ActiveObject.IsDataProvider
+    Public NotOverridable Overrides ReadOnly Property IsDataProvider() As Boolean
       Get
         Return False
       End Get
@@ -1336,7 +1336,7 @@ Namespace Kernel
 #End Region
 
 #Region "get_data"
-      Public Function GetData(Of T)(ByVal Name As String, ByRef Destination As T) As Boolean
+      Public Function GetData(Of T)(ByVal Name As String, <Runtime.InteropServices.Out()> ByRef Destination As T) As Boolean
         Dim Index As Integer = m_C.IndexOfInputParam(Name)
         If Index < 0 Then Return False
 
@@ -1346,7 +1346,7 @@ Namespace Kernel
       ''' Index is the input's position, and the item index inside that input comes from this set.
       ''' Inputs registered as lists hold -1 here and are read with GetDataList instead.
       ''' </summary>
-      Public Function GetData(Of T)(ByVal Index As Integer, ByRef Destination As T) As Boolean
+      Public Function GetData(Of T)(ByVal Index As Integer, <Runtime.InteropServices.Out()> ByRef Destination As T) As Boolean
         If (Index < 0) OrElse (Index >= m_I.Count) Then
           ASSERT_Util.ASSERT(False, "GetData<T>(Int32 Index) Index is out of bounds :" & Index)
           Return False

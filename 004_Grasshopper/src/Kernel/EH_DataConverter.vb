@@ -422,6 +422,55 @@ Namespace Kernel
       Return True
     End Function
 
+    ''' <summary>
+    ''' Converts a Guid, an EH_Guid or a text holding a Guid.
+    ''' </summary>
+    Public Overloads Shared Function ToGuid(iObj As Object, ByRef Value As Guid) As Boolean
+      If (iObj Is Nothing) Then Return False
+
+      If (TypeOf iObj Is Guid) Then
+        Value = DirectCast(iObj, Guid)
+        Return True
+      End If
+
+      If (TypeOf iObj Is EH_Guid) Then
+        Value = DirectCast(iObj, EH_Guid).Value
+        Return True
+      End If
+
+      Dim tGuid As Guid
+      Try
+        tGuid = New Guid(iObj.ToString().Trim())
+      Catch eX As Exception
+        Return False
+      End Try
+      Value = tGuid
+      Return True
+    End Function
+    ''' <summary>
+    ''' Converts a DateTime, an EH_Time or a text holding a date and/or time.
+    ''' </summary>
+    Public Overloads Shared Function ToDateTime(iObj As Object, ByRef Value As DateTime) As Boolean
+      If (iObj Is Nothing) Then Return False
+
+      If (TypeOf iObj Is DateTime) Then
+        Value = DirectCast(iObj, DateTime)
+        Return True
+      End If
+
+      If (TypeOf iObj Is EH_Time) Then
+        Value = DirectCast(iObj, EH_Time).Value
+        Return True
+      End If
+
+      Dim tDate As DateTime
+      If (DateTime.TryParse(iObj.ToString(), tDate)) Then
+        Value = tDate
+        Return True
+      End If
+      Return False
+    End Function
+
     Public Overloads Shared Function ToBoolean(iObj As Object, ByRef Value As Boolean) As Boolean
       If (iObj Is Nothing) Then Return False
 

@@ -269,7 +269,7 @@ Public Class EH_DefinitionProperties
             Dim viewCount As Integer = ch.ReadInt32
             If (viewCount > 0) Then
                 For i As Integer = 0 To viewCount - 1
-                    Dim view As New GUI.Canvas.EH_NamedView
+                    Dim view As New GUI.Canvas.EH_NamedView(String.Empty, PointF.Empty)
                     view.Read_WRM(ch)
                     Me.m_ViewList.Add(view)
                 Next

@@ -164,13 +164,13 @@ Namespace Kernel
     ''' <summary>
     ''' Assigns a new random GUID to this instance.
     ''' </summary>
-    Public Sub NewInstanceGuid()
+    Public Sub NewInstanceGuid() Implements IEH_InstanceDescription.NewInstanceGuid
       m_UUID = Guid.NewGuid()
     End Sub
     ''' <summary>
     ''' Assigns a new GUID to this instance.
     ''' </summary>
-    Public Sub NewInstanceGuid(ByVal UUID As Guid)
+    Public Sub NewInstanceGuid(ByVal UUID As Guid) Implements IEH_InstanceDescription.NewInstanceGuid
       ' Used by the readers to restore a stored identity. Two objects given the same GUID here are
       ' not told apart by InstanceGuid.
       m_UUID = UUID

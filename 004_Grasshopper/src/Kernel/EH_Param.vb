@@ -2,6 +2,7 @@ Imports Grasshopper.Plugin
 Imports Grasshopper.Archive
 Imports Grasshopper.Kernel.Attributes
 Imports Grasshopper.Kernel.Parameters
+Imports Grasshopper.Kernel.Types
 
 Imports GH_IO.Serialization
 
@@ -152,7 +153,7 @@ Partial Public MustInherit Class EH_Param(Of T As Types.IEH_Goo)
         Return False
     End Function
 
-    Public ReadOnly Property HasProxySources() As Boolean
+    Public ReadOnly Property HasProxySources() As Boolean Implements IEH_Param.HasProxySources
         Get
             For Each sourceparam As IEH_Param In m_Sources
                 If TypeOf (sourceparam) Is EH_ProxyParameter Then
@@ -163,7 +164,7 @@ Partial Public MustInherit Class EH_Param(Of T As Types.IEH_Goo)
             Return False
         End Get
     End Property
-    Public ReadOnly Property ProxySourceCount() As Integer
+    Public ReadOnly Property ProxySourceCount() As Integer Implements IEH_Param.ProxySourceCount
         Get
             Dim proxysources As Integer = 0
             For Each sourceparam As IEH_Param In m_Sources
@@ -180,7 +181,7 @@ Partial Public MustInherit Class EH_Param(Of T As Types.IEH_Goo)
     ''' place, so the order of sources is kept. It returns False if any guid was not found; those
     ''' proxies stay in the list. The solution is expired only if at least one link was restored.
     ''' </summary>
-    Public Function RelinkProxySources(ByVal iDef As EH_Definition) As Boolean
+    Public Function RelinkProxySources(ByVal iDef As EH_Definition) As Boolean Implements IEH_Param.RelinkProxySources
         Dim relinksucces As Boolean = True
         Dim relinkspresent As Boolean = False
         For srcnum As Integer = 0 To SourceCount - 1
@@ -208,7 +209,7 @@ Partial Public MustInherit Class EH_Param(Of T As Types.IEH_Goo)
     ''' Each real source becomes a guid-only proxy and loses Me as a recipient. RelinkProxySources
     ''' can later restore the links against a definition.
     ''' </summary>
-    Public Sub CreateProxySources()
+    Public Sub CreateProxySources() Implements IEH_Param.CreateProxySources
         For srcnum As Integer = 0 To SourceCount - 1
             Dim sourceparam As IEH_Param = Sources(srcnum)
             If Not (TypeOf (sourceparam) Is EH_ProxyParameter) Then
@@ -223,7 +224,7 @@ Partial Public MustInherit Class EH_Param(Of T As Types.IEH_Goo)
     ''' Only the local list is filtered. The solution is not expired and no recipient lists are
     ''' touched.
     ''' </summary>
-    Public Sub ClearProxySources()
+    Public Sub ClearProxySources() Implements IEH_Param.ClearProxySources
         Dim nSourceList As New List(Of IEH_Param)
         For Each sourceparam As IEH_Param In m_Sources
             If Not (TypeOf (sourceparam) Is EH_ProxyParameter) Then

@@ -589,7 +589,7 @@ Namespace Kernel
         ''' Bypasses this.ObjectChanged() and forwards the event directly to any registered 
         ''' clients.
         ''' </summary>
-        Public Sub OnObjectChanged(ByVal sender_override As IEH_DefinitionObject, ByVal source_override As IEH_DefinitionObject, ByVal type As EH_ObjectEventType)
+        Public Sub OnObjectChanged(ByVal sender_override As IEH_DefinitionObject, ByVal source_override As IEH_DefinitionObject, ByVal type As EH_ObjectEventType) Implements IEH_DefinitionObject.OnObjectChanged
             RaiseEvent ObjectChanged(sender_override, source_override, type)
         End Sub
 #End Region
@@ -789,6 +789,10 @@ BAILOUT:
         ''' setter requires.
         ''' </summary>
         Public MustOverride Function CreateStandAloneAttributes() As Boolean Implements IEH_DefinitionObject.CreateStandAloneAttributes
+        ''' <summary>
+        ''' Id of the object type; the component server creates instances by it and archives store it.
+        ''' </summary>
+        Public MustOverride ReadOnly Property ComponentGuid() As Guid Implements IEH_DefinitionObject.ComponentGuid
 #End Region
 
 

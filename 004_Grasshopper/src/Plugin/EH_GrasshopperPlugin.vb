@@ -27,6 +27,16 @@ Namespace Plugin
     ''' <remarks></remarks>
     Protected Shared m_DockBarInstance As GUI.EH_RemoteCanvasDockBar
 
+    ''' <summary>
+    ''' Both versions are taken once from this assembly's version (major, minor, build), before
+    ''' anything reads them.
+    ''' </summary>
+    Shared Sub New()
+      Dim v As System.Version = GetType(EH_GrasshopperPlugin).Assembly.GetName().Version
+      CurrentVersion = New GH_Version(v.Major, v.Minor, Math.Max(v.Build, 0))
+      CurrentVersion_WRMFORMAT = New EH_Version(v.Major, v.Minor, Math.Max(v.Build, 0))
+    End Sub
+
 #End Region
 
 #Region " Rhino Core "

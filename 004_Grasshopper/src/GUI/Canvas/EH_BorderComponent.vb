@@ -130,6 +130,15 @@ Namespace GUI.Canvas
       Size_Start(Region, nCursor, Size.Empty)
     End Sub
     ''' <summary>
+    ''' Begins a resize of Region from the cursor position; Limit is the smallest size allowed.
+    ''' </summary>
+    Public Sub Size_Start(ByVal Region As RectangleF, ByVal nCursor As PointF, ByVal Limit As SizeF)
+      m_Size_Region = Region
+      m_Size_Anchor = Region.Location
+      m_Size_Start = nCursor
+      m_Size_Limit = Limit
+    End Sub
+    ''' <summary>
     ''' The cursor becomes the new position of the dragged edge or corner. It is not an offset from
     ''' the start point. Edges the grip does not own stay where they were in m_Size_Region.
     ''' </summary>

@@ -15,6 +15,16 @@ Namespace GUI.Canvas
       Me.m_Font = Font
       Me.m_Orientation = Orientation
     End Sub
+    Public Sub New(ByVal Box As System.Drawing.RectangleF, ByVal Palette As EH_Box_Palette, ByVal HighlightSize As Single, ByVal Radius As Integer)
+      m_InputGrips = New List(Of Point)
+      m_OutputGrips = New List(Of Point)
+      m_Box = Rectangle.Round(Box)
+      m_Palette = Palette
+      m_Highlight = HighlightSize
+      m_Radius = Radius
+      m_Orientation = EH_Box_TextOrientation.Horizontal
+      Me.ClearCaches()
+    End Sub
 
     Private m_Palette As EH_Box_Palette
     Private m_Highlight As Single
@@ -200,6 +210,34 @@ Namespace GUI.Canvas
         BoxInner.Inflate(-1, -1)
         cache_contour_outer = EH_UI_Box.CreateRoundedRectangle(m_Box, m_Radius)
         cache_contour_inner = EH_UI_Box.CreateRoundedRectangle(BoxInner, m_Radius - 1)
+      End If
+    End Sub
+
+    ''' <summary>
+    ''' Drops the cached outlines and text position; they are rebuilt on next use.
+    ''' </summary>
+    Public Sub ClearCaches()
+      cache_contour_outer = Nothing
+      cache_contour_inner = Nothing
+      cache_text_position = New PointF(Single.NaN, Single.NaN)
+    End Sub
+
+    ''' <summary>
+    ''' Centres the text in the box. A vertical caption is drawn rotated by -90 degrees from this
+    ''' point, so it starts at the bottom and runs upwards.
+    ''' </summary>
+    Protected Sub CacheTextLocation()
+      Dim sz As SizeF = SizeF.Empty
+      If (Not String.IsNullOrEmpty(m_Text)) AndAlso (m_Font IsNot Nothing) Then
+        Using bmp As New Bitmap(1, 1), g As Graphics = Graphics.FromImage(bmp)
+          sz = g.MeasureString(m_Text, m_Font)
+        End Using
+      End If
+      Dim c As PointF = Me.Center
+      If (m_Orientation = EH_Box_TextOrientation.Vertical) Then
+        cache_text_position = New PointF(c.X - 0.5F * sz.Height, c.Y + 0.5F * sz.Width)
+      Else
+        cache_text_position = New PointF(c.X - 0.5F * sz.Width, c.Y - 0.5F * sz.Height)
       End If
     End Sub
 
@@ -467,6 +505,12 @@ Namespace GUI.Canvas
     End Function
 
 #Region "Accumulation Methods"
+    Public Sub RenderToDevice(ByVal G As System.Drawing.Graphics, ByVal bSelected As Boolean)
+      Me.RenderToDevice(G, bSelected, True, True)
+    End Sub
+    Public Sub RenderToDevice(ByVal G As System.Drawing.Graphics, ByVal color_override As Color)
+      Me.RenderToDevice(G, color_override, True, True)
+    End Sub
     Public Sub RenderToDevice(ByVal G As System.Drawing.Graphics, ByVal bSelected As Boolean, ByVal bIncludeText As Boolean)
       ' This overload always passes bPreview True, so the hatched preview fill is never drawn
       ' through it.

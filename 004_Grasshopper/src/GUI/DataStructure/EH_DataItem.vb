@@ -707,6 +707,40 @@ Namespace GUI.DataStructure
 
     End Sub
 
+    ''' <summary>
+    ''' Centres the box on (x, y) and pulls the rest of the chain after it.
+    ''' </summary>
+    Public Sub MoveTo(ByVal x As Integer, ByVal y As Integer)
+
+      m_box.X = x - m_box.Width \ 2
+      m_box.Y = y - m_box.Height \ 2
+      Me.RepairChain(True, True, True, True)
+
+    End Sub
+
+    ''' <summary>
+    ''' Distance at which the particle anchors stop pulling (EH_DataItemParticle), used as the
+    ''' length of the links of a dragged chain.
+    ''' </summary>
+    Public Shared OrbitRadius As Integer = 40
+
+    ''' <summary>
+    ''' An item further than OrbitRadius from the centre (cx, cy) is pulled in along the line
+    ''' between the two until it lies on that orbit. Nearer items stay where they are.
+    ''' </summary>
+    Protected Sub ProjectToOrbit(ByVal cx As Integer, ByVal cy As Integer)
+
+      Dim x As Single = 0.5F * (m_box.Left + m_box.Right) - cx
+      Dim y As Single = 0.5F * (m_box.Top + m_box.Bottom) - cy
+      Dim d As Single = VectorLength(x, y)
+      If d <= OrbitRadius Then Return
+
+      Dim f As Single = OrbitRadius / d
+      m_box.X = CInt(cx + x * f) - m_box.Width \ 2
+      m_box.Y = CInt(cy + y * f) - m_box.Height \ 2
+
+    End Sub
+
     Protected Function VectorLength(ByRef x As Single, ByRef y As Single) As Single
 
       Dim sq_ As Single = x * x + y * y

@@ -158,6 +158,12 @@ Namespace GUI.RibbonControl
     Protected m_tabgrip As Rectangle
     Protected m_name As String
 
+    Public Sub New(ByVal nOwner As EH_RibbonControl, ByVal nName As String)
+      m_owner = nOwner
+      Name = nName
+      m_panels = New List(Of EH_RibbonPanel)
+    End Sub
+
     Public Property Owner() As EH_RibbonControl
       Get
         Return m_owner

@@ -28,7 +28,7 @@ Namespace GUI.Widgets
 
 #Region " Abstract contracts "
 
-        Public MustOverride ReadOnly Property Name() As String
+        Public MustOverride ReadOnly Property Name() As String Implements IEH_CanvasWidget.Name
         Public MustOverride ReadOnly Property Description() As String
 
         Public MustOverride Function Contains(ByVal Pt As PointF) As Boolean

@@ -82,6 +82,26 @@ Namespace Kernel.Attributes
       Next
     End Sub
 
+    ''' <summary>
+    ''' The object box sits at the pivot, 24 wide (room for the icon or the vertical nickname) and
+    ''' 20 high per row of the side with more parameters; without icons it is at least as high as
+    ''' the nickname. The parameter boxes are then laid out on either side and the extents take
+    ''' them in.
+    ''' </summary>
+    Public Overrides Function PerformLayout() As Boolean
+      Dim rows As Integer = Math.Max(1, Math.Max(m_Owner.InputParams.Count, m_Owner.OutputParams.Count))
+      Dim height As Single = rows * 20.0F
+      If Not DrawComponentIcons Then height = Math.Max(height, EH_FontServer.StringWidth(m_Owner.NickName, EH_FontServer.Large) + 10.0F)
+
+      m_ObjectBox = New RectangleF(Pivot.X, Pivot.Y, 24.0F, height)
+      m_Extents = m_ObjectBox
+      render_customshapes.Clear()
+      LayoutParamAttributes()
+
+      OnDisplayExpired()
+      Return MyBase.PerformLayout()
+    End Function
+
     Protected Sub LayoutParamAttributes()
       LayoutInputParams()
       LayoutOutputParams()

@@ -33,7 +33,7 @@ Namespace Kernel.Attributes
       Return dup_Attr
     End Function
 
-    Public Overridable Property Owner() As IEH_DefinitionObject
+    Public Overrides Property Owner() As IEH_DefinitionObject
       Get
         Return Me.m_Owner
       End Get
@@ -65,6 +65,19 @@ Namespace Kernel.Attributes
     Public Overrides Sub OnDisplayExpired()
       Me.render_parambox = Nothing
     End Sub
+    ''' <summary>
+    ''' The box sits at the pivot, 20 high and as wide as the nickname plus margins (at least 50).
+    ''' </summary>
+    Public Overrides Function PerformLayout() As Boolean
+      Dim width As Single = 50.0F
+      If Me.m_Owner IsNot Nothing Then width = Math.Max(width, EH_FontServer.StringWidth(Me.m_Owner.NickName, EH_FontServer.Standard) + 20.0F)
+
+      Me.m_Extents = New RectangleF(Me.Pivot.X, Me.Pivot.Y, width, 20.0F)
+      Me.m_ObjectBox = Me.m_Extents
+
+      Me.OnDisplayExpired()
+      Return MyBase.PerformLayout()
+    End Function
     Protected Sub GenerateUIData(ByVal iPainter As EH_Painter)
       If Not Me.render_parambox Is Nothing Then Return
 

@@ -38,7 +38,7 @@ Public Class EH_LinkedParamAttributes
     End Set
   End Property
 
-  Public Overrides Function Duplicate() As Grasshopper.Kernel.Attributes.IEH_Attributes
+  Public Overrides Function Duplicate() As Grasshopper.Kernel.IEH_Attributes
     Dim dup As EH_LinkedParamAttributes
 
     ' The copy shares the same owner and takes runtime_parent as its parent; neither is

@@ -155,13 +155,13 @@ Namespace Kernel.Expressions
     ''' Reads X, Y and Z in the same order Write_WRM writes them, so the two methods must change
     ''' together.
     ''' </summary>
-    Public Function Read_WRM(ByVal iReader As Archive.IEH_ArchiveReader) As Boolean Implements IEH_ParserVariant.Read_WRM
+    Public Function Read_WRM(ByVal iReader As Archive.IEH_ArchiveReader) As Boolean Implements IEH_Goo.Read_WRM
       m_X = iReader.ReadDouble()
       m_Y = iReader.ReadDouble()
       m_Z = iReader.ReadDouble()
       Return Nothing
     End Function
-    Public Function Write_WRM(ByVal iWriter As Archive.IEH_ArchiveWriter) As Boolean Implements IEH_ParserVariant.Write_WRM
+    Public Function Write_WRM(ByVal iWriter As Archive.IEH_ArchiveWriter) As Boolean Implements IEH_Goo.Write_WRM
       iWriter.WriteDouble(m_X)
       iWriter.WriteDouble(m_Y)
       iWriter.WriteDouble(m_Z)

@@ -82,11 +82,15 @@ Namespace Kernel.Graphs
         Return m_desc
       End Get
     End Property
+
+    Public MustOverride ReadOnly Property GraphTypeID() As Guid Implements IEH_Graph.GraphTypeID
+    Public MustOverride ReadOnly Property Icon_16x16() As Image Implements IEH_Graph.Icon_16x16
+    Public MustOverride ReadOnly Property IsValid() As Boolean Implements IEH_Graph.IsValid
 #End Region
 
 #Region "IO"
-    Public MustOverride Function Write(ByVal writer As GH_IO.Serialization.GH_IWriter) As Boolean
-    Public MustOverride Function Read(ByVal reader As GH_IO.Serialization.GH_IReader) As Boolean
+    Public MustOverride Function Write(ByVal writer As GH_IO.Serialization.GH_IWriter) As Boolean Implements IEH_Graph.Write
+    Public MustOverride Function Read(ByVal reader As GH_IO.Serialization.GH_IReader) As Boolean Implements IEH_Graph.Read
 #End Region
 
 #Region "value"

@@ -20,6 +20,8 @@ Namespace Kernel.Parameters
   Public Class Param_GenericObject
     Inherits EH_Param(Of EH_Object)
 
+    Protected m_Bucket As EH_GenericBucket
+
 #Region " Constructors "
 
     Public Sub New()

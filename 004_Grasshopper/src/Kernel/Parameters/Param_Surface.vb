@@ -19,6 +19,9 @@ Namespace Kernel.Parameters
     Public Class Param_Surface
         Inherits EH_PersistentGeometryParam(Of EH_Surface)
 
+        ''' <summary>When True, collected surfaces are reparameterized to the unit domain.</summary>
+        Protected m_UnitDomain As Boolean
+
 #Region "constructors"
         Public Sub New()
             MyBase.New(New EH_InstanceDescription("Surface", _
@@ -128,22 +131,22 @@ Namespace Kernel.Parameters
 
             html.AddRemark("Surface data can either be inherited from other components inside the Grasshopper Network, or they can be referenced " & _
                 "objects in the Rhino model. If you reference an existing surface object, this Grasshopper Network becomes dependent to your current Rhino model.", _
-                HTML.EH_HtmlFormatterPalette.Black, HTML.EH_HtmlFormatterPalette.White)
+                EH_HtmlFormatterPalette.Black, EH_HtmlFormatterPalette.White)
 
             html.AddRemark("Surface geometry in Grasshopper supports trim curves, which differentiates it from OpenNurbs surfaces. " & _
                 "Components that deal with surfaces, are often smart enough to take trims into account as well. If you want to operate on the " & _
-                "underlying base surface, you must first untrim it using the Untrim Component.", HTML.EH_HtmlFormatterPalette.Black, HTML.EH_HtmlFormatterPalette.White)
+                "underlying base surface, you must first untrim it using the Untrim Component.", EH_HtmlFormatterPalette.Black, EH_HtmlFormatterPalette.White)
 
             html.AddRemark("Surface geometry can have any intrinsic parameter domain, depending on what subtype of surface is represented " & _
                                 "and the method of creation that was used. However, by enabling the 'Reparameterize' option in Parameter menu, " & _
                                 "all local surfaces will be forced unit domains in both u and v directions (0.0 ~ 1.0).", _
-                                HTML.EH_HtmlFormatterPalette.Black, HTML.EH_HtmlFormatterPalette.White)
+                                EH_HtmlFormatterPalette.Black, EH_HtmlFormatterPalette.White)
 
             html.AddRemark("Surface geometry can instantiate itself from all other surface types such as Spheres, Cylinders " & _
-                "Single-Face BReps and Cones (incomplete list).", HTML.EH_HtmlFormatterPalette.Black, HTML.EH_HtmlFormatterPalette.White)
+                "Single-Face BReps and Cones (incomplete list).", EH_HtmlFormatterPalette.Black, EH_HtmlFormatterPalette.White)
 
             html.AddRemark("If confronted with uncastable data, the parameter will contain an error message for each failed conversion", _
-                HTML.EH_HtmlFormatterPalette.Black, HTML.EH_HtmlFormatterPalette.White)
+                EH_HtmlFormatterPalette.Black, EH_HtmlFormatterPalette.White)
             Return html.HtmlFormat
         End Function
 #End Region

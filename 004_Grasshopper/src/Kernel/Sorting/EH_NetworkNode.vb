@@ -12,6 +12,14 @@ Namespace Kernel.Sorting
     Protected m_push_y As Single
 
     ''' <summary>
+    ''' A node for obj; its pivot is taken from the object's attributes at this moment.
+    ''' </summary>
+    Public Sub New(ByVal obj As IEH_DefinitionObject)
+      m_target = obj
+      If (obj IsNot Nothing) AndAlso (obj.Attributes IsNot Nothing) Then m_pivot = obj.Attributes.Pivot
+    End Sub
+
+    ''' <summary>
     ''' Pull is rebuilt from zero on every call.
     ''' </summary>
     Public Sub ConstructLinkForces()

@@ -266,7 +266,7 @@ Namespace Kernel.Specialized
         Dim IParam As IEH_Param = Me.Definition.FindParameter(GID)
         ASSERT_Util.ASSERT(IParam IsNot Nothing, "Parameter reference cannot be established")
         ' Every stored input id must resolve to a parameter that is not an output.
-        ASSERT_Util.ASSERT(IParam.ParamKind(False) <> EH_ParamKind.Output, "Remote parameter reference is not valid for output parameter")
+        ASSERT_Util.ASSERT(IParam.Kind(False) <> EH_ParamKind.Output, "Remote parameter reference is not valid for output parameter")
 
         ' The flag is True for input grips here and False for output grips in the output cache.
         Dim iRem_Param As New EH_RemoteParam(IParam, True)
@@ -286,7 +286,7 @@ Namespace Kernel.Specialized
 
         Dim IParam As IEH_Param = Me.Definition.FindParameter(GID)
         ASSERT_Util.ASSERT(IParam IsNot Nothing, "Parameter reference cannot be established")
-        ASSERT_Util.ASSERT(IParam.ParamKind(False) <> EH_ParamKind.Input, "Remote parameter reference is not valid for output parameter")
+        ASSERT_Util.ASSERT(IParam.Kind(False) <> EH_ParamKind.Input, "Remote parameter reference is not valid for output parameter")
 
         Dim iRem_Param As New EH_RemoteParam(IParam, False)
         iRem_Param.Attributes = New EH_LinkedParamAttributes(iRem_Param, Me.Attributes)
@@ -546,7 +546,7 @@ Namespace Kernel.Specialized
         If IParam Is Nothing Then Continue For
         If IParam.Attributes.ReferenceOwner IsNot Me Then Continue For
         ' Only output-kind parameters are excluded; every other kind can become an input.
-        If IParam.ParamKind(False) = EH_ParamKind.Output Then Continue For
+        If IParam.Kind(False) = EH_ParamKind.Output Then Continue For
 
         If IParam.ExposeInput Then
           params_input_id.Add(InputParamID) : Continue For
@@ -607,7 +607,7 @@ Namespace Kernel.Specialized
         If IParam Is Nothing Then Continue For
         If IParam.Attributes.ReferenceOwner IsNot Me Then Continue For
         ' Only input-kind parameters are excluded; every other kind can become an output.
-        If IParam.ParamKind(False) = EH_ParamKind.Input Then Continue For
+        If IParam.Kind(False) = EH_ParamKind.Input Then Continue For
 
         If IParam.ExposeOutput Then
           params_output_id.Add(OutputParamID) : Continue For

@@ -15,6 +15,7 @@ Namespace Kernel.Specialized
   Public Class EH_GraphMapperAttributes : Inherits EH_Attributes
 
 #Region "members"
+    Protected m_Owner As EH_GraphMapper
     Protected render_graphbox As EH_UI_Box
     Protected m_draw_domain_tags As Boolean = True
 #End Region
@@ -154,6 +155,7 @@ Namespace Kernel.Specialized
   Public Class EH_GraphMapperPlaceholderAttributes : Inherits EH_Attributes
 
 #Region "Members"
+    Protected m_Owner As EH_GraphMapperPlaceholder
     Protected render_box As Grasshopper.GUI.Canvas.EH_UI_Box
 #End Region
 

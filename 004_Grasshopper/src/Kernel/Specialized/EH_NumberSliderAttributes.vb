@@ -8,6 +8,7 @@ Namespace Kernel.Specialized
 
 #Region " Constructors "
     Private Const SliderMinWidth As Integer = 100
+    Protected m_Owner As EH_NumberSlider
     Protected ui_sliderbox As System.Drawing.RectangleF
     Protected render_namebox As EH_UI_Box
     Protected render_sliderbox As EH_UI_Box
@@ -46,6 +47,23 @@ Namespace Kernel.Specialized
       render_namebox = Nothing
       render_sliderbox = Nothing
     End Sub
+
+    ''' <summary>
+    ''' The name box sits at the pivot and is as wide as the nickname; the slider box follows on
+    ''' its right, at least SliderMinWidth wide. Both are 20 px high.
+    ''' </summary>
+    Public Overrides Function PerformLayout() As Boolean
+      Dim nameWidth As Single = 20.0F
+      If m_Owner IsNot Nothing Then nameWidth = Math.Max(20.0F, EH_FontServer.StringWidth(m_Owner.NickName, EH_FontServer.Standard) + 10.0F)
+      Dim sliderWidth As Single = Math.Max(CSng(SliderMinWidth), m_Extents.Width - nameWidth)
+
+      m_ObjectBox = New RectangleF(Pivot.X, Pivot.Y, nameWidth, 20.0F)
+      ui_sliderbox = New RectangleF(m_ObjectBox.Right, Pivot.Y, sliderWidth, 20.0F)
+      m_Extents = RectangleF.Union(m_ObjectBox, ui_sliderbox)
+
+      OnDisplayExpired()
+      Return MyBase.PerformLayout()
+    End Function
 
     Public Overrides Function Contains(ByVal pt As System.Drawing.PointF) As Boolean
       Return MyBase.m_Extents.Contains(pt)

@@ -20,6 +20,10 @@ Namespace Kernel.Specialized
     End Enum
 
 #Region "Constructor"
+    Public Sub New()
+      MyBase.New(New EH_InstanceDescription("Panel", "Panel", "A panel for custom notes and text values", "Params", "Special"), False)
+      m_usertext = String.Empty
+    End Sub
     Public Overrides ReadOnly Property ComponentGuid() As System.Guid
       Get
         Return New Guid("{59E0B89A-E487-49f8-BAB8-B5BAB16BE14C}")

@@ -269,7 +269,7 @@ Namespace Kernel.Types
         Return "Arc"
       End Get
     End Property
-    Public Sub ClearCaches() Implements IEH_Goo.ClearCaches
+    Public Sub ClearCaches() Implements IEH_GeometricGoo.ClearCaches
     End Sub
     Public ReadOnly Property IsGeometryLoaded() As Boolean Implements IEH_GeometricGoo.IsGeometryLoaded
       Get
@@ -338,7 +338,7 @@ Namespace Kernel.Types
         Return Nothing
       End If
     End Function
-    Public Overloads Sub Translate(ByVal vMove As IOn3dVector)
+    Public Overloads Sub Translate(ByVal vMove As IOn3dVector) Implements IEH_GeometricGoo.Translate
       MyBase.Translate(vMove)
       ClearCaches()
     End Sub

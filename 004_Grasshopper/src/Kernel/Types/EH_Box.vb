@@ -739,7 +739,7 @@ Namespace Kernel.Types
 #End Region
 
     Public Overrides Function ToString() As String
-      Return Types.EH_DataConverter.FormatBox(Me)
+      Return EH_DataConverter.FormatBox(Me)
     End Function
 
 

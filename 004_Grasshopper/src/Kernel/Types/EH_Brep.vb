@@ -12,6 +12,8 @@ Namespace Kernel.Types
     Public Class EH_Brep
         Inherits EH_GeometricGoo
 
+        Protected m_BRep As OnBrep
+
 #Region "constructors"
         Public Sub New()
         End Sub
@@ -123,7 +125,7 @@ Namespace Kernel.Types
         ''' Returns a complete textual description of this object.
         ''' </summary>
         Overrides Function ToString() As String
-            Return Types.EH_DataConverter.FormatBRep(Me)
+            Return EH_DataConverter.FormatBRep(Me)
         End Function
         Overrides ReadOnly Property TypeDescription() As String
             Get

@@ -191,7 +191,7 @@ Namespace Kernel.Types
     ''' <summary>
     ''' Holds no cached data, so this does nothing.
     ''' </summary>
-    Public Sub ClearCaches() Implements IEH_Goo.ClearCaches
+    Public Sub ClearCaches() Implements IEH_GeometricGoo.ClearCaches
     End Sub
     ''' <summary>
     ''' The circle is always held in memory and never refers to a document object. Loading always
@@ -269,7 +269,7 @@ Namespace Kernel.Types
         Return Nothing
       End If
     End Function
-    Public Overloads Sub Translate(ByVal vMove As IOn3dVector)
+    Public Overloads Sub Translate(ByVal vMove As IOn3dVector) Implements IEH_GeometricGoo.Translate
       MyBase.Translate(vMove)
       ClearCaches()
     End Sub

@@ -31,6 +31,10 @@ Namespace Kernel.Types
 
         Public MustOverride Overrides Function ToString() As String
 
+        Public MustOverride ReadOnly Property TypeName() As String Implements IEH_Goo.TypeName
+        Public MustOverride ReadOnly Property TypeDescription() As String Implements IEH_Goo.TypeDescription
+        Public MustOverride ReadOnly Property IsGeometryLoaded() As Boolean Implements IEH_GeometricGoo.IsGeometryLoaded
+
         Public MustOverride Function CalculateBoundingBox() As OnBoundingBox Implements IEH_GeometricGoo.CalculateBoundingBox
 
         Public MustOverride Function Transform(ByVal xForm As IOnXform) As IEH_GeometricGoo Implements IEH_GeometricGoo.Transform

@@ -42,7 +42,7 @@ Namespace Kernel.Types
             Return Me.m_goo
         End Function
 
-        Public Function EmitProxy() As Proxy.IEH_GooProxy Implements IEH_Goo.EmitProxy
+        Public Function EmitProxy() As IEH_GooProxy Implements IEH_Goo.EmitProxy
             Return Nothing
         End Function
 

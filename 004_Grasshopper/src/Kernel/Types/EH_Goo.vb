@@ -22,6 +22,9 @@ Namespace Kernel.Types
 
         Public MustOverride Overrides Function ToString() As String
 
+        Public MustOverride ReadOnly Property TypeName() As String Implements IEH_Goo.TypeName
+        Public MustOverride ReadOnly Property TypeDescription() As String Implements IEH_Goo.TypeDescription
+
         Public Overridable ReadOnly Property IsValid() As Boolean Implements IEH_Goo.IsValid
             Get
                 Return True

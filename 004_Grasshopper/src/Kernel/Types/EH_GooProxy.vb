@@ -86,7 +86,7 @@ Namespace Kernel.Types
         ''' Read from the owner on each access, so it always reflects the current data.
         ''' </summary>
         <Category("Misc"), Description("Validity of target data")> _
-        Public Overridable ReadOnly Property Valid() As Boolean
+        Public Overridable ReadOnly Property Valid() As Boolean Implements IEH_GooProxy.Valid
             Get
                 Return Me.m_owner.IsValid
             End Get

@@ -73,7 +73,7 @@ Namespace Kernel.Types
 #End Region
 
 #Region "duplication"
-    Function Duplicate() As IEH_Goo
+    Function Duplicate() As IEH_Goo Implements IEH_Goo.Duplicate
       Return DuplicateInterval()
     End Function
     Function DuplicateInterval() As EH_Interval2D
@@ -82,7 +82,7 @@ Namespace Kernel.Types
 #End Region
 
 #Region "proxy"
-    Public Function EmitProxy() As Grasshopper.Kernel.IEH_GooProxy
+    Public Function EmitProxy() As IEH_GooProxy Implements IEH_Goo.EmitProxy
       Return New EH_Interval2DProxy(Me)
     End Function
 #End Region
@@ -293,7 +293,7 @@ Namespace Kernel.Types
     ''' <summary>
     ''' The field order u0, u1, v0, v1 must match Read_WRM.
     ''' </summary>
-    Public Function Write_WRM(ByVal iWriter As Grasshopper.Archive.IEH_ArchiveWriter) As Boolean Implements Grasshopper.Kernel.IEH_Goo.Write_WRM
+    Public Function Write_WRM(ByVal iWriter As Grasshopper.Archive.IEH_ArchiveWriter) As Boolean Implements IEH_Goo.Write_WRM
       iWriter.WriteDouble(m_u0)
       iWriter.WriteDouble(m_u1)
       iWriter.WriteDouble(m_v0)
@@ -301,7 +301,7 @@ Namespace Kernel.Types
 
       Return True
     End Function
-    Function Read_WRM(ByVal iReader As Grasshopper.Archive.IEH_ArchiveReader) As Boolean Implements Grasshopper.Kernel.IEH_Goo.Read_WRM
+    Function Read_WRM(ByVal iReader As Grasshopper.Archive.IEH_ArchiveReader) As Boolean Implements IEH_Goo.Read_WRM
       m_u0 = iReader.ReadDouble()
       m_u1 = iReader.ReadDouble()
       m_v0 = iReader.ReadDouble()
@@ -310,7 +310,7 @@ Namespace Kernel.Types
       Return True
     End Function
 
-    Public Function Write(ByVal writer As GH_IO.Serialization.GH_IWriter) As Boolean Implements Grasshopper.Kernel.IEH_Goo.Write
+    Public Function Write(ByVal writer As GH_IO.Serialization.GH_IWriter) As Boolean Implements IEH_Goo.Write
       writer.SetInterval2D("Interval", New GH_IO.Types.GH_Interval2D(m_u0, m_u1, m_v0, m_v1))
       Return True
     End Function
@@ -318,7 +318,7 @@ Namespace Kernel.Types
     ''' All four bounds are overwritten from the "Interval" entry, and the function always reports
     ''' success.
     ''' </summary>
-    Public Function Read(ByVal reader As GH_IO.Serialization.GH_IReader) As Boolean Implements Grasshopper.Kernel.IEH_Goo.Read
+    Public Function Read(ByVal reader As GH_IO.Serialization.GH_IReader) As Boolean Implements IEH_Goo.Read
       Dim iv As GH_IO.Types.GH_Interval2D = reader.GetInterval2D("Interval")
       m_u0 = iv.u.a : m_u1 = iv.u.b
       m_v0 = iv.v.a : m_v1 = iv.v.b

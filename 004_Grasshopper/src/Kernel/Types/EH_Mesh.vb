@@ -16,6 +16,8 @@ Namespace Kernel.Types
     ''' </summary>
     Public Class EH_Mesh : Inherits EH_GeometricGoo
 
+        Protected m_Mesh As OnMesh
+
 
 #Region "Constructors & Initializers"
 

@@ -65,7 +65,7 @@ Namespace Kernel.Types
 #End Region
 
 #Region "duplication"
-    Function Duplicate() As IEH_Goo
+    Function Duplicate() As IEH_Goo Implements IEH_Goo.Duplicate
       Return DuplicateMeshFace()
     End Function
     Function DuplicateMeshFace() As EH_MeshFace
@@ -74,7 +74,7 @@ Namespace Kernel.Types
 #End Region
 
 #Region "proxy"
-    Public Function EmitProxy() As Grasshopper.Kernel.IEH_GooProxy
+    Public Function EmitProxy() As IEH_GooProxy Implements IEH_Goo.EmitProxy
       Return New EH_MeshFaceProxy(Me)
     End Function
 #End Region
@@ -184,7 +184,7 @@ Namespace Kernel.Types
     ''' <summary>
     ''' The order A, B, C, D must match Read_WRM.
     ''' </summary>
-    Public Function Write_WRM(ByVal iWriter As Grasshopper.Archive.IEH_ArchiveWriter) As Boolean Implements Grasshopper.Kernel.IEH_Goo.Write_WRM
+    Public Function Write_WRM(ByVal iWriter As Grasshopper.Archive.IEH_ArchiveWriter) As Boolean Implements IEH_Goo.Write_WRM
       iWriter.WriteInt32(A)
       iWriter.WriteInt32(B)
       iWriter.WriteInt32(C)
@@ -192,7 +192,7 @@ Namespace Kernel.Types
 
       Return True
     End Function
-    Function Read_WRM(ByVal iReader As Grasshopper.Archive.IEH_ArchiveReader) As Boolean Implements Grasshopper.Kernel.IEH_Goo.Read_WRM
+    Function Read_WRM(ByVal iReader As Grasshopper.Archive.IEH_ArchiveReader) As Boolean Implements IEH_Goo.Read_WRM
       A = iReader.ReadInt32()
       B = iReader.ReadInt32()
       C = iReader.ReadInt32()
@@ -201,7 +201,7 @@ Namespace Kernel.Types
       Return True
     End Function
 
-    Public Function Write(ByVal writer As GH_IO.Serialization.GH_IWriter) As Boolean Implements Grasshopper.Kernel.IEH_Goo.Write
+    Public Function Write(ByVal writer As GH_IO.Serialization.GH_IWriter) As Boolean Implements IEH_Goo.Write
       writer.SetInt32("A", Me.A)
       writer.SetInt32("B", Me.B)
       writer.SetInt32("C", Me.C)
@@ -211,7 +211,7 @@ Namespace Kernel.Types
     ''' <summary>
     ''' The keys must match those written by Write. The function always reports success.
     ''' </summary>
-    Public Function Read(ByVal reader As GH_IO.Serialization.GH_IReader) As Boolean Implements Grasshopper.Kernel.IEH_Goo.Read
+    Public Function Read(ByVal reader As GH_IO.Serialization.GH_IReader) As Boolean Implements IEH_Goo.Read
       Me.A = reader.GetInt32("A")
       Me.B = reader.GetInt32("B")
       Me.C = reader.GetInt32("C")

@@ -599,7 +599,7 @@ Namespace Kernel.Types
     ''' point is always written, with zeros when none exists, so the layout never depends on the
     ''' cache.
     ''' </summary>
-    Public Function Write_WRM(ByVal iWriter As IEH_ArchiveWriter) As Boolean
+    Public Function Write_WRM(ByVal iWriter As IEH_ArchiveWriter) As Boolean Implements IEH_GeometricGoo.Write_WRM
 
       If (m_RefData Is Nothing) Then
         '--------------------------------------------------
@@ -632,7 +632,7 @@ Namespace Kernel.Types
 
       Return True
     End Function
-    Public Function Read_WRM(ByVal iReader As IEH_ArchiveReader) As Boolean
+    Public Function Read_WRM(ByVal iReader As IEH_ArchiveReader) As Boolean Implements IEH_GeometricGoo.Read_WRM
 
       ReferenceID = Guid.Empty
       ClearCaches()

@@ -85,7 +85,7 @@ Namespace Kernel.Utility
                 ' Returned as text so the unit symbol can be appended. A missing vector shows
                 ' "NaN" with no unit.
                 If m_vector Is Nothing Then Return String.Format("{0}", Double.NaN)
-                Return String.Format("{0}{1}", Math.Round(m_vector.Length, 12), Grasshopper.Kernel.Utility.EH_DataConverter.RhinoUnitSymbol())
+                Return String.Format("{0}{1}", Math.Round(m_vector.Length, 12), Grasshopper.Kernel.EH_DataConverter.RhinoUnitSymbol())
             End Get
         End Property
 
