@@ -8,10 +8,13 @@ projects=(
   GH_IO/GH_IO.vbproj
   004_Grasshopper/src/Grasshopper.vbproj
   stubs/RhinoHost/RhinoHost.csproj
+  001_CurveComponents/src/CurveComponents.csproj
+  002_VectorComponents/src/VectorComponents.vbproj
+  003_MathComponents/src/MathComponents.vbproj
+  005_SurfaceComponents/src/SurfaceComponents.vbproj
+  006_LinearXForms/src/XformComponents.csproj
 )
-tests=(
-  tests/GH_IO.Tests/GH_IO.Tests.vbproj
-)
+tests=(tests/*/*.??proj)
 for p in "${projects[@]}" "${tests[@]}"; do
   dotnet build "$p" -v q -nologo -clp:NoSummary
 done

@@ -68,9 +68,9 @@ namespace CurveComponents
             // The last argument 1 selects the knot style passed to the interpolation; the null
             // arguments leave the end tangents unset.
             OnNurbsCurve crv = RhUtil.RhinoInterpCurve(d, pts, null, null, 1);
-            // If interpolation fails, no output is set and no message is shown, unlike the
-            // curve-on-surface component.
-            if (crv != null)
+            // If interpolation fails, no output is set and an error is shown.
+            if (crv == null) { AddRuntimeMessage(EH_RuntimeMessageLevel.Error, "Curve interpolation failed"); return; }
+            else
             {
                 iData.SetData(0, crv);
                 double l = 0.0;

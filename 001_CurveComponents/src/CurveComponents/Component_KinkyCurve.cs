@@ -137,9 +137,8 @@ namespace CurveComponents
                     pl.AppendAndMatch(crv);
             }
 
-            // No outputs are written when no run produced a curve.
-            if (pl.Count() == 0)
-                return;
+            // No outputs are written when no run produced a curve (the interpolation failed).
+            if (pl.Count() == 0) { AddRuntimeMessage(EH_RuntimeMessageLevel.Error, "Curve interpolation failed"); return; }
             iData.SetData(0, pl);
             double dLength=0.0;
             if (pl.GetLength(ref dLength))

@@ -55,7 +55,7 @@ namespace CurveComponents
             if (!cc.IsValid) { return; }
             if (!cb.IsValid) { return; }
 
-            var crv = cc.Curve;
+            RMA.OpenNURBS.IOnCurve crv = cc.Curve;
 
             // Intersect curve with BRep
             var pts = Component_ShatterCurve.IntersectCurveBRep(crv, cb.BRep);

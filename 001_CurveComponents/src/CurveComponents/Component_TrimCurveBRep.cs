@@ -60,7 +60,7 @@ namespace CurveComponents
                 AddRuntimeMessage(EH_RuntimeMessageLevel.Warning, "Curves should only be trimmed with a closed BRep.");
             }
 
-            var crv = cc.Curve;
+            RMA.OpenNURBS.IOnCurve crv = cc.Curve;
 
             // Intersect curve with BRep
             var pts = Component_ShatterCurve.IntersectCurveBRep(crv, cb.BRep);

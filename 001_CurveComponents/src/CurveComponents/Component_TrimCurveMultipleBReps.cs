@@ -70,7 +70,7 @@ namespace CurveComponents
                 }
             }
 
-            var crv = cc.Curve;
+            RMA.OpenNURBS.IOnCurve crv = cc.Curve;
 
             // Intersect curve with BReps
             var pts = Component_ShatterCurve.IntersectCurveBreps(crv, bs);

@@ -25,7 +25,7 @@ Public Class Component_CurveBooleanUnion
     Protected Overrides Sub RegisterInputParams(ByVal pManager As EH_Component.EH_InputParamManager)
 
         pManager.Register_CurveParam("Curves", "C", "Curves for boolean union operation")
-        pManager.Register_PlaneParam("Plane", "P", "Optional plane for boolean solution", False, False)
+        pManager.Register_PlaneParam("Plane", "P", "Optional plane for boolean solution", False)
         pManager(1).OptionalParameter = True
 
     End Sub

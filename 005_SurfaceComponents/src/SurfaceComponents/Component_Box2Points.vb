@@ -79,8 +79,8 @@ Public Class Component_Box2Points
 
         ' xf0 and xf1 are opposite changes of basis between ep and World XY, so the corners are
         ' boxed in plane coordinates and the box is carried back.
-        xf0.ChangeBasis(ep, OnPlane.World_xy)
-        xf1.ChangeBasis(OnPlane.World_xy, ep)
+        xf0.ChangeBasis(OnPlane.World_xy, ep)
+        xf1.ChangeBasis(ep, OnPlane.World_xy)
 
         ' New points are transformed, so the input points stay as they were.
         Dim pa As New On3dPoint(em.Point)

@@ -5,7 +5,7 @@ using RMA.OpenNURBS;
 using RMA.Rhino;
 
 using Grasshopper.Kernel;
-using Grasshopper.Kernel.Special;
+using Grasshopper.Kernel.Specialized;
 using Grasshopper.Kernel.Types;
 
 namespace LinearXForms

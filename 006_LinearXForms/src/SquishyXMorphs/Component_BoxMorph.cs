@@ -3,7 +3,7 @@ using System.Linq;
 
 using Grasshopper.Kernel;
 using Grasshopper;
-using Grasshopper.Kernel.Special;
+using Grasshopper.Kernel.Specialized;
 using Grasshopper.Kernel.Types;
 
 using RMA.OpenNURBS;

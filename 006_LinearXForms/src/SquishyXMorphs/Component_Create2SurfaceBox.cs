@@ -2,7 +2,7 @@ using System;
 
 using Grasshopper.Kernel;
 using Grasshopper;
-using Grasshopper.Kernel.Special;
+using Grasshopper.Kernel.Specialized;
 using Grasshopper.Kernel.Types;
 
 using RMA.OpenNURBS;
