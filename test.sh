@@ -3,7 +3,7 @@
 # Ends with one line "N passed, N failed"; exits non-zero when a build or a test fails.
 set -euo pipefail
 cd "$(dirname "$0")"
-export MONO_IOMAP=all
+export MONO_IOMAP=all PATH="$PWD/stubs/vbnc:$PATH"
 projects=(
   GH_IO/GH_IO.vbproj
   004_Grasshopper/src/Grasshopper.vbproj
@@ -26,7 +26,7 @@ done
 if [ ${#dlls[@]} -eq 0 ]; then echo "0 passed, 0 failed"; exit 0; fi
 rm -f TestResults.xml
 status=0
-xvfb-run -a mono "$runner" "${dlls[@]}" -xml TestResults.xml -noshadow || status=$?
+xvfb-run -a mono "$runner" "${dlls[@]}" -xml TestResults.xml -noshadow -parallel none || status=$?
 python3 - <<'PY'
 import xml.etree.ElementTree as ET
 r = ET.parse("TestResults.xml").getroot()

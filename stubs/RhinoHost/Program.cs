@@ -5,6 +5,8 @@
 // stdout. "Exit" or the end of input closes the host, which then calls OnUnloadPlugIn.
 // The work is done by RMA.Rhino.StandInHost in the SDK stand-in.
 using System;
+using System.Collections.Generic;
+using System.Linq;
 using System.Drawing;
 using System.IO;
 using System.Windows.Forms;
@@ -41,6 +43,8 @@ static class Program
     StandInHost.StartConsole(main);
     Application.Run(main);
     StandInHost.UnloadPlugIns();
+    // Dispose the plug-in's forms while everything they use is still alive, not in the finalizers at exit.
+    foreach (Form f in new List<Form>(Application.OpenForms.Cast<Form>())) f.Dispose();
     return 0;
   }
 }

@@ -69,8 +69,7 @@ namespace CurveComponents
             // arguments leave the end tangents unset.
             OnNurbsCurve crv = RhUtil.RhinoInterpCurve(d, pts, null, null, 1);
             // If interpolation fails, no output is set and an error is shown.
-            if (crv == null) { AddRuntimeMessage(EH_RuntimeMessageLevel.Error, "Curve interpolation failed"); return; }
-            else
+            if (crv != null)
             {
                 iData.SetData(0, crv);
                 double l = 0.0;
@@ -80,6 +79,8 @@ namespace CurveComponents
                     iData.SetData(1, 0.0);
                 iData.SetData(2, crv.Domain());
             }
+            else
+                AddRuntimeMessage(EH_RuntimeMessageLevel.Error, "Curve interpolation failed");
         }
 
         public override Guid ComponentGuid

@@ -111,15 +111,15 @@ namespace CurveComponents
             RMA.OpenNURBS.OnCurve[] overlaps;
             RMA.OpenNURBS.On3dPointArray ppts;
 
-            // The boolean result is ignored. Only the point hits are used and the overlap curves
+            // A failed intersection gives null. Only the point hits are used and the overlap curves
             // are dropped, so a stretch of curve lying on the surface gives no split points of its
             // own.
-            RMA.Rhino.RhUtil.RhinoCurveBrepIntersect(
+            if (!RMA.Rhino.RhUtil.RhinoCurveBrepIntersect(
                 crv,
                 brp,
                 Grasshopper.Kernel.EH_Component.DocumentTolerance(),
                 out overlaps,
-                out ppts);
+                out ppts)) return null;
 
             if (ppts == null)
                 return new List<On3dPoint>();
@@ -145,6 +145,7 @@ namespace CurveComponents
             // breps appears twice.
             foreach (var brp in breps) {
                 var pts = IntersectCurveBRep(crv, brp);
+                if (pts == null) return null;
                 allPts.AddRange(pts);
             }
 

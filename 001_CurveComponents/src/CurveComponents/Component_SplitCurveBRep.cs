@@ -59,6 +59,7 @@ namespace CurveComponents
 
             // Intersect curve with BRep
             var pts = Component_ShatterCurve.IntersectCurveBRep(crv, cb.BRep);
+            if (pts == null) { AddRuntimeMessage(EH_RuntimeMessageLevel.Error, "Curve | BRep intersection failed"); return; }
             // With no hits, neither curves nor points are output, unlike the multiple-BRep
             // version, which passes the curve through.
             if (pts == null || pts.Count == 0) { return; }

@@ -70,6 +70,7 @@ namespace CurveComponents
 
             // Intersect curve with BReps
             var pts = Component_ShatterCurve.IntersectCurveBreps(crv, bs);
+            if (pts == null) { AddRuntimeMessage(EH_RuntimeMessageLevel.Error, "Curve | BRep intersection failed"); return; }
             // With no intersections, for example when every BRep was invalid or the list was
             // empty, the curve passes through whole as the single split piece.
             if (pts == null || pts.Count == 0) {

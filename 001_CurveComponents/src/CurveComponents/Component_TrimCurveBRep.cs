@@ -64,6 +64,7 @@ namespace CurveComponents
 
             // Intersect curve with BRep
             var pts = Component_ShatterCurve.IntersectCurveBRep(crv, cb.BRep);
+            if (pts == null) { AddRuntimeMessage(EH_RuntimeMessageLevel.Error, "Curve | BRep intersection failed"); return; }
             // With no crossing the curve lies wholly on one side, so a single midpoint test
             // classifies the whole curve.
             if (pts == null || pts.Count == 0) {

@@ -74,6 +74,7 @@ namespace CurveComponents
 
             // Intersect curve with BReps
             var pts = Component_ShatterCurve.IntersectCurveBreps(crv, bs);
+            if (pts == null) { AddRuntimeMessage(EH_RuntimeMessageLevel.Error, "Curve | BRep intersection failed"); return; }
             // This branch also catches an empty bs. In that case IsSegmentInBrep finds nothing to
             // test and the whole curve goes to Outside.
             if (pts == null || pts.Count == 0) {

@@ -39,6 +39,11 @@ Namespace DivisionComponents
             If Not iData.GetData(1, _l_divs) Then Exit Sub
             If _gh_curve.IsValid = False Then Exit Sub
             If _l_divs.IsValid = False Then Exit Sub
+            ' A sphere of no size meets the curve at its own centre, and the search never moves on.
+            If _l_divs.Value <= 0.0001 Then
+                AddRuntimeMessage(EH_RuntimeMessageLevel.Warning, "Division distance too small, operation aborted")
+                Exit Sub
+            End If
             ''''''''''''''''''''''''''''''''''''''''''''''''''''''
             Dim crv As OpenNURBS.IOnCurve = _gh_curve.Curve
             Dim t0 As Double = crv.Domain().Min()

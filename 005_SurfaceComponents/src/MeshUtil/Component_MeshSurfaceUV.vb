@@ -74,7 +74,7 @@ Namespace MeshUtil
             Dim nor As New List(Of RMA.OpenNURBS.On3dVector)
             Dim inc As New List(Of Boolean)
             If bEqualized = True Then
-                UVGridEqualized(Surface, Nu, Nv, pts, nor, inc)
+                If Not UVGridEqualized(Surface, Nu, Nv, pts, nor, inc) Then AddRuntimeMessage(EH_RuntimeMessageLevel.Error, "Equalized UV grid could not be computed") : Return
             Else
                 UVGrid(Surface, Nu, Nv, pts, nor, inc)
             End If

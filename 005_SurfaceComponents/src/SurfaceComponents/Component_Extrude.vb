@@ -92,6 +92,7 @@ Namespace SurfaceComponents
                 End If
 
             End If
+            AddRuntimeMessage(EH_RuntimeMessageLevel.Error, "Extrusion failed")
         End Sub
         Protected Function Extrude_Curve(ByVal iCurve As IOnCurve, ByVal iDir As IOn3dVector) As OnSurface
             Return RhUtil.RhinoExtrudeCurveStraight(iCurve, iDir)

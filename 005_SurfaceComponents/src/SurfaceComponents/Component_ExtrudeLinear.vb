@@ -103,6 +103,7 @@ Namespace SurfaceComponents
                     Return
                 End If
             End If
+            AddRuntimeMessage(EH_RuntimeMessageLevel.Error, "Extrusion failed")
         End Sub
         ''' <summary>
         ''' Builds a frame at the axis start with z along the axis and y toward world +Z. Example:

@@ -89,7 +89,7 @@ Namespace SurfaceComponents
                     Return
                 End If
             End If
-
+            AddRuntimeMessage(EH_RuntimeMessageLevel.Error, "Extrusion failed")
         End Sub
         Protected Function Extrude_Curve(ByVal iCurve As IOnCurve, ByVal iTip As IOn3dPoint) As OnSurface
             Return RhUtil.RhinoExtrudeCurveToPoint(iCurve, iTip)

@@ -120,6 +120,8 @@ Public Class Component_LoftSurface_OBSOLETE
           End If
         Next
       End If
+    Else
+      Me.AddRuntimeMessage(EH_RuntimeMessageLevel.Error, "Loft operation failed")
     End If
 
     ' The loft curves hold the duplicated curves; clearing m_curve drops those references once the
@@ -248,6 +250,8 @@ Public Class Component_LoftSurface
           End If
         Next
       End If
+    Else
+      Me.AddRuntimeMessage(EH_RuntimeMessageLevel.Error, "Loft operation failed")
     End If
 
     For Each crv In loftCrvs

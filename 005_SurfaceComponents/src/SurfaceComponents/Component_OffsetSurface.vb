@@ -49,6 +49,7 @@ Public Class Component_OffsetSurface
     Dim resA As Double = 0.0
     ' The offset uses the active document's absolute tolerance.
     Dim offset As OnSurface = inSrf.Surface.Offset(inDist.Value, RhUtil.RhinoApp().ActiveDoc().AbsoluteTolerance(), resA)
+    If offset Is Nothing Then Me.AddRuntimeMessage(EH_RuntimeMessageLevel.Error, "Surface offset failed") : Return
     ' Retrims only when the input is trimmed and Retrim is set, taking the trims from the first
     ' face. Otherwise the offset surface is output untrimmed, so the trims are lost.
     If inSrf.Trimmed And inFlag.Value Then

@@ -51,7 +51,7 @@ Public Class Component_RevRailSurface
     ' The result is written into the surface passed in. The call's return value is not checked, so
     ' the validity test below is what catches a failed revolve.
     RhUtil.RhinoRailRevolve(inProfile.Curve, inRail.Curve, inAxis, inScale.Value, surface)
-    If Not surface.IsValid() Then Return
+    If Not surface.IsValid() Then Me.AddRuntimeMessage(EH_RuntimeMessageLevel.Error, "Rail revolution failed") : Return
 
     iData.SetData(PARAM_OUT_SURFACE, surface)
   End Sub

@@ -63,6 +63,8 @@ Namespace SurfaceComponents
             ' message.
             If Not (oSurface Is Nothing) Then
                 iData.SetData(0, oSurface)
+            Else
+                AddRuntimeMessage(EH_RuntimeMessageLevel.Error, "Revolution failed")
             End If
 
         End Sub

@@ -116,6 +116,13 @@ namespace SquishyXMorphs
 		{
 			get { return IsValid; }
 		}
+		/// <summary>
+		/// A twisted box is never referenced: it is loaded when valid (parameters drop what fails to load).
+		/// </summary>
+		public override bool LoadGeometry()
+		{
+			return IsValid;
+		}
 		public override IEH_GeometricGoo DuplicateGeometry()
 		{
 			return new EH_TwistedBox(this);

@@ -2,10 +2,11 @@
 // argument classes, MRhinoPolyEdge, MRhinoLoftCurve) and the arc/box/circle getters.
 // Computed here: curve division (by count or length), plane fit to points, curve to polyline,
 // joining end-to-end curves, perpendicular frames along a curve, control-point-grid surfaces,
-// one-face breps from 3 or 4 corners.
+// one-face breps from 3 or 4 corners, point in a planar closed curve, curve extrusions (straight
+// and to a point), brep closest point over untrimmed faces.
 // The CAD kernel's heavy operations answer "failed" (False / Nothing / empty, never throwing): see
-// the list in the README (loft, sweeps, extrusions, revolves, brep intersections, closest points,
-// inclusion tests, trims, offsets, projections, interpolation, planar regions, brep joins).
+// the list in the README (loft, sweeps, revolves, brep intersections, inclusion tests, trims,
+// offsets, projections, interpolation, planar regions, brep joins).
 using System;
 using System.Collections.Generic;
 using RMA.OpenNURBS;
@@ -273,8 +274,24 @@ namespace RMA.Rhino
     public static bool RhinoSdkLoftSurface(MArgsRhinoLoft args, ref OnNurbsSurface[] surfaces) { surfaces = null; return false; }
     public static bool RhinoSweep1(MArgsRhinoSweep1 args, ref OnBrep[] breps) { breps = null; return false; }
     public static bool RhinoSweep2(MArgsRhinoSweep2 args, ref OnBrep[] breps) { breps = null; return false; }
-    public static OnSurface RhinoExtrudeCurveStraight(IOnCurve curve, IOn3dVector direction) { return null; }
-    public static OnSurface RhinoExtrudeCurveToPoint(IOnCurve curve, IOn3dPoint point) { return null; }
+    // Straight extrusion: the sum surface of the curve and the direction; to a point: the ruled
+    // surface from the curve to the curve's NURBS form with every control point moved onto the tip.
+    public static OnSurface RhinoExtrudeCurveStraight(IOnCurve curve, IOn3dVector direction)
+    {
+      OnSumSurface s = new OnSumSurface();
+      if (curve == null || direction == null) return null;
+      GV p = GV.Of(curve.PointAtStart());
+      return s.Create(curve, new OnLineCurve(p.Pt(), (p + GV.Of(direction)).Pt())) ? s : null;
+    }
+    public static OnSurface RhinoExtrudeCurveToPoint(IOnCurve curve, IOn3dPoint point)
+    {
+      OnNurbsCurve tip = curve == null || point == null ? null : curve.NurbsCurve();
+      if (tip == null) return null;
+      double[] q = { point.x, point.y, point.z };
+      for (int i = 0; i < tip.m_cv_count; i++) for (int k = 0; k < 3; k++) tip.m_cv[i * 4 + k] = q[k] * tip.m_cv[i * 4 + 3];
+      OnNurbsSurface s = new OnNurbsSurface();
+      return s.CreateRuledSurface(curve, tip) == 1 ? s : null;
+    }
     public static OnSurface RhinoRevolve(IOnCurve curve, IOnLine axis, IOnInterval angle) { return null; }
     public static void RhinoRailRevolve(IOnCurve profile, IOnCurve rail, IOnLine axis, bool bScaleHeight, OnNurbsSurface surface) { }
     public static OnBrep RhinoJoinBreps(OnBrep[] breps, double tolerance) { return null; }
@@ -292,11 +309,39 @@ namespace RMA.Rhino
       return false;
     }
 
-    public static bool RhinoBrepClosestPoint(IOnBrep brep, IOn3dPoint point, OnCOMPONENT_INDEX ci, ref double u, ref double v, On3dPoint closest_point) { return false; }
+    // Closest point over the brep's (untrimmed) faces.
+    public static bool RhinoBrepClosestPoint(IOnBrep brep, IOn3dPoint point, OnCOMPONENT_INDEX ci, ref double u, ref double v, On3dPoint closest_point)
+    {
+      double best = double.MaxValue;
+      if (brep == null || point == null) return false;
+      foreach (OnBrepFace f in brep.m_F)
+      {
+        double a = 0, b = 0;
+        if (!f.GetClosestPoint(point, ref a, ref b) || f.PointAt(a, b).DistanceTo(point) >= best) continue;
+        best = f.PointAt(a, b).DistanceTo(point); u = a; v = b;
+        if (closest_point != null) GV.Of(f.PointAt(a, b)).CopyTo(closest_point);
+      }
+      return best < double.MaxValue;
+    }
     public static bool RhinoIsPointInBrep(IOnBrep brep, IOn3dPoint point, double tolerance, bool bStrictlyIn) { return false; }
     public static bool RhinoIsPointOnFace(IOnBrepFace face, double tolerance, bool bCheckTrim, double u, double v) { return false; }
-    // 0 = outside/undetermined.
-    public static int RhinoPointInPlanarClosedCurve(IOn3dPoint point, IOnCurve curve, IOnPlane plane, double tolerance) { return 0; }
+    // 0 = outside, 1 = inside, 2 = on the curve (within tolerance): crossings of a ray from the point
+    // with 512 chords of the curve, in the plane's coordinates.
+    public static int RhinoPointInPlanarClosedCurve(IOn3dPoint point, IOnCurve curve, IOnPlane plane, double tolerance)
+    {
+      double px = 0, py = 0, ax = 0, ay = 0, bx = 0, by = 0, t0 = curve.Domain().Min(), t1 = curve.Domain().Max();
+      if (!plane.ClosestPointTo(point, ref px, ref py) || !plane.ClosestPointTo(curve.PointAt(t0), ref ax, ref ay)) return 0;
+      bool inside = false;
+      for (int i = 1; i <= 512; i++, ax = bx, ay = by)
+      {
+        plane.ClosestPointTo(curve.PointAt(t0 + i * (t1 - t0) / 512), ref bx, ref by);
+        double dx = bx - ax, dy = by - ay, l2 = dx * dx + dy * dy;
+        double u = l2 > 0 ? Math.Max(0, Math.Min(1, ((px - ax) * dx + (py - ay) * dy) / l2)) : 0;
+        if (Math.Sqrt(Math.Pow(ax + u * dx - px, 2) + Math.Pow(ay + u * dy - py, 2)) <= tolerance) return 2;
+        if ((ay > py) != (by > py) && px < ax + (py - ay) * dx / dy) inside = !inside;
+      }
+      return inside ? 1 : 0;
+    }
 
     public static bool RhinoOffsetCurve(IOnCurve curve, IOn3dVector normal, IOn3dPoint origin, double distance, out OnCurve[] curves, double tolerance, double angle_tolerance, int corner_style)
     {

@@ -239,6 +239,8 @@ Namespace GUI.Canvas
     ''' redraws at once; callers placing many objects pass False and redraw at the end.
     ''' </summary>
     Public Function InstantiateNewObject(ByVal id As Guid, ByVal pt As PointF, ByVal bUpdate As Boolean) As Boolean
+      ' As a paste does, a drop on an empty canvas starts a new active definition.
+      If (Me.Definition Is Nothing) Then EH_InstanceServer.DefinitionServer.CreateNewActiveDefinition()
       Dim doc As EH_Definition = Me.Definition
       If (doc Is Nothing) Then Return False
       Dim obj As IEH_DefinitionObject = EH_InstanceServer.ComponentServer.EmitObject(id)
