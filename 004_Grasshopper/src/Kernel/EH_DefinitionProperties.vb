@@ -92,12 +92,12 @@ Public Class EH_DefinitionProperties
     Protected m_Description As String
     Protected m_CopyRight As String
     Protected m_Date As Date
-    Protected m_Revisions As List(Of EH_DefinitionRevision)
+    Protected m_Revisions As New List(Of EH_DefinitionRevision)
 
     Protected m_ViewTarget As Point
     Protected m_ViewZoom As Single
 
-    Protected m_ViewList As List(Of GUI.Canvas.EH_NamedView)
+    Protected m_ViewList As New List(Of GUI.Canvas.EH_NamedView)
 
     Public Sub DisplayProperties()
         Dim prp As New GUI.EH_DefinitionPropertiesEditor

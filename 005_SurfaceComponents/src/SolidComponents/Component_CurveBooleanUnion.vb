@@ -47,6 +47,7 @@ Public Class Component_CurveBooleanUnion
         If infile.Count = 0 Then Return
         If infile.Count = 1 AndAlso infile(0).IsValid Then
             iData.SetData(0, infile(0))
+            Return
         End If
 
         iData.GetData(Of EH_Plane)(1, in_plane)

@@ -60,6 +60,7 @@ Namespace SurfaceComponents
             ' The plane moves by length along its z axis, then flips so its axis points back
             ' toward the base. With the base at the origin and L = 3, the tip is at (0,0,3).
             Dim hv As On3dVector = CType(tmpPlane, OnPlane).zaxis * length
+            tmpPlane = tmpPlane.DuplicatePlaneGeometry()
             tmpPlane.Translate(hv)
             CType(tmpPlane, OnPlane).Flip()
             Dim tmpCone As New OnCone(CType(tmpPlane, OnPlane), length, radius)

@@ -60,6 +60,7 @@ Namespace SurfaceComponents
             ' The plane is moved to the tip and flipped, so a cone grown from the plane origin
             ' ends back on the base plane.
             Dim hv As On3dVector = tmpPlane.zaxis * tmpL
+            tmpPlane = New OnPlane(tmpPlane)
             tmpPlane.Translate(hv)
             tmpPlane.Flip()
 

@@ -219,6 +219,15 @@ namespace SquishyXMorphs
 				target = (T)brep;
 				return true;
 			}
+			// Brep parameters take the box as brep goo (the parameter's help: convert to a BRep to
+			// deform the box itself).
+			if (typeof(T).IsAssignableFrom(typeof(EH_Brep)))
+			{
+				OnBrep brep = ToBRep();
+				if (brep == null) return false;
+				target = (T)(object)new EH_Brep(brep);
+				return true;
+			}
 			return false;
 		}
 		#endregion

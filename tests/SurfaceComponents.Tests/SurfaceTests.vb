@@ -1,0 +1,155 @@
+Imports Grasshopper.Kernel.Types
+Imports RMA.OpenNURBS
+
+Public Class SurfaceTests
+
+  <Fact>
+  Public Sub PlaneSurfaceDomainAndCorners()
+    Dim c = Solve("Component_PlaneSurface", New OnPlane(P(0, 0, 1), New On3dVector(0, 0, 1)), New OnInterval(0, 2), New OnInterval(-1, 3))
+    Dim s As OnSurface = Out(c, 0)(0).Surface
+    Assert.Equal(0.0, s.Domain(0).Min())
+    Assert.Equal(1.0, s.Domain(1).Max())
+    AssertCorners(s, 0, -1, 1, 2, -1, 1, 0, 3, 1, 2, 3, 1)
+    ' Zero size: no surface.
+    Assert.Equal(0, Out(Solve("Component_PlaneSurface", New OnPlane(OnPlane.World_xy), New OnInterval(0, 0), New OnInterval(0, 3)), 0).Count)
+  End Sub
+
+  <Fact>
+  Public Sub EvaluateSurfaceAndDomain()
+    Dim c = Solve("Component_EvaluateSurface", Rect(), P(0.5, 0.25, 0))
+    AssertPoint(1, 0.75, 0, Out(c, 0)(0).Point)
+    Dim n As On3dVector = Out(c, 1)(0)
+    AssertPoint(0, 0, 1, New On3dPoint(n.x, n.y, n.z))
+    AssertPoint(1, 0.75, 0, CType(Out(c, 2)(0), OnPlane).origin)
+    Dim d As EH_Interval2D = Out(Solve("Component_SurfaceDomain_OBSOLETE", Rect()), 0)(0)
+    Assert.Equal(1.0, d.U1)
+    Assert.Equal(1.0, d.V1)
+  End Sub
+
+  <Fact>
+  Public Sub SurfaceAndBRepClosestPoint()
+    Dim c = Solve("Component_SurfaceClosestPoint", P(0.5, 1, 5), Rect())
+    AssertPoint(0.5, 1, 0, Out(c, 0)(0).Point)
+    AssertPoint(0.25, 1 / 3, 0, Out(c, 1)(0).Point)
+    Assert.Equal(5.0, Out(c, 2)(0).Value, 9)
+    Dim box As New EH_Box(New OnBoundingBox(P(0, 0, 0), P(2, 4, 6)))
+    c = Solve("Component_BRepClosestPoint", P(1, 9, 3), box.BRep)
+    AssertPoint(1, 4, 3, Out(c, 0)(0).Point)
+    Assert.Equal(5.0, Out(c, 1)(0).Value, 9)
+  End Sub
+
+  ' Points of the surface sampled over its domain.
+  Private Function Samples(ByVal s As OnSurface) As List(Of On3dPoint)
+    Dim r As New List(Of On3dPoint)
+    For i As Integer = 0 To 4
+      For j As Integer = 0 To 4
+        r.Add(s.PointAt(s.Domain(0).ParameterAt(i / 4), s.Domain(1).ParameterAt(j / 4)))
+      Next
+    Next
+    Return r
+  End Function
+
+  <Fact>
+  Public Sub SphereCylinderAndCone()
+    Dim s As OnSurface = Out(Solve("Component_Sphere", New OnPlane(P(1, 0, 0), New On3dVector(0, 0, 1)), 2.0), 0)(0).Surface
+    For Each q As On3dPoint In Samples(s)
+      Assert.Equal(2.0, q.DistanceTo(P(1, 0, 0)), 9)
+    Next
+    s = Out(Solve("Component_Cylinder", New OnPlane(OnPlane.World_xy), 0.5, 3.0), 0)(0).Surface
+    Dim zs As New List(Of Double)
+    For Each q As On3dPoint In Samples(s)
+      Assert.Equal(0.5, Math.Sqrt(q.x * q.x + q.y * q.y), 9)
+      zs.Add(q.z)
+    Next
+    Assert.Equal(0.0, zs.Min(), 9)
+    Assert.Equal(3.0, zs.Max(), 9)
+    Dim c = Solve("Component_Cone", New OnPlane(OnPlane.World_xy), 0.5, 2.0)
+    AssertPoint(0, 0, 2, Out(c, 1)(0).Point)
+    For Each q As On3dPoint In Samples(Out(c, 0)(0).Surface)
+      Assert.Equal(0.5 * (2 - q.z) / 2, Math.Sqrt(q.x * q.x + q.y * q.y), 9)
+    Next
+    ' A base plane wired from another component is left where it was.
+    Dim up = Emit("Component_BoxComponents")
+    CObj(up.InputParams(0)).AddPersistentData(New EH_Box(New OnBoundingBox(P(0, 0, 0), P(2, 4, 6))))
+    c = Solve("Component_Cone", up, 0.5, 2.0)
+    AssertPoint(1, 2, 5, Out(c, 1)(0).Point)
+    AssertPoint(1, 2, 3, CType(Out(up, 0)(0), OnPlane).origin)
+  End Sub
+
+  <Fact>
+  Public Sub SumSurfaceAndCorners()
+    Dim c = Solve("Component_SumSurface", Line(P(0, 0, 0), P(1, 0, 0)), Line(P(5, 5, 5), P(5, 7, 5)))
+    AssertCorners(Out(c, 0)(0).Surface, 0, 0, 0, 1, 0, 0, 0, 2, 0, 1, 2, 0)
+    c = Solve("Component_Corners", P(0, 0, 0), P(2, 0, 0), P(2, 1, 1), P(0, 1, 0))
+    AssertCorners(Out(c, 0)(0).Surface, 0, 0, 0, 2, 0, 0, 0, 1, 0, 2, 1, 1)
+    c = Solve("Component_Corners", P(0, 0, 0), P(2, 0, 0), P(2, 1, 0))
+    AssertCorners(Out(c, 0)(0).Surface, 0, 0, 0, 2, 0, 0, 0, 0, 0, 2, 1, 0)
+  End Sub
+
+  <Fact>
+  Public Sub SubSurfaceFlipAndOffset()
+    Dim c = Solve("Component_SubSurface", Rect(), New EH_Interval2D(New OnInterval(0.5, 1), New OnInterval(0, 0.5)))
+    AssertCorners(Out(c, 0)(0).Surface, 1, 0, 0, 2, 0, 0, 1, 1.5, 0, 2, 1.5, 0)
+    c = Solve("Component_SubSurface", Rect(), New EH_Interval2D(New OnInterval(0.5, 0.5), New OnInterval(0, 0.5)))
+    Assert.Contains("zero-length", Warnings(c))
+    c = Solve("Component_FlipSurface", Rect())
+    Assert.True(Out(c, 1)(0).Value)
+    Assert.Equal(-1.0, Out(c, 0)(0).Face.NormalAt(0.5, 0.5).z, 9)
+    ' A guide facing the same way leaves the surface as it is.
+    c = Solve("Component_FlipSurface", Rect(), Rect())
+    Assert.False(Out(c, 1)(0).Value)
+    c = Solve("Component_OffsetSurface", Rect(), 2.0, False)
+    AssertCorners(Out(c, 0)(0).Surface, 0, 0, 2, 2, 0, 2, 0, 3, 2, 2, 3, 2)
+  End Sub
+
+  <Fact>
+  Public Sub PointGridSurface()
+    Dim pts() As Object = {New EH_Point(0, 0, 0), New EH_Point(0, 1, 0), New EH_Point(2, 0, 0), New EH_Point(2, 1, 1)}
+    Dim c = Solve("Component_PointGridSurface", pts, 2, False)
+    AssertCorners(Out(c, 0)(0).Surface, 0, 0, 0, 2, 0, 0, 0, 1, 0, 2, 1, 1)
+    Assert.Contains("not valid for this amount", Errors(Solve("Component_PointGridSurface", pts, 3, False)))
+    Assert.Contains("larger than 1", Errors(Solve("Component_PointGridSurface", pts, 1, False)))
+  End Sub
+
+  <Fact>
+  Public Sub ExtrusionsOfALine()
+    ' The profile on world XY is carried to the axis frame at (5,0,0), then extruded along the axis.
+    Dim c = Solve("Component_ExtrudeLinear", Line(P(0, 0, 0), P(1, 0, 0)), New OnPlane(OnPlane.World_xy), New OnLine(P(5, 0, 0), P(5, 0, 2)))
+    AssertCorners(Out(c, 0)(0).BRep.m_F(0), 5, 0, 0, 6, 0, 0, 5, 0, 2, 6, 0, 2)
+    c = Solve("Component_Extrude", Line(P(0, 0, 0), P(1, 0, 0)), New On3dVector(0, 2, 0))
+    AssertCorners(Out(c, 0)(0).BRep.m_F(0), 0, 0, 0, 1, 0, 0, 0, 2, 0, 1, 2, 0)
+    c = Solve("Component_ExtrudeToPoint", Line(P(0, 0, 0), P(2, 0, 0)), P(1, 1, 0))
+    AssertCorners(Out(c, 0)(0).BRep.m_F(0), 0, 0, 0, 2, 0, 0, 1, 1, 0, 1, 1, 0)
+  End Sub
+
+  <Fact>
+  Public Sub BRepExplode()
+    Dim box As New EH_Box(New OnBoundingBox(P(0, 0, 0), P(2, 4, 6)))
+    Dim c = Solve("Component_BRepExplode", box.BRep)
+    Assert.Equal(6, Out(c, 0).Count)
+    Assert.Equal(12, Out(c, 1).Count)
+    Assert.Equal(8, Out(c, 2).Count)
+  End Sub
+
+  <Fact>
+  Public Sub UntrimRetrimAndCopyTrimOfUntrimmedSurfaces()
+    Dim moved As OnPlaneSurface = Rect()
+    Dim up As New OnXform
+    up.Translation(0, 0, 4)
+    moved.Transform(up)
+    AssertCorners(Out(Solve("Component_Untrim", Rect()), 0)(0).Surface, 0, 0, 0, 2, 0, 0, 0, 3, 0, 2, 3, 0)
+    AssertCorners(Out(Solve("Component_ReTrim", Rect(), moved), 0)(0).Surface, 0, 0, 4, 2, 0, 4, 0, 3, 4, 2, 3, 4)
+    AssertCorners(Out(Solve("Component_CopyTrims", Rect(), moved), 0)(0).Surface, 0, 0, 4, 2, 0, 4, 0, 3, 4, 2, 3, 4)
+  End Sub
+
+  <Fact>
+  Public Sub ObsoleteComponents()
+    AssertPoint(4, 6, 8, Out(Solve("Component_Box2Points_OBSOLETE", P(1, 2, 3), P(4, 6, 8)), 0)(0).G)
+    AssertPoint(2, 3, 0, Out(Solve("Component_BoundingBox_OBSOLETE", New EH_Surface(Rect())), 0)(0).G)
+    Dim cone As OnSurface = Out(Solve("Component_Cone_OBSOLETE", New OnPlane(OnPlane.World_xy), 0.5, 2.0), 0)(0).Surface
+    AssertPoint(0, 0, 2, cone.PointAt(0, cone.Domain(1).Max))
+    AssertCorners(Out(Solve("Component_CurveExtrusion_OBSOLETE", Line(P(0, 0, 0), P(1, 0, 0)), New On3dVector(0, 0, 2)), 0)(0).Surface, 0, 0, 0, 1, 0, 0, 0, 0, 2, 1, 0, 2)
+    AssertCorners(Out(Solve("Component_CurveExtrudeToPoint_OBSOLETE", Line(P(0, 0, 0), P(2, 0, 0)), P(1, 1, 0)), 0)(0).Surface, 0, 0, 0, 2, 0, 0, 1, 1, 0, 1, 1, 0)
+  End Sub
+
+End Class
