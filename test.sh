@@ -26,7 +26,7 @@ done
 if [ ${#dlls[@]} -eq 0 ]; then echo "0 passed, 0 failed"; exit 0; fi
 rm -f TestResults.xml
 status=0
-timeout 2400 xvfb-run -a mono "$runner" "${dlls[@]}" -xml TestResults.xml -noshadow -parallel none || status=$?
+timeout 2400 xvfb-run -a -n $((100 + RANDOM % 800)) mono "$runner" "${dlls[@]}" -xml TestResults.xml -noshadow -parallel none || status=$?
 python3 - <<'PY'
 import xml.etree.ElementTree as ET
 r = ET.parse("TestResults.xml").getroot()

@@ -229,7 +229,7 @@ Namespace Kernel.Expressions
     End Function
     Public Function VariantToString() As String Implements IEH_ParserVariant.VariantToString
       ' Round-trip formatting, so parsing the text gives back the same doubles.
-      Return String.Format("{{{0:R}, {1:R}, {2:R}}}", m_X, m_Y, m_Z)
+      Return "{" & String.Format("{0:R}, {1:R}, {2:R}", m_X, m_Y, m_Z) & "}"
     End Function
     Public Function VariantToObject() As Object Implements IEH_ParserVariant.VariantToObject
       Return New On3dPoint(m_X, m_Y, m_Z)
@@ -289,10 +289,10 @@ Namespace Kernel.Expressions
     ''' axis. The world XY plane gives {0, 0, 0};{1, 0, 0};{0, 1, 0};{0, 0, 1}.
     ''' </summary>
     Public Function VariantToString() As String Implements IEH_ParserVariant.VariantToString
-      Dim OriginText As String = String.Format("{{{0:R}, {1:R}, {2:R}}}", origin.x, origin.y, origin.z)
-      Dim X As String = String.Format("{{{0:R}, {1:R}, {2:R}}}", xaxis.x, xaxis.y, xaxis.z)
-      Dim Y As String = String.Format("{{{0:R}, {1:R}, {2:R}}}", yaxis.x, yaxis.y, yaxis.z)
-      Dim Z As String = String.Format("{{{0:R}, {1:R}, {2:R}}}", zaxis.x, zaxis.y, zaxis.z)
+      Dim OriginText As String = "{" & String.Format("{0:R}, {1:R}, {2:R}", origin.x, origin.y, origin.z) & "}"
+      Dim X As String = "{" & String.Format("{0:R}, {1:R}, {2:R}", xaxis.x, xaxis.y, xaxis.z) & "}"
+      Dim Y As String = "{" & String.Format("{0:R}, {1:R}, {2:R}", yaxis.x, yaxis.y, yaxis.z) & "}"
+      Dim Z As String = "{" & String.Format("{0:R}, {1:R}, {2:R}", zaxis.x, zaxis.y, zaxis.z) & "}"
       Return String.Format("{0};{1};{2};{3}", OriginText, X, Y, Z)
     End Function
     Public Function VariantToObject() As Object Implements IEH_ParserVariant.VariantToObject
