@@ -114,6 +114,7 @@ Namespace Plugin
 
       'Ensure file type registration is in order
       Try
+        RegisterMyExtensions()
       Catch ex As Exception
         MsgBox("An error occured during file format registration." + ControlChars.NewLine + _
                "Grasshopper files will not be recognized by Windows Explorer, but the plugin will work.", vbExclamation, "Grasshopper Loading Error")
