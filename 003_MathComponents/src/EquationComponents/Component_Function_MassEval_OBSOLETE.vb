@@ -100,6 +100,7 @@ Namespace EquationComponents
     ''' rather than an error.
     ''' </summary>
     Protected Function ObjectToVariant(ByVal [in] As Object) As IEH_ParserVariant
+      If TypeOf [in] Is EH_Object Then [in] = DirectCast([in], EH_Object).Value
       If [in] Is Nothing Then Return New VAR_Null
 
       If TypeOf [in] Is String Then

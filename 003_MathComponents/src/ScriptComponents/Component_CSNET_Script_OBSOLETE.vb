@@ -423,6 +423,7 @@ Namespace ScriptComponents
       ' Every namespace named by a using line in WriteImports needs its assembly referenced here.
       ' Each assembly is located through one type it contains.
       p.ReferencedAssemblies.Add(Assembly.GetAssembly(GetType(Grasshopper.Plugin.EH_GrasshopperPlugin)).Location)
+      p.ReferencedAssemblies.Add(Assembly.GetAssembly(GetType(GH_IO.GH_ISerializable)).Location)
       p.ReferencedAssemblies.Add(Assembly.GetAssembly(GetType(RMA.OpenNURBS.IOn)).Location)
 
       p.ReferencedAssemblies.Add(Assembly.GetAssembly(GetType(System.ConsoleKey)).Location)

@@ -127,6 +127,7 @@ Namespace Kernel.Types
   ''' </summary>
   Public Class EH_Number
     Inherits EH_Goo
+    Implements IComparable(Of EH_Number)
 
 #Region "Members"
 
@@ -380,7 +381,7 @@ Namespace Kernel.Types
     ''' other must not be Nothing. Double.CompareTo sorts NaN below every number and treats two NaNs
     ''' as equal.
     ''' </summary>
-    Public Function CompareTo(ByVal other As EH_Number) As Integer
+    Public Function CompareTo(ByVal other As EH_Number) As Integer Implements IComparable(Of EH_Number).CompareTo
       Return m_number.CompareTo(other.m_number)
     End Function
 #End Region

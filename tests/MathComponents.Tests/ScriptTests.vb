@@ -1,0 +1,44 @@
+Imports GH_IO
+Imports GH_IO.Serialization
+Imports Grasshopper.Kernel
+
+Public Class ScriptTests
+
+  ''' <summary>Writes the component with other script source and reads it back, as a file load does.</summary>
+  Private Class WithSource
+    Implements GH_ISerializable
+    Public Owner As GH_ISerializable, Code As String
+    Public Function Write(ByVal writer As GH_IWriter) As Boolean Implements GH_ISerializable.Write
+      Owner.Write(writer)
+      writer.SetString("ScriptSource", Code)
+      Return True
+    End Function
+    Public Function Read(ByVal reader As GH_IReader) As Boolean Implements GH_ISerializable.Read
+      Return Owner.Read(reader)
+    End Function
+  End Class
+
+  Private Shared Function Script(ByVal name As String, ByVal code As String) As IEH_Component
+    Dim c = Make(name)
+    Dim a As New GH_Archive()
+    Assert.True(a.AppendObject(New WithSource With {.Owner = c, .Code = code}, "Script"))
+    Assert.True(a.ExtractObject(c, "Script"))
+    Feed(c, 0, 3.0)
+    Feed(c, 1, 4.0)
+    Solve(c)
+    Return c
+  End Function
+
+  <Fact> Public Sub CSharpAndVBScriptsReturnValues()
+    Near({25}, Nums(Script("C#.NET Script", "A = Math.Pow((double)x, 2) + Math.Pow((double)y, 2);"), 1))
+    Near({7}, Nums(Script("VB.NET Script", "A = CDbl(x) + CDbl(y)"), 1))
+  End Sub
+
+  <Fact> Public Sub CompileErrorIsReported()
+    Dim c = Script("C#.NET Script", "A = x +;")
+    Assert.Empty(Out(c, 1))
+    Assert.NotEmpty(DirectCast(c, IEH_ActiveObject).RuntimeErrors)
+    Assert.Contains(Out(c, 0), Function(s) s.ToString().StartsWith("Error: "))
+  End Sub
+
+End Class
