@@ -239,6 +239,9 @@ Namespace GH_IO.Serialization
     Public Function GetDrawingColor(ByVal item_name As String, ByVal item_index As Integer) As Color Implements GH_IReader.GetDrawingColor
       Return GetItem(Of Color)(item_name, item_index)
     End Function
+    Public Function GetDrawingPoint(ByVal item_name As String) As Point Implements GH_IReader.GetDrawingPoint
+      Return GetItem(Of Point)(item_name, -1)
+    End Function
     Public Function GetDrawingPointF(ByVal item_name As String) As PointF Implements GH_IReader.GetDrawingPointF
       Return GetItem(Of PointF)(item_name, -1)
     End Function

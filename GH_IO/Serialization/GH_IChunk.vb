@@ -69,6 +69,7 @@ Namespace GH_IO.Serialization
     Function GetDate(ByVal item_name As String) As DateTime
     Function GetDrawingColor(ByVal item_name As String) As Color
     Function GetDrawingColor(ByVal item_name As String, ByVal item_index As Integer) As Color
+    Function GetDrawingPoint(ByVal item_name As String) As Point
     Function GetDrawingPointF(ByVal item_name As String) As PointF
     Function GetDrawingRectangleF(ByVal item_name As String) As RectangleF
     Function GetVersion(ByVal item_name As String) As GH_Version

@@ -1,40 +1,94 @@
+Imports System.IO
+Imports System.Windows.Forms
 Imports Grasshopper.Kernel
 Imports Grasshopper.Kernel.Parameters
 Imports Grasshopper.Kernel.Specialized
-Imports Grasshopper.Kernel.Graphs
 Imports Grasshopper.Plugin
-Imports GH_IO.Serialization
 
+''' <summary>The special objects (slider, panel, toggle, swatch, graph mapper) and the legacy file reader.</summary>
 Public Class SpecialObjectTests
 
-  <Fact> Public Sub Explore()
-    Dim log As New System.Text.StringBuilder
-    Dim cs = EH_InstanceServer.ComponentServer
-    For Each p In cs.ObjectProxyCache.Where(Function(x) x.Category = "Params" OrElse x.Category = "Util" OrElse x.Name.StartsWith("Text Tag"))
-      log.AppendLine(String.Format("{0} | {1} | {2}/{3} | {4} | {5}", p.Name, p.Abbreviation, p.Category, p.SubCategory, p.Guid, p.ExposeInUI))
+  Private Shared Function Add(Of T As {IEH_DefinitionObject, New})(ByVal def As EH_Definition) As T
+    Dim o As New T
+    o.CreateStandAloneAttributes()
+    Assert.True(def.AddObject(o, False, False))
+    Return o
+  End Function
+
+  Private Shared Function HasPicker(ByVal items As ToolStripItemCollection) As Boolean
+    For Each it As ToolStripItem In items
+      If TypeOf it Is ToolStripControlHost AndAlso TypeOf DirectCast(it, ToolStripControlHost).Control Is Grasshopper.GUI.Colours.EH_ColourPicker Then Return True
+      If TypeOf it Is ToolStripMenuItem AndAlso HasPicker(DirectCast(it, ToolStripMenuItem).DropDownItems) Then Return True
     Next
-    For Each g In cs.GraphProxyCache
-      Dim gr = cs.EmitGraph(g.GUID)
-      gr.PrepareForUse()
-      Dim s = ""
-      Try
-        s = String.Join(" ", {0.0, 0.25, 0.5, 1.0}.Select(Function(t) gr.ValueAt(t).ToString("0.###")))
-        Dim a As New GH_Archive
-        a.AppendObject(New EH_GraphContainer(gr), "G")
-        Dim xml = a.Serialize_Xml()
-        Dim b As New GH_Archive
-        b.Deserialize_Xml(xml)
-        Dim c As New EH_GraphContainer(Nothing)
-        b.ExtractObject(c, "G")
-        s &= " || " & String.Join(" ", {0.0, 0.25, 0.5, 1.0}.Select(Function(t) c.ValueAt(t).ToString("0.###")))
-        Dim d = gr.Duplicate()
-        s &= " || dup " & String.Join(" ", {0.0, 0.25, 0.5, 1.0}.Select(Function(t) d.ValueAt(t).ToString("0.###")))
-      Catch ex As Exception
-        s &= " EX " & ex.ToString()
-      End Try
-      log.AppendLine(String.Format("graph {0} {1} {2}: {3}", g.Name, g.GUID, gr.GetType().Name, s))
+    Return False
+  End Function
+
+  <Fact> Public Sub ColourMenusOpenWithTheirPicker()
+    ' The swatch, the colour parameter and the bar graph put a colour picker in their menus.
+    Dim def = EH_Definition.EmitNewDefinition()
+    Dim sw = Add(Of EH_ColourSwatch)(def)
+    sw.SwatchColour = Drawing.Color.FromArgb(10, 20, 30)
+    For Each o As IEH_DefinitionObject In {sw, Add(Of Param_Colour)(def), Add(Of EH_BarGraph)(def)}
+      Dim menu As New ContextMenuStrip
+      Assert.True(o.AppendToInstanceMenu(menu))
+      Assert.True(HasPicker(menu.Items), o.Name)
     Next
-    System.IO.File.WriteAllText("/tmp/objwork/explore.txt", log.ToString())
+    Dim picker As New Grasshopper.GUI.Colours.EH_ColourPicker
+    picker.SetColour(sw.SwatchColour, True)
+    Assert.Equal(sw.SwatchColour.ToArgb(), picker.Colour.ToArgb())
+  End Sub
+
+  <Fact> Public Sub GraphMapperMapsThroughItsGraphAndTheEditorOpens()
+    Dim def = EH_Definition.EmitNewDefinition()
+    Dim n = Harness.Num(def, 0.25, 0.5, 1.0)
+    Dim gm = Add(Of EH_GraphMapper)(def)
+    gm.AddSource(n)
+    Dim proxy = EH_InstanceServer.ComponentServer.GraphProxyCache.Single(Function(p) p.Name = "Parabola")
+    gm.Graph = EH_InstanceServer.ComponentServer.EmitGraph(proxy.GUID)
+    gm.Graph.PrepareForUse()
+    Harness.Solve(def)
+    Assert.Equal({0.25, 0.0, 1.0}, Harness.Values(gm))
+
+    ' The editor works on a copy of the container (its numeric boxes need their embedded images).
+    Using ed As New Grasshopper.GUI.EH_GraphEditor
+      ed.SetGraph(gm.Container)
+      Assert.Equal(0.25, ed.Graph.ValueAt(0.25), 6)
+    End Using
+  End Sub
+
+  <Fact> Public Sub LegacyWrmFileReadsBackObjectsWiresAndValues()
+    Dim def = EH_Definition.EmitNewDefinition()
+    Dim sl = Add(Of EH_NumberSlider)(def)
+    sl.MaxValue = 10 : sl.Digits = 1 : sl.SliderValue = 3.14
+    Dim pan = Add(Of EH_Panel)(def)
+    pan.AddSource(sl)
+    Dim note = Add(Of EH_Panel)(def)
+    note.UserText = "note"
+    Dim tg = Add(Of EH_BooleanSwitch)(def)
+    tg.SwitchValue = True
+
+    Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "gh_obj_test_" & Guid.NewGuid().ToString("N") & ".wrm")
+    Try
+#Disable Warning BC40000 ' EH_Archive is the obsolete legacy format, written here only to be read back.
+      Dim arch As New Grasshopper.Archive.EH_Archive
+      arch.CreateNewRoot(True)
+      Assert.True(def.Write_WRM(arch.Root))
+      Assert.Empty(arch.Messages)
+      Assert.Equal(Grasshopper.Archive.EH_ArchiveFileIOResult.Success, arch.WriteToFile(path))
+#Enable Warning BC40000
+
+      Dim open As New EH_DefinitionIOWrapper(False)
+      Assert.True(open.ReadFromFile(path))
+      Dim back = open.Definition
+      Assert.Equal(4, back.ObjectCount)
+      back.NewSolution(True, EH_SolutionCause.ForceUpdate)
+      Dim pan2 As EH_Panel = back.FindObject(pan.InstanceGuid, True)
+      Assert.Equal("3.1", pan2.VolatileData.Cast(Of Object).Single().ToString())
+      Assert.Equal("note", DirectCast(back.FindObject(note.InstanceGuid, True), EH_Panel).UserText)
+      Assert.True(DirectCast(back.FindObject(tg.InstanceGuid, True), EH_BooleanSwitch).SwitchValue)
+    Finally
+      File.Delete(path)
+    End Try
   End Sub
 
 End Class

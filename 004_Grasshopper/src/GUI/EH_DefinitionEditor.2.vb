@@ -78,7 +78,8 @@ Partial Public Class EH_DefinitionEditor
 
         ' Focus goes back to the host main window in both branches, so keyboard input lands in
         ' Rhino once the editor is gone.
-        Call SetFocus(RhUtil.RhinoApp.MainWnd.Handle)
+        ' Win32 call: under Mono it throws (no user32), so a failure is skipped.
+        Try : Call SetFocus(RhUtil.RhinoApp.MainWnd.Handle) : Catch : End Try
 
     End Sub
 
@@ -293,7 +294,8 @@ DialogReadingDone:
         ' conduit validity, and it should already see them suspended.
         Call EH_InstanceServer.DefinitionServer.SuspendConduitEvaluation()
         Call Me.Hide()
-        Call SetFocus(RhUtil.RhinoApp.MainWnd.Handle)
+        ' Win32 call: under Mono it throws (no user32), so a failure is skipped.
+        Try : Call SetFocus(RhUtil.RhinoApp.MainWnd.Handle) : Catch : End Try
 
     End Sub
 

@@ -73,9 +73,10 @@ Namespace GUI
 
       Dim rc As DialogResult = sfd.ShowDialog()
       If (rc = System.Windows.Forms.DialogResult.OK) Then
-        ' This writes the current filtered page, so only the kinds toggled on are saved.
+        ' This writes the current filtered page, so only the kinds toggled on are saved (built anew:
+        ' under Mono the browser's DocumentText reads back empty).
         Dim qw As New System.IO.StreamWriter(sfd.FileName)
-        qw.Write(BrowserControl.DocumentText)
+        qw.Write(EH_LogServer.CreateHTML(btnInfo.Checked, btnWarnings.Checked, btnErrors.Checked))
         qw.Close()
       End If
 

@@ -21,7 +21,7 @@ Namespace GUI
 
       Dim pnlButtons As New Panel()
       pnlButtons.Dock = DockStyle.Bottom
-      pnlButtons.Height = 32
+      pnlButtons.Size = New Size(400, 32)
       btnOK = New Button() With {.Text = "OK", .DialogResult = DialogResult.OK, .Anchor = AnchorStyles.Top Or AnchorStyles.Right}
       btnCancel = New Button() With {.Text = "Cancel", .DialogResult = DialogResult.Cancel, .Anchor = AnchorStyles.Top Or AnchorStyles.Right}
       btnCancel.SetBounds(320, 4, 75, 24)

@@ -28,8 +28,9 @@ Public Class EH_RemoteCanvasDockBar
 
     Call EH_ControlTextRenderingUtil.FixTextRenderingDefault(Me.Controls)
 
-    RecreateRemoteControlCollection()
-    CreateHandlers(EH_InstanceServer.ActiveDefinition)
+    ' As on a change of active definition: hooks, definition list, toolbar and remote controls,
+    ' so a bar first shown after definitions exist lists them too.
+    NewActiveDefinition(EH_InstanceServer.DefinitionServer, EH_InstanceServer.ActiveDefinition, Nothing)
 
   End Sub
 

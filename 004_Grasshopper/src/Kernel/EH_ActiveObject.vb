@@ -308,6 +308,7 @@ Namespace Kernel
 
             Menu_AppendSeparator(iMenu)
             Menu_AppendObjectHelp(iMenu)
+            Return True
         End Function
 
         Protected Sub Menu_AppendWarningsAndErrors(ByVal iMenu As ToolStripDropDown)

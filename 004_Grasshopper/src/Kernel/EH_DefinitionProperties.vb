@@ -95,7 +95,7 @@ Public Class EH_DefinitionProperties
     Protected m_Revisions As New List(Of EH_DefinitionRevision)
 
     Protected m_ViewTarget As Point
-    Protected m_ViewZoom As Single
+    Protected m_ViewZoom As Single = 1.0F
 
     Protected m_ViewList As New List(Of GUI.Canvas.EH_NamedView)
 
@@ -313,6 +313,28 @@ Public Class EH_DefinitionProperties
 
     Public Function Read(ByVal reader As GH_IO.Serialization.GH_IReader) As Boolean Implements GH_IO.GH_ISerializable.Read
         Me.m_Revisions.Clear()
+        Dim chunk As GH_IO.Serialization.GH_IReader = reader.FindChunk("DefinitionProperties")
+        If chunk Is Nothing Then Return False
+        ProjectName = chunk.GetString("Name")
+        Description = chunk.GetString("Description")
+        CopyRight = chunk.GetString("Copyright")
+        DateTag = chunk.GetDate("Date")
+        Dim rev_chunk As GH_IO.Serialization.GH_IReader = chunk.FindChunk("Revisions")
+        For ir_i As Integer = 0 To rev_chunk.GetInt32("RevisionCount") - 1
+            Dim rev As New EH_DefinitionRevision
+            rev.Read(rev_chunk.FindChunk("Revision", ir_i))
+            Me.m_Revisions.Add(rev)
+        Next
+        Dim prj_chunk As GH_IO.Serialization.GH_IReader = chunk.FindChunk("Projection")
+        Target = prj_chunk.GetDrawingPoint("Target")
+        ZoomFactor = prj_chunk.GetSingle("Zoom")
+        Me.m_ViewList.Clear()
+        Dim viw_chunk As GH_IO.Serialization.GH_IReader = chunk.FindChunk("Views")
+        For iv_i As Integer = 0 To viw_chunk.GetInt32("ViewCount") - 1
+            Dim view As New GUI.Canvas.EH_NamedView(String.Empty, PointF.Empty)
+            view.Read(viw_chunk.FindChunk("View", iv_i))
+            Me.m_ViewList.Add(view)
+        Next
 
         Return True
     End Function

@@ -527,8 +527,8 @@ Namespace Plugin
     ''' </summary>
     Public Shared Sub BringRhinoToTop()
       Dim hWnd As IntPtr = RMA.Rhino.RhUtil.RhinoApp.MainWnd.Handle
-      BringWindowToTop(hWnd)
-      SetFocus(hWnd)
+      ' Win32 calls: under Mono they throw (no user32), so a failure is skipped.
+      Try : BringWindowToTop(hWnd) : SetFocus(hWnd) : Catch : End Try
     End Sub
 
     ''' <summary>
@@ -536,7 +536,7 @@ Namespace Plugin
     ''' </summary>
     Public Shared Sub SendKeyCodeToRhino(ByVal key As Integer)
       Dim hWnd As IntPtr = RMA.Rhino.RhUtil.RhinoApp.MainWnd.Handle
-      SendMessage(hWnd, WM_CHAR, key, IntPtr.Zero)
+      Try : SendMessage(hWnd, WM_CHAR, key, IntPtr.Zero) : Catch : End Try
     End Sub
 
     Public Shared Sub SendKeyCodeToRhino(ByVal key As Char)

@@ -30,6 +30,11 @@ Partial Public Class EH_ColourPicker
     End Sub
 
 #Region "Constructors"
+    Public Sub New()
+        InitializeComponent()
+        m_ColorParam = New Single(2) {}
+        LoadStickyUserSettings()
+    End Sub
     Private Sub EH_ColourPicker_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Call EH_ControlTextRenderingUtil.FixTextRenderingDefault(Me.Controls)
     End Sub

@@ -7,6 +7,7 @@ Namespace Kernel
   ''' The canvas side of a definition object: its boxes, grips, selection state and drawing.
   ''' </summary>
   Public Interface IEH_Attributes
+    Inherits IEH_Serializable
     Property Owner() As IEH_DefinitionObject
     Function Duplicate() As IEH_Attributes
 
@@ -42,8 +43,6 @@ Namespace Kernel
     ReadOnly Property ReferenceOwner() As IEH_DefinitionObject
     Function Reference(ByVal new_owner As IEH_DefinitionObject) As Boolean
 
-    Function Write_WRM(ByVal iWriter As IEH_ArchiveWriter) As Boolean
-    Function Read_WRM(ByVal iReader As IEH_ArchiveReader) As Boolean
     Function Write(ByVal writer As GH_IWriter) As Boolean
     Function Read(ByVal reader As GH_IReader) As Boolean
   End Interface
