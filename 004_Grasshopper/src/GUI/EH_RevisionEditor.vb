@@ -15,7 +15,7 @@ Namespace GUI
       lblDate = New Label() With {.Dock = DockStyle.Top, .Height = 20, .TextAlign = ContentAlignment.MiddleLeft}
       txtRevision = New TextBox() With {.Multiline = True, .AcceptsReturn = True, .ScrollBars = ScrollBars.Vertical, .Dock = DockStyle.Fill}
 
-      Dim pnlButtons As New Panel() With {.Dock = DockStyle.Bottom, .Height = 32}
+      Dim pnlButtons As New Panel() With {.Dock = DockStyle.Bottom, .Size = New Size(400, 32)}
       btnOK = New Button() With {.Text = "OK", .DialogResult = DialogResult.OK, .Anchor = AnchorStyles.Top Or AnchorStyles.Right}
       btnCancel = New Button() With {.Text = "Cancel", .DialogResult = DialogResult.Cancel, .Anchor = AnchorStyles.Top Or AnchorStyles.Right}
       btnOK.SetBounds(240, 4, 75, 24)

@@ -589,10 +589,6 @@ Namespace GUI.Canvas
         End If
         Return EH_ObjectResponse.Capture
       End Function
-      Public Overrides Function RespondToKeyDown(ByVal sender As EH_Canvas, ByVal e As KeyEventArgs) As EH_ObjectResponse
-        If (e.KeyCode = Keys.Escape) Then Return EH_ObjectResponse.Release
-        Return EH_ObjectResponse.Ignore
-      End Function
       Public Overrides Sub Render(ByVal Canvas As EH_Canvas)
         If (m_Stroke Is Nothing) OrElse (m_Stroke.Count < 2) Then Return
         Dim pen As New Pen(Color.Black, 2.0F)
@@ -627,10 +623,6 @@ Namespace GUI.Canvas
       End Function
       Public Overrides Function RespondToMouseMove(ByVal sender As EH_Canvas, ByVal e As EH_CanvasMouseEvent) As EH_ObjectResponse
         sender.Cursor = Cursors.Cross
-        Return EH_ObjectResponse.Ignore
-      End Function
-      Public Overrides Function RespondToKeyDown(ByVal sender As EH_Canvas, ByVal e As KeyEventArgs) As EH_ObjectResponse
-        If (e.KeyCode = Keys.Escape) Then Return EH_ObjectResponse.Release
         Return EH_ObjectResponse.Ignore
       End Function
     End Class

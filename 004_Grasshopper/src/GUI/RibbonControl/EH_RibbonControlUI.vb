@@ -159,6 +159,14 @@ Namespace GUI.RibbonControl
       End If
       If result = EH_RibbonMouseEvent.Handled_Redraw Then Invalidate()
     End Sub
+    ''' <summary>Hands a mouse event to the active tab through send and responds; False when no tab is active.</summary>
+    Private Function SendToTab(ByVal e As MouseEventArgs, ByVal send As Func(Of EH_RibbonTab, EH_RibbonMouseEventArgs, EH_RibbonMouseEvent)) As Boolean
+      Dim tab As EH_RibbonTab = ActiveTab
+      If tab Is Nothing Then Return False
+      Dim args As New EH_RibbonMouseEventArgs(e, m_activeobject)
+      Respond(send(tab, args), args)
+      Return True
+    End Function
 
     Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
       MyBase.OnMouseDown(e)
@@ -169,17 +177,11 @@ Namespace GUI.RibbonControl
         If e.Button = MouseButtons.Left Then ActiveTab = grip
         Return
       End If
-      Dim tab As EH_RibbonTab = ActiveTab
-      If tab Is Nothing Then Return
-      Dim args As New EH_RibbonMouseEventArgs(e, m_activeobject)
-      Respond(tab.MouseDown(Me, args), args)
+      SendToTab(e, Function(tab, args) tab.MouseDown(Me, args))
     End Sub
     Protected Overrides Sub OnMouseMove(ByVal e As MouseEventArgs)
       MyBase.OnMouseMove(e)
-      Dim tab As EH_RibbonTab = ActiveTab
-      If tab Is Nothing Then Return
-      Dim args As New EH_RibbonMouseEventArgs(e, m_activeobject)
-      Respond(tab.MouseMove(Me, args), args)
+      If Not SendToTab(e, Function(tab, args) tab.MouseMove(Me, args)) Then Return
       If e.Button = MouseButtons.None Then
         If EH_Tooltip.IsOwner(Me) Then EH_Tooltip.Clear()
         m_tracker.Start(m_tooltipdelay)
@@ -187,26 +189,17 @@ Namespace GUI.RibbonControl
     End Sub
     Protected Overrides Sub OnMouseUp(ByVal e As MouseEventArgs)
       MyBase.OnMouseUp(e)
-      Dim tab As EH_RibbonTab = ActiveTab
-      If tab Is Nothing Then Return
-      Dim args As New EH_RibbonMouseEventArgs(e, m_activeobject)
-      Respond(tab.MouseUp(Me, args), args)
+      SendToTab(e, Function(tab, args) tab.MouseUp(Me, args))
     End Sub
     Protected Overrides Sub OnMouseClick(ByVal e As MouseEventArgs)
       MyBase.OnMouseClick(e)
       If GripAt(e.Location) IsNot Nothing Then Return
-      Dim tab As EH_RibbonTab = ActiveTab
-      If tab Is Nothing Then Return
-      Dim args As New EH_RibbonMouseEventArgs(e, m_activeobject)
-      Respond(tab.MouseClick(Me, args), args)
+      SendToTab(e, Function(tab, args) tab.MouseClick(Me, args))
     End Sub
     Protected Overrides Sub OnMouseDoubleClick(ByVal e As MouseEventArgs)
       MyBase.OnMouseDoubleClick(e)
       If GripAt(e.Location) IsNot Nothing Then Return
-      Dim tab As EH_RibbonTab = ActiveTab
-      If tab Is Nothing Then Return
-      Dim args As New EH_RibbonMouseEventArgs(e, m_activeobject)
-      Respond(tab.MouseDoubleClick(Me, args), args)
+      SendToTab(e, Function(tab, args) tab.MouseDoubleClick(Me, args))
     End Sub
     Protected Overrides Sub OnMouseLeave(ByVal e As EventArgs)
       MyBase.OnMouseLeave(e)
