@@ -234,7 +234,7 @@ Namespace Kernel.Specialized
             Call EH_FormPlacementUtil.CenterFormOnCursor(Dialog, True)
             Result = Dialog.ShowDialog
             If Result <> DialogResult.OK Then
-                Dialog.WriteAttributes(Attributes)
+                Dialog.ReadAttributes(SavedAttributes) : Dialog.WriteAttributes(Attributes)
                 EH_InstanceServer.RegenCanvas()
             End If
         End Sub

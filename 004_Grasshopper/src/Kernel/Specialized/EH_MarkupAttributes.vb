@@ -235,7 +235,7 @@ Namespace Kernel.Specialized
                 ' Convert.ToInt32 rounds to the nearest integer with ties to even, so 2.5 becomes
                 ' 2 and 3.5 becomes 4. The pivot is the top-left corner.
                 m_Extents = Rectangle.FromLTRB(Convert.ToInt32(bb.Min.x), Convert.ToInt32(bb.Min.y), Convert.ToInt32(bb.Max.x), Convert.ToInt32(bb.Max.y))
-                m_Pivot = m_Extents.Location
+                m_Pivot = m_Extents.Location : m_ObjectBox = m_Extents
             End If
         End Sub
         Protected Sub GenerateUIData()
