@@ -7,7 +7,7 @@ export MONO_IOMAP=all PATH="$PWD/stubs/vbnc:$PATH"
 projects=(
   GH_IO/GH_IO.vbproj
   004_Grasshopper/src/Grasshopper.vbproj
-  stubs/RhinoHost/RhinoHost.csproj
+  stubs/CadHost/CadHost.csproj
   001_CurveComponents/src/CurveComponents.csproj
   002_VectorComponents/src/VectorComponents.vbproj
   003_MathComponents/src/MathComponents.vbproj

@@ -1,5 +1,5 @@
 // Stand-in for the CAD host application's own part (no SDK type of its own): what the host program
-// (stubs/RhinoHost) needs to be short. It loads a plug-in assembly (creates its plug-in class, calls
+// (stubs/CadHost) needs to be short. It loads a plug-in assembly (creates its plug-in class, calls
 // OnLoadPlugIn, registers its command classes), keeps the command table, runs typed command names
 // (then tells the event watchers OnEndCommand), and passes lines typed on the console to the
 // command-line getters while they wait.
