@@ -439,13 +439,11 @@ Namespace Kernel
       End If
 
       Dim tGuid As Guid
-      Try
-        tGuid = New Guid(iObj.ToString().Trim())
-      Catch eX As Exception
-        Return False
-      End Try
-      Value = tGuid
-      Return True
+      If (Guid.TryParse(iObj.ToString().Trim(), tGuid)) Then
+        Value = tGuid
+        Return True
+      End If
+      Return False
     End Function
     ''' <summary>
     ''' Converts a DateTime, an EH_Time or a text holding a date and/or time.
