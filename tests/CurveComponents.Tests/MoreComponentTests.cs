@@ -77,6 +77,9 @@ namespace CurveComponents.Tests
       var ex = new Comp("AFB96615-C59A-45c9-9CAC-E27ACB1C7CA0").In(0, new Comp("71B5B089-500A-4ea6-81C5-2F960441A0E8").In(0, P(0, 0), P(1, 0), P(1, 1), P(0, 1)).Solve().Out1(0)).Solve();
       Assert.Equal(3, ex.Out(0).Length); Assert.Equal(4, ex.Out(1).Length);
       Near(P(1, 1), (On3dPoint)ex.Out(1)[2]);
+      // A circle has no gap in position: one segment, from and back to (2,0).
+      Assert.Single(ex.In(0, Circle(2)).Solve().Out(0));
+      Assert.Equal(new[] { 2.0, 2.0 }, ((object[])ex.Out(1)).Cast<On3dPoint>().Select(p => Math.Round(p.x, 6)));
     }
 
     [Fact]

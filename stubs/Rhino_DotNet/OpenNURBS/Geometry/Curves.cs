@@ -300,9 +300,10 @@ namespace RMA.OpenNURBS
       foreach (double b in Breaks(false))
       {
         if (b <= t0 || b > t1) continue;
-        if (c == IOn.continuity.C0_continuous || c == IOn.continuity.unknown_continuity) { t = b; return true; }
-        GV l = Ev(b - eps, 1)[1].Unit(), r = Ev(b + eps, 1)[1].Unit();
-        if (GV.Dist(l, r) > 1e-6) { t = b; return true; }
+        GV[] l = Ev(b - eps, 1), r = Ev(b + eps, 1);
+        // C0: a gap in position (both sides carried to b); otherwise a kink in the tangent.
+        if (c == IOn.continuity.C0_continuous || c == IOn.continuity.unknown_continuity) { if (GV.Dist(l[0] + l[1] * eps, r[0] - r[1] * eps) > Tol()) { t = b; return true; } continue; }
+        if (GV.Dist(l[1].Unit(), r[1].Unit()) > 1e-6) { t = b; return true; }
       }
       if (t1 >= T1 && t0 < T1 && !(IsClosed() && c != IOn.continuity.C0_continuous)) { t = T1; return true; }
       return false;
