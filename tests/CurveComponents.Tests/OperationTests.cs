@@ -52,6 +52,10 @@ namespace CurveComponents.Tests
       Near(P(-2, 0), pts[0]); Near(P(2, 0), pts[1]);
       Assert.Equal(new[] { 0, Math.PI }, cpx.Out(1).Cast<double>().Select(t => Math.Round(t, 6)).OrderBy(t => t), new RoundedComparer());
       Near(P(-2, 0), cpx.Out(2).Cast<On3dPoint>().OrderBy(p => p.x).First());
+      // A line lying in the plane is one overlap: its two ends.
+      cpx.In(0, L(P(0, 0), P(10, 0))).In(1, new OnPlane(OnPlane.World_xy)).Solve();
+      Assert.Equal(new[] { 0.0, 10.0 }, cpx.Out(1).Cast<double>(), new RoundedComparer());
+      Near(P(10, 0), (On3dPoint)cpx.Out(0)[1]);
 
       var lpx = new Comp("75D0442C-1AA3-47cf-BD94-457B42C16E9F").In(0, new OnLine(P(0, 0, -1), P(0, 0, 3))).In(1, new OnPlane(P(5, 5, 1), new On3dVector(1, 0, 0), new On3dVector(0, 1, 0))).Solve();
       Near(P(0, 0, 1), lpx.Out1(0));

@@ -813,7 +813,7 @@ namespace RMA.OpenNURBS
 
 namespace RMA.OpenNURBS
 {
-  /// <summary>Intersections by sampling and Newton refinement (crossing points only; overlaps are not reported).</summary>
+  /// <summary>Intersections by sampling and refinement; where the curve lies on the other curve or surface, one overlap event.</summary>
   internal static class Intersect
   {
     public static int CurveCurve(IOnCurve A, IOnCurve B, ArrayOnX_EVENT x, double tol)
@@ -903,10 +903,19 @@ namespace RMA.OpenNURBS
       foreach (double t in C.Samples(16)) if (t > a && t < b) ts.Add(t);
       ts.Add(b);
       double prev = Signed(S, C.Ev(a, 0)[0], out pu, out pv);
+      OnX_EVENT last = null;
       for (int i = 1; i < ts.Count; i++)
       {
         double cur = Signed(S, C.Ev(ts[i], 0)[0], out u, out v);
-        if ((prev < 0) != (cur < 0) || cur == 0)
+        if (Math.Abs(prev) <= tol && Math.Abs(cur) <= tol && Math.Abs(Signed(S, C.Ev(0.5 * (ts[i - 1] + ts[i]), 0)[0], out u, out v)) <= tol)
+        {
+          // The span lies on the surface: it lengthens the event of the span before (an overlap, or
+          // the point where the curve met the surface), else starts an overlap event of its own.
+          if (last == null || last.m_a[1] < ts[i - 2]) { last = new OnX_EVENT(); SetEnd(last, 0, C, S, ts[i - 1]); x.Append(last); count++; }
+          last.m_overlap = true;
+          SetEnd(last, 1, C, S, ts[i]);
+        }
+        else if ((prev < 0) != (cur < 0) || cur == 0)
         {
           double lo = ts[i - 1], hi = ts[i], flo = prev;
           for (int it = 0; it < 50 && hi - lo > 1e-14 * (1 + Math.Abs(hi)); it++)
@@ -923,12 +932,22 @@ namespace RMA.OpenNURBS
             OnX_EVENT ev = new OnX_EVENT();
             ev.m_a[0] = ev.m_a[1] = t; ev.m_b[0] = ev.m_b[2] = u; ev.m_b[1] = ev.m_b[3] = v;
             ev.m_pointA[0] = p.Pt(); ev.m_pointA[1] = p.Pt(); ev.m_pointB[0] = q.Pt(); ev.m_pointB[1] = q.Pt();
-            x.Append(ev); count++;
+            x.Append(ev); count++; last = ev;
           }
         }
         prev = cur;
       }
       return count;
+    }
+
+    /// <summary>Sets end k (0 start, 1 end) of a curve/surface event at curve parameter t.</summary>
+    static void SetEnd(OnX_EVENT ev, int k, IOnCurve C, IOnSurface S, double t)
+    {
+      double u, v;
+      GV p = C.Ev(t, 0)[0];
+      Signed(S, p, out u, out v);
+      ev.m_a[k] = t; ev.m_b[2 * k] = u; ev.m_b[2 * k + 1] = v;
+      ev.m_pointA[k] = p.Pt(); ev.m_pointB[k] = S.Ev(u, v, 0)[0].Pt();
     }
   }
 }
