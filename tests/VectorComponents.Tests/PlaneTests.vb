@@ -16,6 +16,8 @@ Public Class PlaneTests
     Axes(Out(Solve("BC3E379E-7206-4e7b-B63A-FF61F4B38A3E", o, Vec(0, 2, 0), Vec(-1, 1, 0)), 0)(0), o, Vec(0, 1, 0), Vec(0, 0, 1))
     Near(Out(Solve("CFB6B17F-CA82-4f5d-B604-D4F69F569DE3", o, Vec(0, 0, 2)), 0)(0).zaxis, 0, 0, 1)
     Axes(Out(Solve("C98A6015-7A2F-423c-BC66-BDC505249B45", o, Pt(1, 5, 3), Pt(0, 2, 3)), 0)(0), o, Vec(0, 1, 0), Vec(0, 0, 1))
+    ' Collinear points span no plane: the output is an invalid plane, not world XY.
+    Assert.False(DirectCast(Out(Solve("C98A6015-7A2F-423c-BC66-BDC505249B45", Pt(0, 0, 0), Pt(1, 0, 0), Pt(2, 0, 0)), 0)(0), Grasshopper.Kernel.Types.EH_Plane).IsValid)
     Axes(Out(Solve("17B7152B-D30D-4d50-B9EF-C9FE25576FC2", o), 0)(0), o, Vec(1, 0, 0), Vec(0, 0, 1))
     Axes(Out(Solve("8CC3A196-F6A0-49ea-9ED9-0CB343A3AE64", o), 0)(0), o, Vec(1, 0, 0), Vec(0, -1, 0))
     Axes(Out(Solve("FAD344BC-09B1-4855-A2E6-437EF5715FE3", o), 0)(0), o, Vec(0, 1, 0), Vec(1, 0, 0))

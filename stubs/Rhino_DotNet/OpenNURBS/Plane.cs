@@ -96,26 +96,27 @@ namespace RMA.OpenNURBS
     }
     public static bool operator !=(IOnPlane a, IOnPlane b) { return !(a == b); }
 
-    /// <summary>Sets origin and a right-handed orthonormal frame from an x direction and a direction in the plane.</summary>
+    /// <summary>Sets origin and a right-handed orthonormal frame from an x direction and a direction in the plane
+    /// (a zero or parallel direction leaves the plane invalid).</summary>
     internal bool SetFrame(IOn3dPoint o, IOn3dVector xdir, IOn3dVector ydir)
     {
       On3dVector x = On3dVector.Unit(xdir);
       On3dVector y = ydir - x * (ydir * x);
       bool ok = !x.IsZero() & y.Unitize();
       m_origin = new On3dPoint(o);
-      if (!ok) return false;
       m_xaxis = x;
       m_yaxis = y;
       m_zaxis = On3dVector.Cross(x, y);
       m_zaxis.Unitize();
-      return true;
+      return ok;
     }
 
-    /// <summary>Sets origin and a frame with the given normal.</summary>
+    /// <summary>Sets origin and a frame with the given normal (a zero normal leaves the plane invalid).</summary>
     internal bool SetNormal(IOn3dPoint o, IOn3dVector normal)
     {
       m_origin = new On3dPoint(o);
       On3dVector z = On3dVector.Unit(normal);
+      m_zaxis = z;
       if (z.IsZero()) return false;
       // start from the world axis least aligned with the normal and make it perpendicular
       double ax = Math.Abs(z.x), ay = Math.Abs(z.y), az = Math.Abs(z.z);
