@@ -94,10 +94,13 @@ Public Class SurfaceTests
     Assert.Contains("zero-length", Warnings(c))
     c = Solve("Component_FlipSurface", Rect())
     Assert.True(Out(c, 1)(0).Value)
-    Assert.Equal(-1.0, Out(c, 0)(0).Face.NormalAt(0.5, 0.5).z, 9)
-    ' A guide facing the same way leaves the surface as it is.
+    Dim flipped = Out(c, 0)(0)
+    Assert.Equal(-1.0, flipped.NormalAt(0.5, 0.5).z, 9)
+    ' A guide facing the same way leaves the surface as it is; a flipped guide, or a plain one for the flipped surface, turns it.
     c = Solve("Component_FlipSurface", Rect(), Rect())
     Assert.False(Out(c, 1)(0).Value)
+    Assert.True(Out(Solve("Component_FlipSurface", Rect(), flipped), 1)(0).Value)
+    Assert.True(Out(Solve("Component_FlipSurface", flipped, Rect()), 1)(0).Value)
     c = Solve("Component_OffsetSurface", Rect(), 2.0, False)
     AssertCorners(Out(c, 0)(0).Surface, 0, 0, 2, 2, 0, 2, 0, 3, 2, 2, 3, 2)
   End Sub

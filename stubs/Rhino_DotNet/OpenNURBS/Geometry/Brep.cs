@@ -17,7 +17,6 @@ namespace RMA.OpenNURBS
     internal OnSurface S { get { return m_brep.m_S[m_si]; } }
 
     public IOnBrep Brep() { return m_brep; }
-    internal override bool Flipped { get { return m_bRev; } }
     internal override void Dom(int dir, out double t0, out double t1) { S.Dom(dir, out t0, out t1); }
     internal override GV[] Ev(double u, double v, int nd) { return S.Ev(u, v, nd); }
     internal override OnNurbsSurface ToNurbs() { return S.ToNurbs(); }

@@ -15,7 +15,6 @@ namespace RMA.OpenNURBS
     internal abstract OnNurbsSurface ToNurbs();
     public abstract OnSurface DuplicateSurface();
     internal virtual List<double> Breaks(int dir) { return new List<double>(); }
-    internal virtual bool Flipped { get { return false; } }
     public virtual bool IsValid() { double a, b, c, d; Dom(0, out a, out b); Dom(1, out c, out d); return b > a && d > c; }
 
     internal double Lo(int dir) { double a, b; Dom(dir, out a, out b); return a; }
@@ -52,8 +51,7 @@ namespace RMA.OpenNURBS
         GV[] f = Es(uu, vv, 1);
         n = GV.Cross(f[1], f[2]);
       }
-      n = n.Unit();
-      return Flipped ? -n : n;
+      return n.Unit();
     }
     public On3dVector NormalAt(double u, double v) { return Normal(u, v).Vec(); }
 
