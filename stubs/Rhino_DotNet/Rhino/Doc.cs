@@ -324,7 +324,7 @@ namespace RMA.Rhino
     internal override GEOMETRY_TYPE ObjectGeometryType()
     {
       if (m_brep == null || m_brep.m_F.Count() == 1) return GEOMETRY_TYPE.surface_object;
-      return (GEOMETRY_TYPE)(int)IOn.object_type.polysrf_filter;
+      return GEOMETRY_TYPE.polysrf_object;
     }
     internal override IOn.object_type ObjectType()
     {
