@@ -380,6 +380,7 @@ namespace RMA.Rhino
   public class MRhinoObjRef : OnObjRef
   {
     internal IRhinoObject m_object;
+    internal On3dPoint m_point; // the pick point (a typed point on the object), if any
 
     public MRhinoObjRef() { }
     public MRhinoObjRef(Guid id)
@@ -406,17 +407,17 @@ namespace RMA.Rhino
       MRhinoBrepObject b = m_object as MRhinoBrepObject;
       return b == null || b.m_brep == null || b.m_brep.m_F.Count() != 1 ? null : b.m_brep.m_F[0];
     }
-    // No pick point: the start of the domain.
+    // The parameter closest to the pick point; with no pick point, the start of the domain.
     public IOnCurve CurveParameter(ref double t)
     {
       IOnCurve c = Curve;
-      if (c != null) t = c.Domain().Min();
+      if (c != null && (m_point == null || !c.GetClosestPoint(m_point, ref t))) t = c.Domain().Min();
       return c;
     }
     public IOnSurface SurfaceParameter(ref double u, ref double v)
     {
       IOnBrepFace f = Face();
-      if (f != null) { u = f.Domain(0).Min(); v = f.Domain(1).Min(); }
+      if (f != null && (m_point == null || !f.GetClosestPoint(m_point, ref u, ref v))) { u = f.Domain(0).Min(); v = f.Domain(1).Min(); }
       return f;
     }
   }

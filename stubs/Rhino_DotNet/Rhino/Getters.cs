@@ -9,6 +9,7 @@ using System;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Globalization;
+using System.Linq;
 using RMA.OpenNURBS;
 
 namespace RMA.Rhino
@@ -107,6 +108,7 @@ namespace RMA.Rhino
     private On3dPoint m_base_point = new On3dPoint(0.0, 0.0, 0.0);
     private readonly MRhinoViewport m_viewport = new MRhinoViewport();
     private OnPlane m_plane;
+    private IOnBrepFace m_face;
 
     public IRhinoGet.result GetPoint()
     {
@@ -132,15 +134,39 @@ namespace RMA.Rhino
     public Color DynamicDrawColor() { return Color.Black; }
     // Typed points are projected onto the plane.
     public void Constrain(IOnPlane plane) { m_plane = plane == null ? null : new OnPlane(plane); }
-    public void Constrain(IOnBrepFace face) { }
+    // A point on a face is picked on that face.
+    public void Constrain(IOnBrepFace face) { m_face = face; }
     public void AddSnapPoint(IOn3dPoint point) { }
     public void DrawLineFromPoint(IOn3dPoint point, bool bShowDistance) { }
     public void PermitObjectSnap(bool bPermit) { }
     public void EnableCurveSnapArrow(bool bDrawDirection) { }
     public void EnableObjectSnapCursors(bool bEnable) { }
     public void EnableSnapToCurves(bool bSnapToCurves) { }
-    // Typed points lie on no object.
-    public bool PointOnObject(MRhinoObjRef objref) { return false; }
+    // The typed point is the click: it lies on the document curve or BRep that comes closest
+    // within the document's tolerance, a curve before a BRep, or only on the constrained face's BRep.
+    public bool PointOnObject(MRhinoObjRef objref)
+    {
+      MRhinoDoc doc = RhUtil.RhinoApp().ActiveDoc();
+      double best = doc.AbsoluteTolerance(), t = 0, u = 0, v = 0;
+      bool found = false;
+      if (m_point == null) return false;
+      foreach (MRhinoObject obj in doc.m_objects.OrderBy(o => o is MRhinoCurveObject ? 0 : 1))
+      {
+        MRhinoCurveObject c = obj as MRhinoCurveObject;
+        MRhinoBrepObject b = obj as MRhinoBrepObject;
+        On3dPoint p = new On3dPoint();
+        if (obj.m_deleted || (found && c == null)) continue;
+        if (c != null && m_face == null && c.m_curve.GetClosestPoint(m_point, ref t)) p = c.m_curve.PointAt(t);
+        else if (b == null || (m_face != null && m_face.Brep() != b.m_brep) || !RhUtil.RhinoBrepClosestPoint(b.m_brep, m_point, null, ref u, ref v, p)) continue;
+        if (p.DistanceTo(m_point) > best) continue;
+        best = p.DistanceTo(m_point);
+        found = true;
+        objref.m_object = obj;
+        objref.m_uuid = obj.m_attributes.m_uuid;
+        objref.m_point = new On3dPoint(m_point);
+      }
+      return found;
+    }
   }
 
   public class MRhinoGetNumber : MRhinoGet
