@@ -29,6 +29,11 @@ Public Class SolutionTests
     Solve(def)
     Assert.Equal({4.5}, Values(b))
     Assert.Contains(b.RuntimeErrors, Function(m) m.StartsWith("Data conversion failed"))
+
+    ' The id of a document polysurface (a box) converts to that Brep.
+    Dim c = Enumerable.Range(0, 8).Select(Function(i) New RMA.OpenNURBS.On3dPoint((i + 1) \ 2 Mod 2, i \ 2 Mod 2 * 2, i \ 4 * 3)).ToArray()
+    Dim box = RMA.Rhino.RhUtil.RhinoApp().ActiveDoc().AddBrepObject(RMA.OpenNURBS.OnUtil.ON_BrepBox(c))
+    Assert.IsType(Of Types.EH_Brep)(EH_DataConverter.ToGeometry(box.Attributes().m_uuid))
   End Sub
 
   <Fact> Public Sub CyclesAndMissingInputsGiveRuntimeMessages()

@@ -1055,7 +1055,7 @@ Namespace Kernel
           Return New EH_Curve([in].Object().Attributes().m_uuid)
         Case IRhinoObject.GEOMETRY_TYPE.surface_object
           Return New EH_Surface([in].Object().Attributes().m_uuid)
-        Case IOn.object_type.polysrf_filter
+        Case IRhinoObject.GEOMETRY_TYPE.polysrf_object
           Return New EH_Brep([in].Object().Attributes().m_uuid)
       End Select
       Return Nothing
