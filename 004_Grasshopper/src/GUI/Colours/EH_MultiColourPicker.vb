@@ -18,7 +18,7 @@ Namespace GUI.Colours
 
     Public Sub New()
       Palette = New EH_MultiColourPalette() With {.Dock = DockStyle.Top}
-      Picker = New EH_ColourPicker() With {.Dock = DockStyle.Fill}
+      Picker = New EH_ColourPicker() With {.Dock = DockStyle.Fill, .FieldSize = 100, .FieldOffsetX = 10, .FieldOffsetY = 10}
 
       Dim pnlButtons As New Panel() With {.Dock = DockStyle.Bottom, .Height = 32}
       btnAdd = New Button() With {.Text = "Add"}
