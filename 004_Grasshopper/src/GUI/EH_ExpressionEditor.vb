@@ -25,7 +25,7 @@ Namespace GUI
       txtExpression = New TextBox() With {.Dock = DockStyle.Top, .Font = New Font(FontFamily.GenericMonospace, 10.0F)}
       lblResult = New Label() With {.Dock = DockStyle.Fill, .TextAlign = ContentAlignment.TopLeft, .Padding = New Padding(4)}
 
-      Dim pnlButtons As New Panel() With {.Dock = DockStyle.Bottom, .Height = 32}
+      Dim pnlButtons As New Panel() With {.Dock = DockStyle.Bottom, .Size = New Size(400, 32)}
       btnPreview = New Button() With {.Text = "Preview", .Anchor = AnchorStyles.Top Or AnchorStyles.Left}
       btnOK = New Button() With {.Text = "OK", .DialogResult = DialogResult.OK, .Anchor = AnchorStyles.Top Or AnchorStyles.Right}
       btnCancel = New Button() With {.Text = "Cancel", .DialogResult = DialogResult.Cancel, .Anchor = AnchorStyles.Top Or AnchorStyles.Right}
