@@ -56,6 +56,38 @@ Public Class SpecialObjectTests
     End Using
   End Sub
 
+  <Fact> Public Sub DockBarRowsFollowTheSliderAndToggleBothWays()
+    ' The dock bar's rows show what the canvas objects hold after each change on either side,
+    ' with the slider's type: an integer slider shows and takes whole numbers.
+    Dim def = EH_Definition.EmitNewDefinition()
+    Dim sl = Add(Of EH_NumberSlider)(def)
+    sl.MaxValue = 20 : sl.SliderType = EH_NumberSlider.EH_NumberSliderType.Integers : sl.SliderValue = 14
+    Dim tg = Add(Of EH_BooleanSwitch)(def)
+    Dim rowSlider As New Grasshopper.GUI.EH_RemoteSliderControl
+    rowSlider.RegisterTarget(sl)
+    Dim rowSwitch As New Grasshopper.GUI.EH_RemoteSwitchControl
+    rowSwitch.RegisterTarget(tg)
+    Dim remote = rowSlider.Controls.OfType(Of Grasshopper.GUI.EH_Slider)().Single()
+    Dim check = rowSwitch.Controls.OfType(Of CheckBox)().Single()
+    Assert.Equal("14", remote.Value.ToString(remote.NumericFormat))
+
+    ' On the canvas: a press at the end of the slider's rail, a double-click on the toggle.
+    sl.Attributes.PerformLayout()
+    Dim rail = DirectCast(sl.Attributes, EH_NumberSliderAttributes).RailBox
+    Dim vp As New Grasshopper.GUI.Canvas.EH_Viewport(Drawing.Point.Empty)
+    Dim press As New Grasshopper.GUI.EH_CanvasMouseEvent(vp, New MouseEventArgs(MouseButtons.Left, 1, CInt(rail.Right), CInt(rail.Top + rail.Height / 2), 0))
+    sl.RespondToMouseDown(Nothing, press) : sl.RespondToMouseUp(Nothing, press)
+    tg.RespondToMouseDoubleClick(Nothing, New Grasshopper.GUI.EH_CanvasMouseEvent(vp, New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0)))
+    Assert.Equal(20.0, remote.Value)
+    Assert.True(check.Checked)
+
+    ' In the dock bar: a drag that ends between two integers, and one click on the check box.
+    remote.Value = 7.6 : remote.OnValueChanged()
+    check.Checked = False
+    Assert.Equal({8.0, 8.0}, {sl.SliderValue, remote.Value})
+    Assert.False(tg.SwitchValue)
+  End Sub
+
   <Fact> Public Sub LegacyWrmFileReadsBackObjectsWiresAndValues()
     Dim def = EH_Definition.EmitNewDefinition()
     Dim sl = Add(Of EH_NumberSlider)(def)

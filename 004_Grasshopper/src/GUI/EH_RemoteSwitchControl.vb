@@ -21,17 +21,26 @@ Namespace GUI
     End Sub
 
     Public Sub RegisterTarget(ByVal target As EH_BooleanSwitch)
-      m_target = Nothing
-      If target Is Nothing Then Return
-      chkValue.Text = target.NickName
-      chkValue.Checked = target.SwitchValue
       m_target = target
+      If target Is Nothing Then Return
+      AddHandler target.ObjectChanged, AddressOf Target_ObjectChanged
+      Target_ObjectChanged(target, target, EH_ObjectEventType.unknown)
     End Sub
     Public Function IsTarget(ByVal target As EH_BooleanSwitch) As Boolean
       Return m_target IsNot Nothing AndAlso m_target Is target
     End Function
     Public Sub UnregisterTarget()
+      If m_target IsNot Nothing Then RemoveHandler m_target.ObjectChanged, AddressOf Target_ObjectChanged
       m_target = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' Shows the switch as the canvas object holds it; the check change it causes finds the
+    ''' values equal and sets nothing.
+    ''' </summary>
+    Private Sub Target_ObjectChanged(ByVal sender As IEH_DefinitionObject, ByVal source As IEH_DefinitionObject, ByVal type As EH_ObjectEventType)
+      chkValue.Text = m_target.NickName
+      chkValue.Checked = m_target.SwitchValue
     End Sub
 
     Private Sub chkValue_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkValue.CheckedChanged
