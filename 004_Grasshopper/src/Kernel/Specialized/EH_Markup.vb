@@ -110,6 +110,7 @@ Namespace Kernel.Specialized
         End Property
 
         Public Sub UpdateAttributeData()
+            Attributes.OnDisplayExpired()
             CType(Attributes, EH_MarkupAttributes).UpdateUIData()
         End Sub
 #End Region
