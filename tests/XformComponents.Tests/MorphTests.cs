@@ -68,6 +68,17 @@ public class MorphTests
 	}
 
 	[Fact]
+	public void BoxMorph_OfAPlane_MapsOriginAndAxisTips()
+	{
+		// Stretched by (2,4,6): the origin goes to (1,2,3), the x-axis (1,1,0) to (1,2,0) unitized.
+		IEH_Component c = Solve(BoxMorph, new EH_Plane(P(0.5, 0.5, 0.5), new On3dVector(1, 1, 0), new On3dVector(-1, 1, 0)), Box(0, 0, 0, 1, 1, 1), Box(0, 0, 0, 2, 4, 6));
+		EH_Plane p = Assert.IsType<EH_Plane>(Assert.Single(Out(c)));
+		double r = 1 / System.Math.Sqrt(5);
+		double[] expected = { 1, 2, 3, r, 2 * r, 0, 0, 0, 1 }, actual = { p.origin.x, p.origin.y, p.origin.z, p.xaxis.x, p.xaxis.y, p.xaxis.z, p.zaxis.x, p.zaxis.y, p.zaxis.z };
+		for (int i = 0; i < expected.Length; i++) Assert.Equal(expected[i], actual[i], 9);
+	}
+
+	[Fact]
 	public void SurfaceBox_AndBlendBox_OnPlaneSurfaces()
 	{
 		// Surface Box: the patch u 0..0.5, v 0..1 of a 4 x 2 plane surface, raised 3 along the normal.

@@ -105,7 +105,9 @@ Namespace Kernel.Types
       Return Nothing
     End Function
     Public Function Morph(ByVal xMorph As IOnSpaceMorph) As IEH_GeometricGoo Implements IEH_GeometricGoo.Morph
-      Morph(xMorph)
+      ' Works in place and returns Nothing: the origin and the tips of the x- and y-axes are
+      ' morphed, and the plane is rebuilt through the three points.
+      Me.[Set](New OnPlane(xMorph.MorphPoint(origin), xMorph.MorphPoint(origin + xaxis), xMorph.MorphPoint(origin + yaxis)))
       Me.UpdateEquation()
       Return Nothing
     End Function
