@@ -37,8 +37,9 @@ Public Class IntervalColourLogicTests
     Dim c As Color = Color.FromArgb(255, 51, 102, 255)
     Dim s = Run("Split ARGB", c)
     Near({1, 0.2, 0.4, 1}, Enumerable.Range(0, 4).Select(Function(k) Nums(s, k).Single()).ToArray())
-    Dim h = Run("Split AHSV", Color.FromArgb(255, 0, 0, 255))
-    Near({1, 2 / 3, 1, 0.5}, Enumerable.Range(0, 4).Select(Function(k) Nums(h, k).Single()).ToArray())
+    ' Split AHSV undoes AHSV: saturation and value are those of HSV.
+    Dim h = Run("Split AHSV", Out(Run("AHSV", 1.0, 0.25, 0.5, 0.8), 0).Single())
+    Near({1, 0.25, 0.5, 0.8}, Enumerable.Range(0, 4).Select(Function(k) Nums(h, k).Single()).ToArray())
     Dim x = Color.FromArgb(100, 200, 50, 0), y = Color.FromArgb(100, 100, 100, 255)
     Assert.Equal({200, 255, 150, 255}, Argb(Run("Add Colours", x, y)))
     Assert.Equal({0, 100, 0, 0}, Argb(Run("Subtract Colours", x, y)))

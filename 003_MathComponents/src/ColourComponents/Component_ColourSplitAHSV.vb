@@ -36,9 +36,12 @@ Namespace ColourComponents
             iData.SetData(0, cInCol.A / 255.0)
             ' Dividing by 360 rescales a hue in degrees to 0..1. For example, 180 becomes 0.5.
             iData.SetData(1, cInCol.GetHue() / 360.0)
-            ' Saturation and brightness are passed through without scaling.
-            iData.SetData(2, cInCol.GetSaturation())
-            iData.SetData(3, cInCol.GetBrightness())
+            ' Saturation and value are those of HSV, as the AHSV component builds the colour: the
+            ' value is the largest channel, the saturation the channel spread over it.
+            Dim iMax As Integer = Math.Max(cInCol.R, Math.Max(cInCol.G, cInCol.B))
+            Dim iMin As Integer = Math.Min(cInCol.R, Math.Min(cInCol.G, cInCol.B))
+            iData.SetData(2, If(iMax = 0, 0.0, (iMax - iMin) / iMax))
+            iData.SetData(3, iMax / 255.0)
         End Sub
 
 
