@@ -44,6 +44,10 @@ Public Class DivisionTests
     Frame(Out(c, 0)(1), Pt(2, 0, 0), Vec(0, 1, 0), Vec(1, 0, 0)) : Near(2, Out(c, 1)(1).Value)
     Dim u = Solve("983C7600-980C-44da-BC53-C804067F667F", Line(8), 4, False)
     Near(Out(u, 0)(4).origin, 8, 0, 0) : Near(Out(u, 0)(4).zaxis, 1, 0, 0)
+    ' On a closed curve the twist is measured at the seam: a flat circle keeps its frames in plane.
+    Dim cf = Solve("983C7600-980C-44da-BC53-C804067F667F", New OnArcCurve(New OnCircle(New OnPlane(), 2)), 4)
+    Assert.Equal(4, Out(cf, 0).Count)
+    For i As Integer = 0 To 3 : Near(Out(cf, 0)(i).xaxis, -Math.Cos(i * Math.PI / 2), -Math.Sin(i * Math.PI / 2), 0) : Next
     Dim f = Solve("983C7600-980C-44da-BC53-C804067F667F", Line(8), 0)
     Assert.Single(f.RuntimeErrors)
     Dim o = Solve("6DA4B70C-CE98-4d52-A2BB-2FADCCF39DA0", Line(8), 4)

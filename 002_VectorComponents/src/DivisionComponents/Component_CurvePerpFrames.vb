@@ -65,22 +65,25 @@ Public Class Component_CurvePerpFrames
             inCurve.FrameAt(inCurve.Domain().Min(), startframe)
 
             ' The solver takes a plain Double array, so the division parameters are copied out of
-            ' the Arraydouble.
-            Dim ArrayT As Double() = New Double(ParKnots.Count() - 1) {}
+            ' the Arraydouble. One more slot holds the domain end, where a closed curve's seam lies.
+            Dim ArrayT As Double() = New Double(ParKnots.Count()) {}
             For i As Integer = 0 To ParKnots.Count() - 1
                 ArrayT(i) = ParKnots(i)
             Next
+            ArrayT(ParKnots.Count()) = inCurve.Domain().Max()
 
             Dim frames As OnPlane() = Nothing
 
             If RMA.Rhino.RhUtil.RhinoGet1RailFrames(inCurve, ArrayT, startframe.yaxis(), frames) Then
+                ' The frame at the domain end only measures the twist and is not output.
+                Dim endFrame As OnPlane = frames(frames.Length - 1)
+                ReDim Preserve frames(frames.Length - 2)
                 ' aligning frame for closed cases
                 If inCurve.IsClosed() Then
-                    ' On a closed curve the last frame should match the first, but propagated
-                    ' frames pick up twist. The end x-axis is projected onto the start plane and
-                    ' compared with the start x-axis.
+                    ' On a closed curve the frame at the seam should match the first, but
+                    ' propagated frames pick up twist. The seam x-axis is projected onto the start
+                    ' plane and compared with the start x-axis.
                     Dim begFrame As OnPlane = frames(0)
-                    Dim endFrame As OnPlane = frames(frames.Length - 1)
                     Dim endPoint As On3dPoint = begFrame.origin() + endFrame.xaxis()
                     Dim newPoint As On3dPoint = begFrame.ClosestPointTo(endPoint)
                     Dim vec As On3dVector = newPoint - begFrame.origin()
