@@ -40,7 +40,9 @@ Namespace Kernel.Parameters
             Dim sdk_name As String = "RDK.rhp"
             ' GetModuleHandle only finds a module already loaded in this process and never loads
             ' RDK.rhp, so an RDK that is installed but not loaded counts as missing here.
-            Dim mod_handle As IntPtr = GetModuleHandle(sdk_name)
+            Dim mod_handle As IntPtr = IntPtr.Zero
+            ' Win32 call: under Mono it throws (no kernel32), so a failure counts as not loaded.
+            Try : mod_handle = GetModuleHandle(sdk_name) : Catch : End Try
             If mod_handle = IntPtr.Zero Then
                 Rhino.RhUtil.RhinoApp.Print("The RDK needs to be installed for this feature to work" & vbNewLine)
                 Return Rhino.IRhinoCommand.result.nothing
@@ -99,7 +101,10 @@ Namespace Kernel.Parameters
         Protected Overrides Sub Menu_AppendPromptOne(ByVal iMenu As System.Windows.Forms.ToolStripDropDown)
             ' Enabled only while RDK.rhp is loaded and the parameter has no sources, because this
             ' item writes persistent data.
-            EH_DefinitionObject.Menu_AppendGenericMenuItem(iMenu, "RDK material...", AddressOf Menu_PickRDKShaderClicked, Nothing, Nothing, GetModuleHandle("RDK.rhp") <> IntPtr.Zero AndAlso Me.SourceCount = 0, False)
+            Dim rdk_loaded As Boolean = False
+            ' Win32 call: under Mono it throws (no kernel32), so a failure counts as not loaded.
+            Try : rdk_loaded = GetModuleHandle("RDK.rhp") <> IntPtr.Zero : Catch : End Try
+            EH_DefinitionObject.Menu_AppendGenericMenuItem(iMenu, "RDK material...", AddressOf Menu_PickRDKShaderClicked, Nothing, Nothing, rdk_loaded AndAlso Me.SourceCount = 0, False)
         End Sub
         Protected Overrides Sub Menu_AppendPromptMore(ByVal iMenu As System.Windows.Forms.ToolStripDropDown)
             'No more menu items please.
