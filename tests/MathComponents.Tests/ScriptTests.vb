@@ -18,12 +18,17 @@ Public Class ScriptTests
     End Function
   End Class
 
-  Private Shared Function Script(ByVal name As String, ByVal code As String) As IEH_Component
+  ''' <summary>xs given: x is set to List with the double hint, as its menu does, and fed xs.</summary>
+  Private Shared Function Script(ByVal name As String, ByVal code As String, Optional ByVal xs() As Object = Nothing) As IEH_Component
     Dim c = Make(name)
+    If xs IsNot Nothing Then
+      Dim x As Parameters.Param_ScriptVariable = c.InputParams(0)
+      x.IsListParameter = True : x.TypeHint = "double"
+    End If
     Dim a As New GH_Archive()
     Assert.True(a.AppendObject(New WithSource With {.Owner = c, .Code = code}, "Script"))
     Assert.True(a.ExtractObject(c, "Script"))
-    Feed(c, 0, 3.0)
+    Feed(c, 0, If(xs, {3.0}))
     Feed(c, 1, 4.0)
     Solve(c)
     Return c
@@ -32,6 +37,11 @@ Public Class ScriptTests
   <Fact> Public Sub CSharpAndVBScriptsReturnValues()
     Near({25}, Nums(Script("C#.NET Script", "A = Math.Pow((double)x, 2) + Math.Pow((double)y, 2);"), 1))
     Near({7}, Nums(Script("VB.NET Script", "A = CDbl(x) + CDbl(y)"), 1))
+  End Sub
+
+  <Fact> Public Sub CSharpListInputWithValueTypeHint()
+    ' x is a List(Of Double); the source adds default(double) for a null item, which compiles.
+    Near({3}, Nums(Script("C#.NET Script", "A = x.Count;", {1.5, 2.5, 4.0}), 1))
   End Sub
 
   <Fact> Public Sub CompileErrorIsReported()

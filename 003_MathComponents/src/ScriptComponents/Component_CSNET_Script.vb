@@ -222,9 +222,9 @@ Namespace ScriptComponents
         ' fallback, and the two must stay in agreement.
         If String.IsNullOrEmpty(typ) Then typ = "System.Object"
         If m_InputParams.Item(i).IsListParameter Then
-          ' A null list input leaves the variable as an empty list. Null items stay null, and
-          ' other items are cast to the hint. A failed cast throws and is reported through the
-          ' catch block.
+          ' A null list input leaves the variable as an empty list. Null items become the type's
+          ' default (null for a reference type), and other items are cast to the hint. A failed
+          ' cast throws and is reported through the catch block.
           c.Add(String.Format("      List<{1}> {0} = new List<{1}>(100);", name, typ))
           c.Add(String.Format("      if (in_data[{0}] != null)", i))
           ' Doubled braces are format escapes and produce a single "{" or "}" in the generated
@@ -234,7 +234,7 @@ Namespace ScriptComponents
           c.Add(String.Format("        foreach (Object __data_item in __data_enum)", typ))
           c.Add(String.Format("        {{", typ))
           c.Add(String.Format("          if (__data_item == null)", typ))
-          c.Add(String.Format("          {{ {0}.Add(null); }}", name))
+          c.Add(String.Format("          {{ {0}.Add(default({1})); }}", name, typ))
           c.Add(String.Format("          else", typ))
           c.Add(String.Format("          {{ {0}.Add(({1})(__data_item)); }}", name, typ))
           c.Add(String.Format("        }}", typ))
