@@ -170,7 +170,7 @@ Namespace GUI.Canvas
             ' 0.
             If X_Max < 0.0F Or Y_Max < 0.0F Then
                 'TOTALLY BACKGROUND COLOR
-                m_Canvas.Graphics.FillRectangle(HB, pRec)
+                FillHatched(VP, HB, pRec)
             ElseIf x > 0.0F And y > 0.0F Then
                 'TOTALLY CANVAS COLOR
                 m_Canvas.Graphics.FillRectangle(HC, pRec)
@@ -186,9 +186,9 @@ Namespace GUI.Canvas
                 ' the positive side. For example, Left -40 and Right 200 give W1 = 40 and W2 =
                 ' 200. Three hatched pieces cover the negative strips and their corner, and the
                 ' plain piece covers the rest.
-                m_Canvas.Graphics.FillRectangle(HB, x, y, W1, H1)
-                m_Canvas.Graphics.FillRectangle(HB, x, yy, W1, H2)
-                m_Canvas.Graphics.FillRectangle(HB, xx, y, W2, H1)
+                FillHatched(VP, HB, New RectangleF(x, y, W1, H1))
+                FillHatched(VP, HB, New RectangleF(x, yy, W1, H2))
+                FillHatched(VP, HB, New RectangleF(xx, y, W2, H1))
 
                 m_Canvas.Graphics.FillRectangle(HC, xx, yy, W2, H2)
 
@@ -197,6 +197,16 @@ Namespace GUI.Canvas
             HB.Dispose()
             HC.Dispose()
 
+        End Sub
+        ''' <summary>
+        ''' Fills a canvas rectangle with a hatch in screen pixels, so the pattern looks the same at
+        ''' every zoom. Under the viewport's scale, libgdiplus fills a hatch at a cost of about
+        ''' 1/zoom².
+        ''' </summary>
+        Protected Sub FillHatched(ByVal VP As Canvas.EH_Viewport, ByVal HB As Brush, ByVal pRec As RectangleF)
+            m_Canvas.Graphics.ResetTransform()
+            m_Canvas.Graphics.FillRectangle(HB, VP.ProjectRectangle(pRec))
+            VP.ApplyProjection(m_Canvas.Graphics)
         End Sub
         Protected Sub DrawVerticalGridLines(ByVal VP As Canvas.EH_Viewport, ByVal pRec As RectangleF)
             ' No grid is drawn below zoom 0.2, the same lower zoom bound that is passed to
