@@ -42,7 +42,6 @@ Namespace GUI
     ''' </summary>
     Private Sub EH_LogViewer_KeyDown(sender As Object, e As KeyEventArgs) Handles MyBase.KeyDown
       If (e.KeyCode = Keys.Escape) Then
-        Hide()
         DialogResult = System.Windows.Forms.DialogResult.Cancel
         Close()
       End If
