@@ -620,6 +620,10 @@ DialogReadingDone:
         ' Create timeline browser and initialize it
         Dim lTimelineBrowser As New EH_MRU_TimeLine
         lTimelineBrowser.SetupTimeline()
+        ' Mono's menu layout sizes the drop-down to its items' preferred sizes, so the timeline's
+        ' preferred size is pinned to the size set above: at least 250 wide and 450 high.
+        lTimelineBrowser.MinimumSize = New Size(250, 450)
+        lTimelineBrowser.MaximumSize = New Size(0, 450)
         AddHandler lTimelineBrowser.MRU_BrowserFilePicked, AddressOf Me.MRU_BrowserFilePicked
 
         ' Add timeline as MRU item
