@@ -26,6 +26,10 @@ Namespace GUI
       EH_ControlTextRenderingUtil.FixTextRenderingDefault(Me.Controls)
 
       Dim img_fg As Bitmap = My.Resources.GrasshopperBannerImage_Palette
+      ' The form takes the image's size first: the text methods lay out against ClientRectangle,
+      ' which Mono's font autoscaling leaves larger than the designer's.
+      Me.Width = img_fg.Width
+      Me.Height = img_fg.Height
       ' The banner is composed once into this 24-bit bitmap with no alpha channel, so the
       ' semi-transparent text blends with the palette image rather than with whatever lies behind
       ' the form.
@@ -36,16 +40,12 @@ Namespace GUI
       G.InterpolationMode = InterpolationMode.HighQualityBicubic
       G.TextRenderingHint = System.Drawing.Text.TextRenderingHint.ClearTypeGridFit
 
-      ' The text methods lay out against ClientRectangle as it is before the resize below, so
-      ' moving these calls after it moves the text.
       DrawBackground(G, img_fg)
       DrawTitleText(G)
       DrawVersionText(G)
       DrawCopyrightText(G)
 
       Me.BackgroundImage = img_bg
-      Me.Width = img_fg.Width
-      Me.Height = img_fg.Height
 
       If (m_AutoHide = True) Then
         ' Start the timer
