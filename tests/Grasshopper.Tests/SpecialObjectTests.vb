@@ -38,6 +38,34 @@ Public Class SpecialObjectTests
     Assert.Equal(sw.SwatchColour.ToArgb(), picker.Colour.ToArgb())
   End Sub
 
+  <Fact> Public Sub BarGraphCountBoxTakesKeysAndCancelRestoresTheCount()
+    ' A menu item with a shortcut elsewhere is what a key in a hosted control trips over under Mono.
+    Using strip As New MenuStrip, menu As New ContextMenuStrip
+      strip.Items.Add(New ToolStripMenuItem("Save") With {.ShortcutKeys = Keys.Control Or Keys.S})
+      Dim bg = Add(Of EH_BarGraph)(EH_Definition.EmitNewDefinition())
+      Assert.True(bg.AppendToInstanceMenu(menu))
+      Dim bars = menu.Items.OfType(Of ToolStripMenuItem).Single(Function(i) i.Text = "Bars").DropDown
+      Dim count = DirectCast(bars.Items.OfType(Of ToolStripControlHost).Single().Control, NumericUpDown)
+      Dim cancel = bars.Items.OfType(Of ToolStripMenuItem).Single(Function(i) i.Text = "Cancel changes")
+      bars.CreateControl()
+      bars.PerformLayout()
+
+      Dim box As Control = count.Controls.OfType(Of TextBox).Single()
+      Dim key = Message.Create(box.Handle, &H100, New IntPtr(Keys.End), IntPtr.Zero)
+      Assert.Equal(PreProcessControlState.MessageNeeded, box.PreProcessControlMessage(key))
+
+      ' The spin buttons change the count without focus; the edit enables Cancel, which puts it back.
+      Dim before As Integer = bg.BarCount
+      Assert.False(cancel.Enabled)
+      count.Value = before + 2
+      Assert.Equal(before + 2, bg.BarCount)
+      Assert.True(cancel.Enabled)
+      cancel.PerformClick()
+      Assert.Equal(before, bg.BarCount)
+      bars.Dispose()
+    End Using
+  End Sub
+
   <Fact> Public Sub GraphMapperMapsThroughItsGraphAndTheEditorOpens()
     Dim def = EH_Definition.EmitNewDefinition()
     Dim n = Harness.Num(def, 0.25, 0.5, 1.0)

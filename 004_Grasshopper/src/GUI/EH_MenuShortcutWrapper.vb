@@ -126,6 +126,8 @@ Namespace GUI
       AddHandler m_TextItem.GotFocus, AddressOf TextItemGotFocus
       AddHandler m_TextItem.TextChanged, AddressOf TextItemTextChanged
       AddHandler m_TextItem.KeyDown, AddressOf TextKeyDown
+      AddHandler m_TextItem.TextBox.PreviewKeyDown, AddressOf TextPreviewKeyDown
+      AddHandler nDropDown.PreviewKeyDown, AddressOf TextPreviewKeyDown
 
       m_LockFocus = bLockFocus
 
@@ -250,6 +252,14 @@ Namespace GUI
 
     End Sub
 
+    ''' <summary>
+    ''' Under Mono the drop-down, and then the text box, take Enter as a dialog key that closes the
+    ''' menu. Marked as an input key it reaches KeyDown.
+    ''' </summary>
+    Private Sub TextPreviewKeyDown(ByVal sender As Object, ByVal e As PreviewKeyDownEventArgs)
+      If e.KeyCode = Keys.Enter AndAlso m_TextItem.Focused Then e.IsInputKey = True
+    End Sub
+
     Private Sub CommitMouseEnter(ByVal sender As Object, ByVal e As System.EventArgs)
       m_CommitItem.Select()
     End Sub
@@ -315,11 +325,16 @@ Namespace GUI
         _item.AutoSize = False
         _item.Width = bWidth
         nControl.Width = bWidth
+        ' Mono lays the drop-down out by the control's preferred size, which for a container is
+        ' that of its children, and scales the control to the menu's larger font on the way. The
+        ' control keeps its own font, and its size is made its minimum.
+        nControl.Font = nControl.Font
+        nControl.MinimumSize = nControl.Size
         nControl.Dock = DockStyle.Fill
       End If
 
-      AddHandler m_CustomItem.GotFocus, AddressOf ItemGotFocus
       AddHandler m_CustomItem.KeyDown, AddressOf TextKeyDown
+      HookControl(nControl)
 
       m_LockFocus = bLockFocus
 
@@ -402,8 +417,31 @@ Namespace GUI
 
     End Sub
 
+    ''' <summary>
+    ''' Focus, clicks and keys go to the control's children (check boxes, text boxes, spin
+    ''' buttons), so they are hooked too. A spin button takes neither focus nor MouseDown; the
+    ''' text it changes tells of the edit.
+    ''' </summary>
+    Private Sub HookControl(ByVal nControl As Control)
+      AddHandler nControl.GotFocus, AddressOf ItemGotFocus
+      AddHandler nControl.MouseDown, AddressOf ItemGotFocus
+      AddHandler nControl.TextChanged, AddressOf ItemGotFocus
+      AddHandler nControl.PreviewKeyDown, AddressOf ItemPreviewKeyDown
+      For Each _child As Control In nControl.Controls
+        HookControl(_child)
+      Next
+    End Sub
+
     Private Sub TextKeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)
       RaiseEvent KeyDown(Me, e)
+    End Sub
+
+    ''' <summary>
+    ''' Under Mono a key that a control on a drop-down does not take as input is offered to every
+    ''' menu item with a shortcut, which throws. Every key in the control is input.
+    ''' </summary>
+    Private Sub ItemPreviewKeyDown(ByVal sender As Object, ByVal e As PreviewKeyDownEventArgs)
+      e.IsInputKey = True
     End Sub
 
     Private Sub CommitMouseEnter(ByVal sender As Object, ByVal e As System.EventArgs)
