@@ -375,10 +375,25 @@ Namespace GUI.Canvas
           If (Not att.Selected) Then doc.Select(ce.CanvasLocation, False, False)
           Me.Regen()
           Dim menu As New ToolStripDropDownMenu
+          AddHandler menu.Closed, AddressOf InstanceMenuClosed
           If (att.Owner.AppendToInstanceMenu(menu)) AndAlso (menu.Items.Count > 0) Then
             menu.Show(Me, e.Location)
           End If
       End Select
+    End Sub
+    ''' <summary>
+    ''' Under Mono a menu item or control left to the finalizer disposes its control on the
+    ''' finalizer thread, which ends the host. A closed instance menu is disposed here instead, its
+    ''' sub-menus first, once the click that closed it has run.
+    ''' </summary>
+    Private Sub InstanceMenuClosed(ByVal sender As Object, ByVal e As ToolStripDropDownClosedEventArgs)
+      BeginInvoke(New Action(Of ToolStrip)(AddressOf DisposeMenu), sender)
+    End Sub
+    Private Shared Sub DisposeMenu(ByVal strip As ToolStrip)
+      For Each item As ToolStripItem In strip.Items
+        If (TypeOf item Is ToolStripDropDownItem) AndAlso DirectCast(item, ToolStripDropDownItem).HasDropDownItems Then DisposeMenu(DirectCast(item, ToolStripDropDownItem).DropDown)
+      Next
+      strip.Dispose()
     End Sub
     Protected Overrides Sub OnMouseMove(ByVal e As MouseEventArgs)
       MyBase.OnMouseMove(e)

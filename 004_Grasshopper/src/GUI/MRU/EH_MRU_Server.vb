@@ -46,6 +46,9 @@ Namespace GUI.MRU
           _sub_key.SetValue(String.Format("{0:0000}", _value), String.Format("{0}?{1}", m_List.Keys(i).Ticks, m_List.Values(i)))
           _value += 1
         Next
+        ' Mono writes a changed key to disk when it is closed, else only seconds later.
+        _sub_key.Close()
+        _root_key.Close()
 
       Catch ex As Exception
       End Try
