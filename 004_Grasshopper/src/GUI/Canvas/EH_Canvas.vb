@@ -375,26 +375,39 @@ Namespace GUI.Canvas
           If (Not att.Selected) Then doc.Select(ce.CanvasLocation, False, False)
           Me.Regen()
           Dim menu As New ToolStripDropDownMenu
-          AddHandler menu.Closed, AddressOf InstanceMenuClosed
           If (att.Owner.AppendToInstanceMenu(menu)) AndAlso (menu.Items.Count > 0) Then
+            ' Under Mono a click outside closes only the sub-menu opened last; the menu closes with it.
+            For Each subMenu As ToolStripDropDown In SubMenus(menu)
+              AddHandler subMenu.Closed, Sub(s, a) If (a.CloseReason = ToolStripDropDownCloseReason.AppClicked) Then menu.Close()
+            Next
+            AddHandler menu.VisibleChanged, AddressOf InstanceMenuVisibleChanged
             menu.Show(Me, e.Location)
           End If
       End Select
     End Sub
     ''' <summary>
     ''' Under Mono a menu item or control left to the finalizer disposes its control on the
-    ''' finalizer thread, which ends the host. A closed instance menu is disposed here instead, its
-    ''' sub-menus first, once the click that closed it has run.
+    ''' finalizer thread, which ends the host. An instance menu, once closed or hidden, is disposed
+    ''' here instead with its sub-menus, after the click that closed it has run.
     ''' </summary>
-    Private Sub InstanceMenuClosed(ByVal sender As Object, ByVal e As ToolStripDropDownClosedEventArgs)
-      BeginInvoke(New Action(Of ToolStrip)(AddressOf DisposeMenu), sender)
+    Private Sub InstanceMenuVisibleChanged(ByVal sender As Object, ByVal e As EventArgs)
+      Dim menu As ToolStripDropDown = DirectCast(sender, ToolStripDropDown)
+      If menu.Visible Then Return
+      BeginInvoke(New MethodInvoker(Sub()
+                                      For Each subMenu As ToolStripDropDown In SubMenus(menu)
+                                        subMenu.Dispose()
+                                      Next
+                                      menu.Dispose()
+                                    End Sub))
     End Sub
-    Private Shared Sub DisposeMenu(ByVal strip As ToolStrip)
-      For Each item As ToolStripItem In strip.Items
-        If (TypeOf item Is ToolStripDropDownItem) AndAlso DirectCast(item, ToolStripDropDownItem).HasDropDownItems Then DisposeMenu(DirectCast(item, ToolStripDropDownItem).DropDown)
+    ''' <summary>The drop-downs of a menu's items, at every depth.</summary>
+    Private Shared Function SubMenus(ByVal strip As ToolStrip) As List(Of ToolStripDropDown)
+      Dim list As New List(Of ToolStripDropDown)
+      For Each item As ToolStripDropDownItem In strip.Items.OfType(Of ToolStripDropDownItem)()
+        If item.HasDropDownItems Then list.Add(item.DropDown) : list.AddRange(SubMenus(item.DropDown))
       Next
-      strip.Dispose()
-    End Sub
+      Return list
+    End Function
     Protected Overrides Sub OnMouseMove(ByVal e As MouseEventArgs)
       MyBase.OnMouseMove(e)
       Dim ce As New EH_CanvasMouseEvent(m_Viewport, e)
