@@ -37,6 +37,8 @@ Namespace GUI.Canvas
     ' Target and zoom last reported through ViewportChanged.
     Private m_ReportedTarget As Point
     Private m_ReportedZoom As Single
+    ' The instance menu shown last, disposed once the next one is shown.
+    Private m_InstanceMenu As ToolStripDropDown
 #End Region
 
 #Region " Construction "
@@ -376,30 +378,37 @@ Namespace GUI.Canvas
           Me.Regen()
           Dim menu As New ToolStripDropDownMenu
           If (att.Owner.AppendToInstanceMenu(menu)) AndAlso (menu.Items.Count > 0) Then
-            ' Under Mono a click outside closes only the sub-menu opened last; the menu closes with it.
+            ' Under Mono a click outside closes only the sub-menu opened last, and the menu then
+            ' stays open whatever is clicked; it closes with it, unless the click is on the menu.
             For Each subMenu As ToolStripDropDown In SubMenus(menu)
-              AddHandler subMenu.Closed, Sub(s, a) If (a.CloseReason = ToolStripDropDownCloseReason.AppClicked) Then menu.Close()
+              AddHandler subMenu.Closed, Sub(s, a) If (a.CloseReason = ToolStripDropDownCloseReason.AppClicked) AndAlso Not IsOnMenu(menu) Then menu.Close()
             Next
-            AddHandler menu.VisibleChanged, AddressOf InstanceMenuVisibleChanged
+            DisposeInstanceMenu()
+            m_InstanceMenu = menu
             menu.Show(Me, e.Location)
           End If
       End Select
     End Sub
     ''' <summary>
     ''' Under Mono a menu item or control left to the finalizer disposes its control on the
-    ''' finalizer thread, which ends the host. An instance menu, once closed or hidden, is disposed
-    ''' here instead with its sub-menus, after the click that closed it has run.
+    ''' finalizer thread, which ends the host. The instance menu shown last is disposed here
+    ''' instead with its sub-menus, once the next one is shown or the canvas is disposed.
     ''' </summary>
-    Private Sub InstanceMenuVisibleChanged(ByVal sender As Object, ByVal e As EventArgs)
-      Dim menu As ToolStripDropDown = DirectCast(sender, ToolStripDropDown)
-      If menu.Visible Then Return
-      BeginInvoke(New MethodInvoker(Sub()
-                                      For Each subMenu As ToolStripDropDown In SubMenus(menu)
-                                        subMenu.Dispose()
-                                      Next
-                                      menu.Dispose()
-                                    End Sub))
+    Private Sub DisposeInstanceMenu()
+      If (m_InstanceMenu Is Nothing) Then Return
+      For Each subMenu As ToolStripDropDown In SubMenus(m_InstanceMenu)
+        subMenu.Dispose()
+      Next
+      m_InstanceMenu.Dispose()
     End Sub
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+      If (disposing) Then DisposeInstanceMenu()
+      MyBase.Dispose(disposing)
+    End Sub
+    ''' <summary>Whether the mouse is on the menu or on one of its sub-menus still open.</summary>
+    Private Shared Function IsOnMenu(ByVal menu As ToolStripDropDown) As Boolean
+      Return SubMenus(menu).Concat({menu}).Any(Function(d) d.Visible AndAlso d.Bounds.Contains(MousePosition))
+    End Function
     ''' <summary>The drop-downs of a menu's items, at every depth.</summary>
     Private Shared Function SubMenus(ByVal strip As ToolStrip) As List(Of ToolStripDropDown)
       Dim list As New List(Of ToolStripDropDown)
