@@ -609,8 +609,11 @@ DialogReadingDone:
         If EH_InstanceServer.MRU_Server.MRURecordCount = 0 Then Return
 
         ' The MRU drop-down and its timeline browser are rebuilt on every opening, and the
-        ' file-picked handler is attached to the new browser.
-        mnuMRU.Items.Clear()
+        ' file-picked handler is attached to the new browser. The old items are disposed (which
+        ' removes them), not left to the finalizer.
+        Do While mnuMRU.Items.Count > 0
+            mnuMRU.Items(0).Dispose()
+        Loop
 
         mnuMRU.AutoSize = False
         mnuMRU.Width = 250

@@ -106,6 +106,9 @@ Namespace GUI
                 If disposing AndAlso components IsNot Nothing Then
                     components.Dispose()
                 End If
+                ' Mono's ContextMenuStrip(IContainer) does not join the container, so the MRU drop-down
+                ' and its timeline are disposed here, not left to the finalizer (which ends the host).
+                If disposing Then mnuMRU.Dispose()
             Finally
                 MyBase.Dispose(disposing)
             End Try
