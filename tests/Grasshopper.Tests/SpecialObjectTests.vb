@@ -62,6 +62,10 @@ Public Class SpecialObjectTests
       Assert.True(cancel.Enabled)
       cancel.PerformClick()
       Assert.Equal(before, bg.BarCount)
+      ' Escape, which Mono hands to the drop-down and not to the control, cancels as well.
+      count.Value = before + 1
+      bars.PreProcessControlMessage(Message.Create(bars.Handle, &H100, New IntPtr(Keys.Escape), IntPtr.Zero))
+      Assert.Equal(before, bg.BarCount)
       bars.Dispose()
     End Using
   End Sub

@@ -253,11 +253,11 @@ Namespace GUI
     End Sub
 
     ''' <summary>
-    ''' Under Mono the drop-down, and then the text box, take Enter as a dialog key that closes the
-    ''' menu. Marked as an input key it reaches KeyDown.
+    ''' Under Mono the drop-down, and then the text box, take Enter and Escape as dialog keys that
+    ''' close the menu. Marked as input keys they reach KeyDown.
     ''' </summary>
     Private Sub TextPreviewKeyDown(ByVal sender As Object, ByVal e As PreviewKeyDownEventArgs)
-      If e.KeyCode = Keys.Enter AndAlso m_TextItem.Focused Then e.IsInputKey = True
+      If (e.KeyCode = Keys.Enter OrElse e.KeyCode = Keys.Escape) AndAlso m_TextItem.Focused Then e.IsInputKey = True
     End Sub
 
     Private Sub CommitMouseEnter(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -334,6 +334,7 @@ Namespace GUI
       End If
 
       AddHandler m_CustomItem.KeyDown, AddressOf TextKeyDown
+      AddHandler nDropDown.PreviewKeyDown, AddressOf DropDownPreviewKeyDown
       HookControl(nControl)
 
       m_LockFocus = bLockFocus
@@ -442,6 +443,15 @@ Namespace GUI
     ''' </summary>
     Private Sub ItemPreviewKeyDown(ByVal sender As Object, ByVal e As PreviewKeyDownEventArgs)
       e.IsInputKey = True
+    End Sub
+
+    ''' <summary>
+    ''' Under Mono the drop-down takes Escape as a dialog key and closes only itself, and the
+    ''' control, which holds no focus there, never gets it. Once Cancel is offered, Escape does
+    ''' what Cancel does.
+    ''' </summary>
+    Private Sub DropDownPreviewKeyDown(ByVal sender As Object, ByVal e As PreviewKeyDownEventArgs)
+      If e.KeyCode = Keys.Escape AndAlso m_CancelItem.Available AndAlso m_CancelItem.Enabled Then CancelItemClick(sender, e)
     End Sub
 
     Private Sub CommitMouseEnter(ByVal sender As Object, ByVal e As System.EventArgs)

@@ -675,6 +675,9 @@ Namespace Kernel
             mNameItem.Tag = NickName
             AddHandler mNameItem.TextChanged, AddressOf Menu_NameItemTextChanged
             AddHandler mNameItem.KeyDown, AddressOf Menu_NameItemKeyDown
+            ' Under Mono the menu, and then the box, take Escape as a dialog key; as input it reaches KeyDown.
+            AddHandler iMenu.PreviewKeyDown, Sub(s, e) If e.KeyCode = Keys.Escape AndAlso mNameItem.Focused Then e.IsInputKey = True
+            AddHandler mNameItem.TextBox.PreviewKeyDown, Sub(s, e) If e.KeyCode = Keys.Escape Then e.IsInputKey = True
             iMenu.Items.Add(mNameItem)
         End Sub
         Private Sub Menu_NameItemTextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
