@@ -58,6 +58,23 @@ Public Class DivisionTests
   End Sub
 
   <Fact>
+  Public Sub PerpendicularFramesCloseAtTheSeam()
+    ' A periodic curve whose frames pick up a negative twist: across the seam frame 23 turns to frame 0
+    ' about as far as its neighbours turn (not by some 100°).
+    Dim loopCurve = Out(Solve("DDE71AEF-D6ED-40a6-AF98-6B0673983C82", {Pt(3, 0, 0), Pt(0, 2, 2), Pt(-3, 0, 0), Pt(0, -1, -1), Pt(1, -2, 2)}, 3, True), 0)(0)
+    Dim f = Out(Solve("983C7600-980C-44da-BC53-C804067F667F", loopCurve, 24), 0)
+    Assert.Equal(24, f.Count)
+    Assert.True(f(23).xaxis * f(0).xaxis > Math.Cos(Math.PI / 6), "seam step " & Math.Acos(f(23).xaxis * f(0).xaxis) * 180 / Math.PI)
+    ' A closed square's seam is a corner: no twist can be measured there, and its frames stay flat.
+    Dim square = Out(Solve("71B5B089-500A-4ea6-81C5-2F960441A0E8", {Pt(0, 0, 0), Pt(4, 0, 0), Pt(4, 4, 0), Pt(0, 4, 0)}, True), 0)(0)
+    Dim s = Out(Solve("983C7600-980C-44da-BC53-C804067F667F", square, 4), 0)
+    Assert.Equal(4, s.Count)
+    For i As Integer = 0 To 3
+      Near(s(i).xaxis, -Math.Sin(i * Math.PI / 2), Math.Cos(i * Math.PI / 2), 0) : Near(s(i).yaxis, 0, 0, 1)
+    Next
+  End Sub
+
+  <Fact>
   Public Sub HorizontalAndCurvatureFrames()
     Dim slope As New OnLineCurve(Pt(0, 0, 0), Pt(3, 4, 5))
     Frame(Out(Solve("C048AD76-FFCD-43b1-A007-4DD1B2373326", slope, 0.0), 0)(0), Pt(0, 0, 0), Vec(0.6, 0.8, 0), Vec(0, 0, 1))

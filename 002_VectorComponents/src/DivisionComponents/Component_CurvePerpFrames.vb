@@ -87,7 +87,8 @@ Public Class Component_CurvePerpFrames
                     Dim endPoint As On3dPoint = begFrame.origin() + endFrame.xaxis()
                     Dim newPoint As On3dPoint = begFrame.ClosestPointTo(endPoint)
                     Dim vec As On3dVector = newPoint - begFrame.origin()
-                    vec.Unitize()
+                    ' A seam x-axis along the start tangent has no projection: its twist can't be measured.
+                    If Not vec.Unitize() Then vec = New On3dVector(begFrame.xaxis())
                     Dim d1 As Double = begFrame.xaxis.x() - vec.x()
                     Dim d2 As Double = begFrame.xaxis.y() - vec.y()
                     Dim d3 As Double = begFrame.xaxis.z() - vec.z()
@@ -96,6 +97,8 @@ Public Class Component_CurvePerpFrames
                     ' The chord between two unit vectors gives their angle as 2·asin(chord/2).
                     ' Vectors 90° apart have chord √2, and 2·asin(0.7071) = π/2.
                     Dim angle As Double = 2.0 * System.Math.Asin(dist * 0.5)
+                    ' The sign turns the seam x-axis towards the start x-axis about the start tangent.
+                    If OnUtil.ON_CrossProduct(vec, begFrame.xaxis()) * begFrame.zaxis() < 0 Then angle = -angle
 
                     ' The correction is spread linearly. Frame 0 is untouched, and frame i turns
                     ' by i/Length of the angle. With 11 frames, frame 5 turns 5/11 and the last
