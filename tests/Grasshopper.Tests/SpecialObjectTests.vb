@@ -38,6 +38,17 @@ Public Class SpecialObjectTests
     Assert.Equal(sw.SwatchColour.ToArgb(), picker.Colour.ToArgb())
   End Sub
 
+  <Fact> Public Sub ShaderCollectionOfAnRdkShaderOpensItsManager()
+    ' Without the RDK (no kernel32 under Mono) the linked shader keeps its values, and the manager opens.
+    Dim p = Add(Of Param_OGLShader)(EH_Definition.EmitNewDefinition())
+    Dim s As New Grasshopper.Kernel.Types.EH_OGLShader(Drawing.Color.Red) With {.RDK_ID = Guid.NewGuid()}
+    Assert.True(p.AddPersistentData(s))
+    Dim menu As New ContextMenuStrip
+    Assert.True(p.AppendToInstanceMenu(menu))
+    menu.Items.OfType(Of ToolStripMenuItem).Single(Function(i) i.Text = "Manage Shader collection").PerformClick()
+    Assert.True(Harness.Dialogs.Remove("Shader value manager"))
+  End Sub
+
   <Fact> Public Sub BarGraphCountBoxTakesKeysAndCancelRestoresTheCount()
     ' A menu item with a shortcut elsewhere is what a key in a hosted control trips over under Mono.
     Using strip As New MenuStrip, menu As New ContextMenuStrip

@@ -132,7 +132,9 @@ Public shared Function GetModuleHandle( _
       If (Me.IsReferencedShader = False) Then Return RDK_GL_Result.none
 
       ' If the module is not loaded, the RDK imports are never called.
-      Dim handle As IntPtr = GetModuleHandle("RDK.rhp")
+      Dim handle As IntPtr = IntPtr.Zero
+      ' Win32 call: under Mono it throws (no kernel32), so a failure counts as RDK not found.
+      Try : handle = GetModuleHandle("RDK.rhp") : Catch : End Try
       If handle = IntPtr.Zero Then Return RDK_GL_Result.RDK_not_found
 
 
