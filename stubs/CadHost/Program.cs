@@ -24,6 +24,8 @@ static class Program
     Form main = new Form();
     main.Text = "CAD host (stand-in)";
     main.ClientSize = new Size(420, 80);
+    // Centred on the screen, so dialogs centred on it are on screen too.
+    main.StartPosition = FormStartPosition.CenterScreen;
     Label hint = new Label();
     hint.Dock = DockStyle.Fill;
     hint.TextAlign = ContentAlignment.MiddleCenter;
