@@ -70,6 +70,30 @@ Public Class SpecialObjectTests
     End Using
   End Sub
 
+  <Fact> Public Sub BarGraphCountBoxTypedCountIsTakenAtCommitAndNotLeftAfterCancel()
+    ' Mono's number box parses typed text only after KeyDown or once it loses the focus, which
+    ' stays in the hidden menu: Commit and Cancel have it read first.
+    Using menu As New ContextMenuStrip
+      Dim bg = Add(Of EH_BarGraph)(EH_Definition.EmitNewDefinition())
+      Assert.True(bg.AppendToInstanceMenu(menu))
+      Dim bars = menu.Items.OfType(Of ToolStripMenuItem).Single(Function(i) i.Text = "Bars").DropDown
+      Dim count = DirectCast(bars.Items.OfType(Of ToolStripControlHost).Single().Control, NumericUpDown)
+      Dim box As Control = count.Controls.OfType(Of TextBox).Single()
+      Dim before As Integer = bg.BarCount
+      box.Text = CStr(before + 2)
+      bars.Items.OfType(Of ToolStripMenuItem).Single(Function(i) i.Text = "Commit changes").PerformClick()
+      Assert.Equal(before + 2, bg.BarCount)
+      ' Typed (emptied, then 3), then cancelled: the count the menu opened with comes back, and
+      ' stays once the box reads its text as it does on losing the focus.
+      box.Text = ""
+      box.Text = "3"
+      bars.Items.OfType(Of ToolStripMenuItem).Single(Function(i) i.Text = "Cancel changes").PerformClick()
+      Dim read As Decimal = count.Value
+      Assert.Equal(before, bg.BarCount)
+      bars.Dispose()
+    End Using
+  End Sub
+
   <Fact> Public Sub GraphMapperMapsThroughItsGraphAndTheEditorOpens()
     Dim def = EH_Definition.EmitNewDefinition()
     Dim n = Harness.Num(def, 0.25, 0.5, 1.0)

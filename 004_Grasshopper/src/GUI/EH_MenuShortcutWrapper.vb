@@ -312,6 +312,7 @@ Namespace GUI
     Protected m_DropDown As ToolStripDropDown
     Protected m_ItemIndex As Integer
     Protected m_LockFocus As Boolean
+    Protected m_NumberBoxes As New List(Of NumericUpDown)
 
     Public Sub New(ByVal nDropDown As ToolStripDropDown, ByVal nControl As Control, ByVal bLockFocus As Boolean, ByVal bWidth As Integer)
 
@@ -428,6 +429,7 @@ Namespace GUI
       AddHandler nControl.MouseDown, AddressOf ItemGotFocus
       AddHandler nControl.TextChanged, AddressOf ItemGotFocus
       AddHandler nControl.PreviewKeyDown, AddressOf ItemPreviewKeyDown
+      If TypeOf nControl Is NumericUpDown Then m_NumberBoxes.Add(DirectCast(nControl, NumericUpDown))
       For Each _child As Control In nControl.Controls
         HookControl(_child)
       Next
@@ -448,10 +450,27 @@ Namespace GUI
     ''' <summary>
     ''' Under Mono the drop-down takes Escape as a dialog key and closes only itself, and the
     ''' control, which holds no focus there, never gets it. Once Cancel is offered, Escape does
-    ''' what Cancel does.
+    ''' what Cancel does. Enter, which the drop-down takes as a click on the control's item that
+    ''' closes the menu, goes on to the control once its number boxes have read their text, and
+    ''' reaches the listeners from here when the focus is in a child, whose keys they don't get.
     ''' </summary>
     Private Sub DropDownPreviewKeyDown(ByVal sender As Object, ByVal e As PreviewKeyDownEventArgs)
       If e.KeyCode = Keys.Escape AndAlso m_CancelItem.Available AndAlso m_CancelItem.Enabled Then CancelItemClick(sender, e)
+      If e.KeyCode <> Keys.Enter OrElse Not m_CommitItem.Available OrElse Not m_CustomItem.ContainsFocus Then Return
+      e.IsInputKey = True
+      ReadNumberBoxes()
+      If Not m_CustomItem.Focused Then TextKeyDown(m_CustomItem, New KeyEventArgs(Keys.Enter))
+    End Sub
+
+    ''' <summary>
+    ''' Under Mono a number box takes typed text only after its KeyDown, or once it loses the focus,
+    ''' which stays in the menu when it hides. Reading Value makes it take the text now, so that its
+    ''' ValueChanged, and what the control does on it, run first.
+    ''' </summary>
+    Private Sub ReadNumberBoxes()
+      For Each _box As NumericUpDown In m_NumberBoxes
+        Dim _typed As Decimal = _box.Value
+      Next
     End Sub
 
     Private Sub CommitMouseEnter(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -464,6 +483,10 @@ Namespace GUI
 
     Private Sub CommitItemClick(ByVal sender As Object, ByVal e As System.EventArgs)
 
+      ' The focus goes back to the canvas, as when a menu closes on Windows, so that a control that
+      ' reports its edits once it loses the focus (the interval picker) does so now.
+      ReadNumberBoxes()
+      If m_CustomItem.ContainsFocus AndAlso Plugin.EH_InstanceServer.ActiveCanvas IsNot Nothing Then Plugin.EH_InstanceServer.ActiveCanvas.Focus()
       TextKeyDown(m_CustomItem, New KeyEventArgs(Keys.Enter))
       CloseEntireMenuStructure()
 
@@ -472,7 +495,8 @@ Namespace GUI
     Private Sub CancelItemClick(ByVal sender As Object, ByVal e As System.EventArgs)
 
       ' Unlike the text box version, nothing is restored here. Listeners receive Escape and must
-      ' undo their own changes.
+      ' undo their own changes, typed ones too, which are read first so none is left to arrive later.
+      ReadNumberBoxes()
       TextKeyDown(m_CustomItem, New KeyEventArgs(Keys.Escape))
       CloseEntireMenuStructure()
 
