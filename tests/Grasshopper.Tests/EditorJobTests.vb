@@ -1,7 +1,7 @@
 Imports System.IO
 Imports Grasshopper.Kernel
 
-''' <summary>What the editor's File ▸ Open takes back from a file besides the objects.</summary>
+''' <summary>What the editor's File ▸ Open takes back from a file besides the objects, and how its canvas paints them.</summary>
 Public Class EditorJobTests
 
   <Theory, InlineData(".ghx"), InlineData(".gh")>
@@ -32,6 +32,48 @@ Public Class EditorJobTests
       Assert.Equal({"corner", "2", "300", "False"}, {v.Name, v.Zoom.ToString(), v.Anchor.X.ToString(), v.IsTargetAnchor.ToString()})
     Finally
       File.Delete(path)
+    End Try
+  End Sub
+
+  <Theory, InlineData(0.16F), InlineData(1.0F)>
+  Public Sub CanvasPaintsEveryObjectInItsStateColourFarFromTheOrigin(ByVal zoom As Single)
+    ' Rows of a number (normal: dark) and an Addition without inputs (warning: orange) from (3000, 3050)
+    ' down the whole 200 x 400 canvas; each box is read in the lower part of its fill.
+    Dim def = EH_Definition.EmitNewDefinition()
+    Dim rows As New List(Of IEH_DefinitionObject())
+    For y As Single = 3050.0F To 3050.0F + 340.0F / zoom Step 60.0F
+      Dim row As IEH_DefinitionObject() = {Num(def, 1.0), Make("Addition", def)}
+      row(0).Attributes.Pivot = New Drawing.PointF(3000.0F, y)
+      row(1).Attributes.Pivot = New Drawing.PointF(3100.0F, y)
+      row(0).Attributes.PerformLayout() : row(1).Attributes.PerformLayout()
+      rows.Add(row)
+    Next
+    Solve(def)
+    Grasshopper.Plugin.EH_InstanceServer.DefinitionServer.ActiveDefinition = def
+    Try
+      Using canvas As New Grasshopper.GUI.Canvas.EH_Canvas With {.Size = New Drawing.Size(200, 400)}
+        canvas.Viewport.Zoom = zoom
+        canvas.Viewport.Target = New Drawing.Point(CInt(10 - 3000 * zoom), CInt(10 - 3050 * zoom))
+        Using bmp = canvas.CreatePreview()
+          Dim at = Function(o As IEH_DefinitionObject, dx As Single, dy As Single)
+                     Dim b = o.Attributes.Extents
+                     Dim p = canvas.Viewport.ProjectPoint(New Drawing.PointF(If(dx > 0, b.Left, b.Right) + dx, b.Bottom + dy))
+                     Return bmp.GetPixel(CInt(p.X), CInt(p.Y))
+                   End Function
+          For Each row In rows
+            Dim c = at(row(0), 8, -6), w = at(row(1), -8, -10)
+            Assert.True(c.R < 90 AndAlso c.G < 90 AndAlso c.B < 90, $"number at y {row(0).Attributes.Pivot.Y}: {c}")
+            Assert.True(w.R > 120 AndAlso w.R > 2 * w.G AndAlso w.G > 2 * w.B, $"Addition at y {row(1).Attributes.Pivot.Y}: {w}")
+          Next
+        End Using
+        ' The canvas's top edge with its shadow, far to the right at 5 % in a large window, paints as well.
+        canvas.Size = New Drawing.Size(1400, 900)
+        canvas.Viewport.Zoom = 0.05F
+        canvas.Viewport.Target = New Drawing.Point(-3300, 240)
+        canvas.CreatePreview().Dispose()
+      End Using
+    Finally
+      Grasshopper.Plugin.EH_InstanceServer.DefinitionServer.ActiveDefinition = Nothing
     End Try
   End Sub
 

@@ -198,9 +198,6 @@ Namespace GUI.Canvas
         For Each w As EH_CanvasWidget In m_Widgets
           w.Render(Me)
         Next
-      Catch ex As OutOfMemoryException
-        ' Under Mono, libgdiplus fails gradient fills on a window at zooms near 0.1-0.2 (GDI+
-        ' OutOfMemory) and then every later call of that frame: the frame stays partly drawn.
       Finally
         m_Graphics = Nothing
       End Try

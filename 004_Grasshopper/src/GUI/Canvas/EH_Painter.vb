@@ -279,7 +279,7 @@ Namespace GUI.Canvas
                 m_Canvas.Graphics.DrawLine(Pens.Black, xo, 0.0F, xo + pRec.Width, 0.0F)
 
                 Dim S As New RectangleF(xo, -SL, pRec.Width + SD, SL)
-                Dim GB As New LinearGradientBrush(S, Color2, Color1, LinearGradientMode.Vertical)
+                Dim GB As LinearGradientBrush = EH_UI_Box.VerticalGradient(S, Color2, Color1)
                 ' A focus of 0.99 puts the bell's peak, the dark end colour, next to y = 0.
                 GB.SetSigmaBellShape(0.99F)
                 m_Canvas.Graphics.FillRectangle(GB, S)
@@ -495,10 +495,10 @@ Namespace GUI.Canvas
                         End If
                     Else
                         If (A_Selected And A.Y < B.Y) Or (B_Selected And B.Y < A.Y) Then
-                            brush = New LinearGradientBrush(GradientBox, Palette.DefaultSelection, DefaultColor, LinearGradientMode.Vertical)
+                            brush = EH_UI_Box.VerticalGradient(GradientBox, Palette.DefaultSelection, DefaultColor)
                             CType(brush, LinearGradientBrush).WrapMode = WrapMode.TileFlipXY
                         Else
-                            brush = New LinearGradientBrush(GradientBox, DefaultColor, Palette.DefaultSelection, LinearGradientMode.Vertical)
+                            brush = EH_UI_Box.VerticalGradient(GradientBox, DefaultColor, Palette.DefaultSelection)
                             CType(brush, LinearGradientBrush).WrapMode = WrapMode.TileFlipXY
                         End If
                     End If

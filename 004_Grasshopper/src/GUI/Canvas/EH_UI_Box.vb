@@ -267,7 +267,7 @@ Namespace GUI.Canvas
 
     Protected Function InnerContourPen() As Pen
       ' The gradient fades from opaque white at the top to alpha 100 at the bottom.
-      Dim lgb As New LinearGradientBrush(m_Box, Color.FromArgb(255, 255, 255, 255), Color.FromArgb(100, 255, 255, 255), LinearGradientMode.Vertical)
+      Dim lgb As LinearGradientBrush = VerticalGradient(m_Box, Color.FromArgb(255, 255, 255, 255), Color.FromArgb(100, 255, 255, 255))
       Return New Pen(lgb)
     End Function
 
@@ -398,7 +398,7 @@ Namespace GUI.Canvas
           ' it has no highlight step.
           Case EH_Box_Palette.TextPanel
 
-            Return (New LinearGradientBrush(iRec, Color.FromArgb(170, 250, 65), Color.FromArgb(105, 210, 0), LinearGradientMode.Vertical))
+            Return VerticalGradient(iRec, Color.FromArgb(170, 250, 65), Color.FromArgb(105, 210, 0))
 
         End Select
       Else
@@ -419,7 +419,7 @@ Namespace GUI.Canvas
 
           Case EH_Box_Palette.TextPanel
 
-            Return (New LinearGradientBrush(iRec, Color.FromArgb(255, 250, 90), Color.FromArgb(255, 230, 50), LinearGradientMode.Vertical))
+            Return VerticalGradient(iRec, Color.FromArgb(255, 250, 90), Color.FromArgb(255, 230, 50))
 
           Case EH_Box_Palette.Info
 
@@ -462,10 +462,25 @@ Namespace GUI.Canvas
       iRec.Inflate(100, 0)
       ' Red and Orange never appear in the fill, because the InterpolationColors on the next line
       ' replace the two end colours.
-      Dim lgb As New System.Drawing.Drawing2D.LinearGradientBrush(iRec, Color.Red, Color.Orange, LinearGradientMode.Vertical)
+      Dim lgb As LinearGradientBrush = VerticalGradient(iRec, Color.Red, Color.Orange)
       lgb.InterpolationColors = cb
       Return lgb
 
+    End Function
+
+    ''' <summary>
+    ''' A gradient from the top to the bottom of Rec, made at the origin and moved onto Rec by its
+    ''' transform. libgdiplus turns a brush made from a rectangle and LinearGradientMode.Vertical
+    ''' into a horizontal one rotated and stretched by the rectangle's aspect, offset by about its
+    ''' canvas position times that aspect, and cairo holds gradients in 16.16 fixed point: under the
+    ''' viewport's transform, far from the origin or below 100 %, such fills drew nothing or wrong
+    ''' colours, or failed with OutOfMemory and left the Graphics unusable for the rest of the frame;
+    ''' a gradient with far-off points of its own is placed imprecisely.
+    ''' </summary>
+    Public Shared Function VerticalGradient(ByVal Rec As RectangleF, ByVal Top As Color, ByVal Bottom As Color) As LinearGradientBrush
+      Dim lgb As New LinearGradientBrush(New PointF(0.0F, 0.0F), New PointF(0.0F, Rec.Height), Top, Bottom)
+      lgb.TranslateTransform(Rec.X, Rec.Y, MatrixOrder.Append)
+      Return lgb
     End Function
 
     Public Shared Function TextColor(ByVal Palette As EH_Box_Palette, ByVal bSelected As Boolean) As System.Drawing.Color
