@@ -530,7 +530,6 @@ Public Class Param_LoftOptions
         Next
 
         EH_DefinitionObject.Menu_AppendGenericCustomItem(item.DropDown, UI, AddressOf Menu_LoftOptionsKeyDown, True, 150, True)
-        AddHandler item.DropDownClosed, AddressOf Menu_LoftOptionsClosed
 
         Return item
 
@@ -566,16 +565,6 @@ Public Class Param_LoftOptions
     End Sub
 
     Protected m_old_options As List(Of EH_LoftOptions)
-
-    ''' <summary>
-    ''' The snapshot is emptied when the dropdown closes. A new one is taken each time the menu item
-    ''' is built.
-    ''' </summary>
-    Protected Sub Menu_LoftOptionsClosed(ByVal sender As Object, ByVal e As EventArgs)
-
-        m_old_options.Clear()
-
-    End Sub
 
     Public Overrides ReadOnly Property ComponentGuid() As System.Guid
         Get
