@@ -21,6 +21,7 @@ Public Class ParamTests
         item.HideDropDown()
         item.DropDown.Items.OfType(Of ToolStripMenuItem).Single(Function(i) i.Text = action).PerformClick()
         Assert.Equal(1, CInt(p.PersistentDataCount))
+        item.DropDown.Dispose()
       End Using
     Next
   End Sub
