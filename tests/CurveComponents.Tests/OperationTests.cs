@@ -71,11 +71,22 @@ namespace CurveComponents.Tests
       var line = new Comp("4C4E56EB-2F04-43f9-95A3-CC46A14F495A").In(0, P(0, 0)).In(1, P(0, 0, 4));
       var cpx = new Comp("B7C12ED1-B09A-4e15-996F-3FA9F3F16B1C", line).Wire(0, line, 0).In(1, new OnPlane(OnPlane.World_xy)).Solve();
       Near(P(0, 0), cpx.Out1(0)); Near(0, cpx.Out1(1));
+      // The line from (0,0,4) down to (0,0,0) crosses z = 1 at one of its sample points: once.
+      line.In(0, P(0, 0, 4)).In(1, P(0, 0)); cpx.In(1, new OnPlane(P(0, 0, 1), new On3dVector(1, 0, 0), new On3dVector(0, 1, 0))).Solve();
+      Assert.Equal(new[] { 3.0 }, cpx.Out(1).Cast<double>(), new RoundedComparer());
       // A circle whose seam (2,0,0) lies on a plane with normal +y: the seam once, and the point at pi.
       var circle = new Comp("807B86E3-BE8D-4970-92B5-F8CDCB45B06B").In(1, 2.0);
       cpx = new Comp("B7C12ED1-B09A-4e15-996F-3FA9F3F16B1C", circle).Wire(0, circle, 0).In(1, new OnPlane(P(0, 0), new On3dVector(1, 0, 0), new On3dVector(0, 0, -1))).Solve();
       Assert.Equal(new[] { 0, Math.PI }, cpx.Out(1).Cast<double>(), new RoundedComparer());
       Near(P(2, 0), (On3dPoint)cpx.Out(0)[0]);
+      // Tilted, its seam on the plane only to rounding: still the seam once.
+      circle.In(0, new OnPlane(P(0, 0), new On3dVector(0.6, 0, 0.8), new On3dVector(-0.8, 0, 0.6)));
+      cpx.In(1, new OnPlane(P(0, 0), new On3dVector(0.6, 0, 0.8), new On3dVector(0, 1, 0))).Solve();
+      Assert.Equal(new[] { 0, Math.PI }, cpx.Out(1).Cast<double>(), new RoundedComparer());
+      // An arc over World XY from angle 0 to pi, its end on it only to rounding: both ends.
+      var arc = new Comp("BB59BFFC-F54C-4682-9778-F6C3FE74FCE3").In(0, new OnPlane(P(0, 0), new On3dVector(1, 0, 0), new On3dVector(0, 0, 1))).In(1, 2.0);
+      cpx = new Comp("B7C12ED1-B09A-4e15-996F-3FA9F3F16B1C", arc).Wire(0, arc, 0).In(1, new OnPlane(OnPlane.World_xy)).Solve();
+      Assert.Equal(new[] { 0, Math.PI }, cpx.Out(1).Cast<double>(), new RoundedComparer());
       // A closed polyline ends exactly where it starts, on the plane: still once.
       var pline = new Comp("71B5B089-500A-4ea6-81C5-2F960441A0E8").In(0, P(0, 0), P(4, 0, 4), P(-4, 0, 4)).In(1, true);
       cpx = new Comp("B7C12ED1-B09A-4e15-996F-3FA9F3F16B1C", pline).Wire(0, pline, 0).In(1, new OnPlane(OnPlane.World_xy)).Solve();

@@ -903,12 +903,14 @@ namespace RMA.OpenNURBS
       foreach (double t in C.Samples(16)) if (t > a && t < b) ts.Add(t);
       ts.Add(b);
       double prev = Signed(S, C.Ev(a, 0)[0], out pu, out pv);
-      // A start on the surface counts as a crossing; a closed curve's end is that point again.
+      // A start or end within tolerance of the surface counts as a crossing; a closed curve's end is its start again.
+      if (Math.Abs(prev) <= tol) prev = 0;
       bool seam = prev == 0 && GV.Dist(C.Ev(a, 0)[0], C.Ev(b, 0)[0]) <= tol;
       OnX_EVENT last = null;
       for (int i = 1; i < ts.Count; i++)
       {
         double cur = Signed(S, C.Ev(ts[i], 0)[0], out u, out v);
+        if (i == ts.Count - 1 && Math.Abs(cur) <= tol) cur = 0;
         if (i == 1 && prev == 0) prev = -cur;
         if (seam && i == ts.Count - 1) cur = prev;
         if (Math.Abs(prev) <= tol && Math.Abs(cur) <= tol && Math.Abs(Signed(S, C.Ev(0.5 * (ts[i - 1] + ts[i]), 0)[0], out u, out v)) <= tol)
@@ -919,7 +921,7 @@ namespace RMA.OpenNURBS
           last.m_overlap = true;
           SetEnd(last, 1, C, S, ts[i]);
         }
-        else if ((prev < 0) != (cur < 0) || cur == 0)
+        else if ((prev < 0) != (cur < 0) && prev != 0 || cur == 0)
         {
           double lo = ts[i - 1], hi = ts[i], flo = prev;
           for (int it = 0; it < 50 && hi - lo > 1e-14 * (1 + Math.Abs(hi)); it++)
