@@ -1,3 +1,4 @@
+Imports System.Reflection
 Imports System.Windows.Forms
 Imports Grasshopper.Kernel
 Imports Grasshopper.Plugin
@@ -24,6 +25,28 @@ Public Class ParamTests
         item.DropDown.Dispose()
       End Using
     Next
+  End Sub
+
+  <Fact>
+  Public Sub LoftOptionsEnterAppliesAListPickAndStoresACopyOfTheEditedOptions()
+    Dim id As Guid = EH_InstanceServer.ComponentServer.ObjectProxyCache.First(Function(x) x.Type.Name = "Param_LoftOptions").Guid
+    Dim p As Object = EH_InstanceServer.ComponentServer.EmitObject(id)
+    EH_Definition.EmitNewDefinition().AddObject(p, False, False)
+    Using menu As New ContextMenuStrip
+      Assert.True(p.AppendToInstanceMenu(menu))
+      Dim drop = menu.Items.OfType(Of ToolStripMenuItem).Single(Function(i) i.Text = "Loft options").DropDown
+      Dim ui As Control = drop.Items.OfType(Of ToolStripControlHost).Single().Control
+      ' A list picked in a drop-down (press, then pick) takes no focus under Mono; the drop-down gets the Enter.
+      Dim type = DirectCast(ui.Controls.Find("cmbType", True)(0), ComboBox)
+      GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(type, {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
+      type.SelectedIndex = 1
+      drop.PreProcessControlMessage(Message.Create(drop.Handle, &H100, New IntPtr(Keys.Enter), IntPtr.Zero))
+      Assert.Equal(" Loose Loft", p.PersistentData(0).ToString())
+      ' A later edit reaches the param only with the next Enter.
+      DirectCast(ui.Controls.Find("chkClosed", True)(0), CheckBox).Checked = True
+      Assert.Equal(" Loose Loft", p.PersistentData(0).ToString())
+      drop.Dispose()
+    End Using
   End Sub
 
 End Class

@@ -450,13 +450,17 @@ Namespace GUI
     ''' <summary>
     ''' Under Mono the drop-down takes Escape as a dialog key and closes only itself, and the
     ''' control, which holds no focus there, never gets it. Once Cancel is offered, Escape does
-    ''' what Cancel does. Enter, which the drop-down takes as a click on the control's item that
-    ''' closes the menu, goes on to the control once its number boxes have read their text, and
-    ''' reaches the listeners from here when the focus is in a child, whose keys they don't get.
+    ''' what Cancel does; with only Close offered, what Close does. Enter, which the drop-down
+    ''' takes as a click on the control's item that closes the menu, goes on to the control once
+    ''' its number boxes have read their text, and reaches the listeners from here when the focus
+    ''' is in a child, whose keys they don't get, or is outside the edited control (a check box or
+    ''' list clicked in a drop-down takes no focus) while neither Commit nor Cancel is picked.
     ''' </summary>
     Private Sub DropDownPreviewKeyDown(ByVal sender As Object, ByVal e As PreviewKeyDownEventArgs)
       If e.KeyCode = Keys.Escape AndAlso m_CancelItem.Available AndAlso m_CancelItem.Enabled Then CancelItemClick(sender, e)
-      If e.KeyCode <> Keys.Enter OrElse Not m_CommitItem.Available OrElse Not m_CustomItem.ContainsFocus Then Return
+      If e.KeyCode = Keys.Escape AndAlso Not m_CancelItem.Available AndAlso m_CommitItem.Available AndAlso m_CommitItem.Enabled Then CommitItemClick(sender, e)
+      If e.KeyCode <> Keys.Enter OrElse Not m_CommitItem.Available Then Return
+      If Not m_CustomItem.ContainsFocus AndAlso (Not m_CommitItem.Enabled OrElse m_CommitItem.Selected OrElse m_CancelItem.Selected) Then Return
       e.IsInputKey = True
       ReadNumberBoxes()
       If Not m_CustomItem.Focused Then TextKeyDown(m_CustomItem, New KeyEventArgs(Keys.Enter))

@@ -542,12 +542,12 @@ Public Class Param_LoftOptions
     Protected Sub Menu_LoftOptionsKeyDown(ByVal sender As EH_MenuCustomControlCollection, ByVal e As KeyEventArgs)
 
         Select Case e.KeyCode
-            ' Enter replaces every stored value with the single edited one and triggers a new
-            ' solution.
+            ' Enter replaces every stored value with a copy of the edited one (the editor goes on
+            ' writing into its own) and triggers a new solution.
             Case Keys.Enter, Keys.Return
                 'apply
                 Me.m_PersistentData.Clear()
-                Me.m_PersistentData.Add(CType(sender.Control, LoftOptionsUI).GetArgs())
+                Me.m_PersistentData.Add(CType(sender.Control, LoftOptionsUI).GetArgs().DuplicateLoftOptions())
                 Me.OnSolutionExpired(True)
 
             ' Escape restores the snapshot taken when the menu item was built.
