@@ -83,6 +83,10 @@ namespace CurveComponents.Tests
       circle.In(0, new OnPlane(P(0, 0), new On3dVector(0.6, 0, 0.8), new On3dVector(-0.8, 0, 0.6)));
       cpx.In(1, new OnPlane(P(0, 0), new On3dVector(0.6, 0, 0.8), new On3dVector(0, 1, 0))).Solve();
       Assert.Equal(new[] { 0, Math.PI }, cpx.Out(1).Cast<double>(), new RoundedComparer());
+      // Flat, its seam 0.005 off a plane x = 1.995 that it crosses on both sides of the seam: both crossings.
+      circle.In(0, new OnPlane(OnPlane.World_xy));
+      cpx.In(1, new OnPlane(P(1.995, 0), new On3dVector(0, 1, 0), new On3dVector(0, 0, 1))).Solve();
+      Assert.Equal(new[] { Math.Acos(0.9975), 2 * Math.PI - Math.Acos(0.9975) }, cpx.Out(1).Cast<double>(), new RoundedComparer());
       // An arc over World XY from angle 0 to pi, its end on it only to rounding: both ends.
       var arc = new Comp("BB59BFFC-F54C-4682-9778-F6C3FE74FCE3").In(0, new OnPlane(P(0, 0), new On3dVector(1, 0, 0), new On3dVector(0, 0, 1))).In(1, 2.0);
       cpx = new Comp("B7C12ED1-B09A-4e15-996F-3FA9F3F16B1C", arc).Wire(0, arc, 0).In(1, new OnPlane(OnPlane.World_xy)).Solve();

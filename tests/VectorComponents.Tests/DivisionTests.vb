@@ -20,6 +20,10 @@ Public Class DivisionTests
     Xs(Solve("93B1066F-060E-440d-A638-AAE8CBE7ACB7", Line(8), 4), 0, 2, 4, 6, 8)
     Xs(Solve("1E531C08-9C80-46d6-8850-1B50D1DAE69F", Line(10), 3.0), 0, 3, 6, 9)
     Xs(Solve("FDC466A9-D3B8-4056-852A-09DBA0F74ACA", Line(10), 3.0), 0, 3, 6, 9)
+    ' A distance under 0.001, with a time limit: each point 0.0007 past the last, up to the end.
+    Dim fine As Grasshopper.Kernel.IEH_Component = Nothing
+    Assert.True(Threading.Tasks.Task.Run(Sub() fine = Solve("1E531C08-9C80-46d6-8850-1B50D1DAE69F", Line(1), 0.0007)).Wait(TimeSpan.FromMinutes(4)), "no end")
+    Assert.Equal(1429, Out(fine, 0).Count) : Near(0.9996, Out(fine, 2)(1428).Value)
     For Each id As String In {"1E531C08-9C80-46d6-8850-1B50D1DAE69F", "FDC466A9-D3B8-4056-852A-09DBA0F74ACA"}
       Dim tiny = Solve(id, Line(10), 0.0)
       Assert.Single(tiny.RuntimeWarnings) : Assert.Empty(Out(tiny, 0))

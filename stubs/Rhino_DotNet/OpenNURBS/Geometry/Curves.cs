@@ -342,13 +342,13 @@ namespace RMA.OpenNURBS
       if (x == null || surfaceB == null || !IsValid() || !surfaceB.IsValid()) return;
       double a = T0, b = T1;
       if (curve_domain != null) { a = Math.Max(a, G.Min(curve_domain)); b = Math.Min(b, G.Max(curve_domain)); }
-      Intersect.CurveSurface(this, surfaceB, x, tolerance > 0 ? tolerance : 0.001, a, b);
+      Intersect.CurveSurface(this, surfaceB, x, tolerance > 0 ? tolerance : OnUtil.On_ZERO_TOLERANCE, a, b);
     }
     public int IntersectSurface(IOnSurface surfaceB, ref ArrayOnX_EVENT x, double tolerance)
     {
       if (x == null) x = new ArrayOnX_EVENT();
       if (surfaceB == null || !IsValid() || !surfaceB.IsValid()) return 0;
-      return Intersect.CurveSurface(this, surfaceB, x, tolerance > 0 ? tolerance : 0.001, T0, T1);
+      return Intersect.CurveSurface(this, surfaceB, x, tolerance > 0 ? tolerance : OnUtil.On_ZERO_TOLERANCE, T0, T1);
     }
   }
 
@@ -939,6 +939,8 @@ namespace RMA.OpenNURBS
             ev.m_a[0] = ev.m_a[1] = t; ev.m_b[0] = ev.m_b[2] = u; ev.m_b[1] = ev.m_b[3] = v;
             ev.m_pointA[0] = p.Pt(); ev.m_pointA[1] = p.Pt(); ev.m_pointB[0] = q.Pt(); ev.m_pointB[1] = q.Pt();
             x.Append(ev); count++; last = ev;
+            // The seam rule holds only where the first event is the seam point itself.
+            if (count == 1 && GV.Dist(p, C.Ev(a, 0)[0]) > tol) seam = false;
           }
         }
         prev = cur;
