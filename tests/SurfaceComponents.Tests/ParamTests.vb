@@ -45,6 +45,18 @@ Public Class ParamTests
       ' A later edit reaches the param only with the next Enter.
       DirectCast(ui.Controls.Find("chkClosed", True)(0), CheckBox).Checked = True
       Assert.Equal(" Loose Loft", p.PersistentData(0).ToString())
+      DirectCast(ui.Controls.Find("cmbSimplify", True)(0), ComboBox).SelectedIndex = 1
+      drop.PreProcessControlMessage(Message.Create(drop.Handle, &H100, New IntPtr(Keys.Enter), IntPtr.Zero))
+      drop.Dispose()
+    End Using
+    ' With a count stored, a count typed in the reopened menu (one text change, which Mono's box
+    ' takes as its own) is stored at the first Enter.
+    Using menu As New ContextMenuStrip
+      Assert.True(p.AppendToInstanceMenu(menu))
+      Dim drop = menu.Items.OfType(Of ToolStripMenuItem).Single(Function(i) i.Text = "Loft options").DropDown
+      drop.Items.OfType(Of ToolStripControlHost).Single().Control.Controls.Find("numFit", True)(0).Text = "7"
+      drop.PreProcessControlMessage(Message.Create(drop.Handle, &H100, New IntPtr(Keys.Enter), IntPtr.Zero))
+      Assert.Equal(" Loose Closed Loft {Rebuild: 7}", p.PersistentData(0).ToString())
       drop.Dispose()
     End Using
   End Sub

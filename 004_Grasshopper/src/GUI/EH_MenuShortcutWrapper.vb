@@ -468,12 +468,19 @@ Namespace GUI
 
     ''' <summary>
     ''' Under Mono a number box takes typed text only after its KeyDown, or once it loses the focus,
-    ''' which stays in the menu when it hides. Reading Value makes it take the text now, so that its
-    ''' ValueChanged, and what the control does on it, run first.
+    ''' which stays in the menu when it hides, and a box whose DecimalPlaces was set again to the same
+    ''' value takes the next text change as its own and never parses it. A number the box shows other
+    ''' than its Value, as rounded for display, is taken now, within its Minimum and Maximum, so that
+    ''' its ValueChanged, and what the control does on it, run first; other text is left to the box.
     ''' </summary>
     Private Sub ReadNumberBoxes()
       For Each _box As NumericUpDown In m_NumberBoxes
-        Dim _typed As Decimal = _box.Value
+        Dim _typed As Decimal
+        If Decimal.TryParse(_box.Text, _typed) AndAlso _typed <> Decimal.Round(_box.Value, _box.DecimalPlaces, MidpointRounding.AwayFromZero) Then
+          _box.Value = Math.Max(_box.Minimum, Math.Min(_box.Maximum, _typed))
+        Else
+          _typed = _box.Value
+        End If
       Next
     End Sub
 
