@@ -26,6 +26,11 @@ namespace CurveComponents.Tests
       Near(P(3, 0), cp.Out1(0));
       Near(3, cp.Out1(1));
       Near(4, cp.Out1(2));
+      // On a circle (radius 2), a point just before the seam: its nearest point is there, not at the seam.
+      var circle = new Comp("807B86E3-BE8D-4970-92B5-F8CDCB45B06B").In(1, 2.0);
+      cp = new Comp(ClosestPoint, circle).In(0, P(3 * Math.Cos(-0.08), 3 * Math.Sin(-0.08))).Wire(1, circle, 0).Solve();
+      Near(2 * Math.PI - 0.08, cp.Out1(1));
+      Near(1, cp.Out1(2));
 
       Near(10, new Comp(Length).In(0, line).Solve().Out1(0));
     }

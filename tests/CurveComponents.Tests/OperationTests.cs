@@ -95,6 +95,9 @@ namespace CurveComponents.Tests
       var pline = new Comp("71B5B089-500A-4ea6-81C5-2F960441A0E8").In(0, P(0, 0), P(4, 0, 4), P(-4, 0, 4)).In(1, true);
       cpx = new Comp("B7C12ED1-B09A-4e15-996F-3FA9F3F16B1C", pline).Wire(0, pline, 0).In(1, new OnPlane(OnPlane.World_xy)).Solve();
       Near(P(0, 0), cpx.Out1(0)); Near(0, cpx.Out1(1));
+      // Its seam 0.005 above the plane and its first crossing just over tolerance from it: the two crossings, no seam event.
+      pline.In(0, P(0, 0, 0.005), P(2, 0, -0.295), P(4, 0, 1), P(2, 2, 1)).Solve();
+      Assert.Equal(new[] { 1 / 60.0, 1 + 0.295 / 1.295 }, cpx.Out(1).Cast<double>(), new RoundedComparer());
     }
 
     [Fact]

@@ -24,6 +24,14 @@ Public Class DivisionTests
     Dim fine As Grasshopper.Kernel.IEH_Component = Nothing
     Assert.True(Threading.Tasks.Task.Run(Sub() fine = Solve("1E531C08-9C80-46d6-8850-1B50D1DAE69F", Line(1), 0.0007)).Wait(TimeSpan.FromMinutes(4)), "no end")
     Assert.Equal(1429, Out(fine, 0).Count) : Near(0.9996, Out(fine, 2)(1428).Value)
+    ' Far from the origin the crossings carry rounding, and the end lies on the last sphere only to it: 11 points.
+    Dim long20000 = Solve("1E531C08-9C80-46d6-8850-1B50D1DAE69F", Line(20000), 2000.0)
+    Assert.Equal(11, Out(long20000, 0).Count) : Near(20000, Out(long20000, 2)(10).Value)
+    ' A circle of radius 10 flat (its points reach the spheres' seams) and upright (their poles): 63 points, 2 asin 0.05 apart.
+    For Each pl As OnPlane In {New OnPlane(), New OnPlane(Pt(0, 0, 0), Vec(1, 0, 0), Vec(0, 0, 1))}
+      Dim circle = Solve("1E531C08-9C80-46d6-8850-1B50D1DAE69F", New OnArcCurve(New OnCircle(pl, 10)), 1.0)
+      Assert.Equal(63, Out(circle, 0).Count) : Near(62 * 2 * Math.Asin(0.05), Out(circle, 2)(62).Value)
+    Next
     For Each id As String In {"1E531C08-9C80-46d6-8850-1B50D1DAE69F", "FDC466A9-D3B8-4056-852A-09DBA0F74ACA"}
       Dim tiny = Solve(id, Line(10), 0.0)
       Assert.Single(tiny.RuntimeWarnings) : Assert.Empty(Out(tiny, 0))

@@ -174,17 +174,20 @@ namespace RMA.OpenNURBS
         double d = GV.Dist(Ev(t, 0)[0], P);
         if (d < bd) { bd = d; best = t; }
       }
+      // On a whole closed curve the search goes on across the seam; the result is given in the domain.
+      bool wrap = a <= T0 && b >= T1 && IsClosed();
       double x = best;
       for (int it = 0; it < 30; it++)
       {
-        GV[] e = Ev(x, 2);
+        GV[] e = Ev(wrap ? G.Wrap(x, a, b) : x, 2);
         GV r = e[0] - P;
         double f = GV.Dot(e[1], r), df = GV.Dot(e[2], r) + GV.Dot(e[1], e[1]);
         if (df <= 0) break;
-        double nx = Math.Min(b, Math.Max(a, x - f / df));
+        double nx = wrap ? x - f / df : Math.Min(b, Math.Max(a, x - f / df));
         if (Math.Abs(nx - x) <= 1e-15 * Math.Max(1.0, Math.Abs(x))) { x = nx; break; }
         x = nx;
       }
+      if (wrap) x = G.Wrap(x, a, b);
       if (GV.Dist(Ev(x, 0)[0], P) > bd) x = best;
       return x;
     }
@@ -342,13 +345,13 @@ namespace RMA.OpenNURBS
       if (x == null || surfaceB == null || !IsValid() || !surfaceB.IsValid()) return;
       double a = T0, b = T1;
       if (curve_domain != null) { a = Math.Max(a, G.Min(curve_domain)); b = Math.Min(b, G.Max(curve_domain)); }
-      Intersect.CurveSurface(this, surfaceB, x, tolerance > 0 ? tolerance : OnUtil.On_ZERO_TOLERANCE, a, b);
+      Intersect.CurveSurface(this, surfaceB, x, tolerance > 0 ? tolerance : Intersect.Zero(this, surfaceB), a, b);
     }
     public int IntersectSurface(IOnSurface surfaceB, ref ArrayOnX_EVENT x, double tolerance)
     {
       if (x == null) x = new ArrayOnX_EVENT();
       if (surfaceB == null || !IsValid() || !surfaceB.IsValid()) return 0;
-      return Intersect.CurveSurface(this, surfaceB, x, tolerance > 0 ? tolerance : OnUtil.On_ZERO_TOLERANCE, T0, T1);
+      return Intersect.CurveSurface(this, surfaceB, x, tolerance > 0 ? tolerance : Intersect.Zero(this, surfaceB), T0, T1);
     }
   }
 
@@ -888,6 +891,15 @@ namespace RMA.OpenNURBS
       return GV.Dist(a + u * s, c + v * t);
     }
 
+    /// <summary>A tolerance of 0: as near zero as the numbers of the curve and surface allow, scaled to their size and coordinates.</summary>
+    public static double Zero(IOnCurve C, IOnSurface S)
+    {
+      double m = 0;
+      foreach (OnBoundingBox b in new[] { C.BoundingBox(), S.BoundingBox() })
+        foreach (On3dPoint p in new[] { b.m_min, b.m_max }) m = Math.Max(m, Math.Max(Math.Abs(p.x), Math.Max(Math.Abs(p.y), Math.Abs(p.z))));
+      return Math.Max(OnUtil.On_ZERO_TOLERANCE, 1e-12 * m);
+    }
+
     static double Signed(IOnSurface S, GV p, out double u, out double v)
     {
       u = v = 0;
@@ -905,12 +917,13 @@ namespace RMA.OpenNURBS
       double prev = Signed(S, C.Ev(a, 0)[0], out pu, out pv);
       // A start or end within tolerance of the surface counts as a crossing; a closed curve's end is its start again.
       if (Math.Abs(prev) <= tol) prev = 0;
-      bool seam = prev == 0 && GV.Dist(C.Ev(a, 0)[0], C.Ev(b, 0)[0]) <= tol;
+      bool closed = GV.Dist(C.Ev(a, 0)[0], C.Ev(b, 0)[0]) <= tol, seam = prev == 0 && closed;
       OnX_EVENT last = null;
       for (int i = 1; i < ts.Count; i++)
       {
         double cur = Signed(S, C.Ev(ts[i], 0)[0], out u, out v);
-        if (i == ts.Count - 1 && Math.Abs(cur) <= tol) cur = 0;
+        // Where the first event was not the seam, a closed curve's last span is tested with its own end value.
+        if (i == ts.Count - 1 && Math.Abs(cur) <= tol && (seam || !closed)) cur = 0;
         if (i == 1 && prev == 0) prev = -cur;
         if (seam && i == ts.Count - 1) cur = prev;
         if (Math.Abs(prev) <= tol && Math.Abs(cur) <= tol && Math.Abs(Signed(S, C.Ev(0.5 * (ts[i - 1] + ts[i]), 0)[0], out u, out v)) <= tol)

@@ -43,9 +43,9 @@ namespace RMA.OpenNURBS
     {
       GV[] e = Es(u, v, 1);
       GV n = GV.Cross(e[1], e[2]);
-      if (n.Length < 1e-14 * Math.Max(1e-300, e[1].Length * e[2].Length) || n.Length == 0)
+      if (n.Length < 1e-14 * Math.Max(1e-300, e[1].Length * e[2].Length) || n.Length == 0 || Math.Min(e[1].Length, e[2].Length) < 1e-8 * Math.Max(e[1].Length, e[2].Length))
       {
-        // Singular point (e.g. a pole): step a little into the domain.
+        // Singular point (e.g. a pole, where one derivative is only rounding): step a little into the domain.
         double du = 1e-6 * (Hi(0) - Lo(0)), dv = 1e-6 * (Hi(1) - Lo(1));
         double uu = u + (u + du <= Hi(0) ? du : -du), vv = v + (v + dv <= Hi(1) ? dv : -dv);
         GV[] f = Es(uu, vv, 1);
@@ -86,16 +86,31 @@ namespace RMA.OpenNURBS
     {
       if (point == null || !IsValid()) return false;
       GV P = GV.Of(point);
-      double bu = Lo(0), bv = Lo(1), bd = double.MaxValue;
-      foreach (double a in Samples(0, 6)) foreach (double b in Samples(1, 6))
+      List<double> su = Samples(0, 6), sv = Samples(1, 6);
+      int m = su.Count - 1, n = sv.Count - 1, bi = 0, bj = 0, si = -1, sj = -1;
+      GV[,] g = new GV[m + 1, n + 1];
+      double size = 0;
+      for (int i = 0; i <= m; i++) for (int j = 0; j <= n; j++)
         {
-          double d = GV.Dist(Ev(a, b, 0)[0], P);
-          if (d < bd) { bd = d; bu = a; bv = b; }
+          g[i, j] = Ev(su[i], sv[j], 0)[0];
+          size = Math.Max(size, GV.Dist(g[i, j], g[0, 0]));
+          if (GV.Dist(g[i, j], P) < GV.Dist(g[bi, bj], P)) { bi = i; bj = j; }
         }
-      double x = bu, y = bv;
+      double bu = su[bi], bv = sv[bj], bd = GV.Dist(g[bi, bj], P), tol = 1e-9 * Math.Max(1.0, size);
+      // In a closed direction (its first and last sample rows meet) the search goes on across the seam. Where
+      // a derivative at the nearest sample is only rounding (a pole) the search can't leave it: it starts from
+      // the nearest sample off that row.
+      GV[] s0 = Ev(bu, bv, 1);
+      bool[] closed = { true, true }, pole = { s0[1].Length < 1e-8 * s0[2].Length, s0[2].Length < 1e-8 * s0[1].Length };
+      for (int i = 0; i <= m; i++) closed[1] &= GV.Dist(g[i, 0], g[i, n]) <= tol;
+      for (int j = 0; j <= n; j++) closed[0] &= GV.Dist(g[0, j], g[m, j]) <= tol;
+      for (int i = 0; i <= m; i++) for (int j = 0; j <= n; j++)
+          if (!(pole[0] && j == bj) && !(pole[1] && i == bi) && (si < 0 || GV.Dist(g[i, j], P) < GV.Dist(g[si, sj], P))) { si = i; sj = j; }
+      Func<int, double, double> W = (d, t) => closed[d] ? G.Wrap(t, Lo(d), Hi(d)) : t;
+      double x = su[si], y = sv[sj];
       for (int it = 0; it < 40; it++)
       {
-        GV[] e = Ev(x, y, 2);
+        GV[] e = Ev(W(0, x), W(1, y), 2);
         GV r = e[0] - P;
         double gu = GV.Dot(e[1], r), gv = GV.Dot(e[2], r);
         double huu = GV.Dot(e[1], e[1]) + GV.Dot(e[3], r), huv = GV.Dot(e[1], e[2]) + GV.Dot(e[4], r), hvv = GV.Dot(e[2], e[2]) + GV.Dot(e[5], r);
@@ -103,12 +118,13 @@ namespace RMA.OpenNURBS
         double sx, sy;
         if (det > 1e-300 && huu > 0) { sx = (hvv * gu - huv * gv) / det; sy = (huu * gv - huv * gu) / det; }
         else { double l = GV.Dot(e[1], e[1]) + GV.Dot(e[2], e[2]); if (l <= 0) break; sx = gu / l; sy = gv / l; }
-        double nx = Math.Min(Hi(0), Math.Max(Lo(0), x - sx)), ny = Math.Min(Hi(1), Math.Max(Lo(1), y - sy));
-        if (GV.Dist(Ev(nx, ny, 0)[0], P) > GV.Dist(e[0], P)) { nx = 0.5 * (x + nx); ny = 0.5 * (y + ny); }
+        double nx = closed[0] ? x - sx : Math.Min(Hi(0), Math.Max(Lo(0), x - sx)), ny = closed[1] ? y - sy : Math.Min(Hi(1), Math.Max(Lo(1), y - sy));
+        if (GV.Dist(Ev(W(0, nx), W(1, ny), 0)[0], P) > GV.Dist(e[0], P)) { nx = 0.5 * (x + nx); ny = 0.5 * (y + ny); }
         bool done = Math.Abs(nx - x) + Math.Abs(ny - y) < 1e-14 * (1 + Math.Abs(x) + Math.Abs(y));
         x = nx; y = ny;
         if (done) break;
       }
+      x = W(0, x); y = W(1, y);
       if (GV.Dist(Ev(x, y, 0)[0], P) > bd) { x = bu; y = bv; }
       u = x; v = y;
       return true;

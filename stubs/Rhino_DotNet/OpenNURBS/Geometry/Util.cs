@@ -74,6 +74,8 @@ namespace RMA.OpenNURBS
   {
     public static double Min(IOnInterval i) { return i.Min(); }
     public static double Max(IOnInterval i) { return i.Max(); }
+    /// <summary>t carried into [lo, hi) by whole periods hi - lo (a parameter past a closed curve's or surface's seam).</summary>
+    public static double Wrap(double t, double lo, double hi) { double p = hi - lo; return lo + ((t - lo) % p + p) % p; }
 
     public static OnBoundingBox Box(IEnumerable<GV> pts)
     {
