@@ -12,6 +12,10 @@ Public Class AnalysisTests
     c = Solve("Component_BRepVolumeProperties", box.BRep)
     Assert.Equal(48.0, Out(c, 0)(0).Value, 6)
     AssertPoint(1, 2, 3, Out(c, 1)(0).Point)
+    ' A sphere far off: its centroid is its centre.
+    c = Solve("Component_BRepVolumeProperties", Out(Solve("Component_Sphere", New OnPlane(P(1000000.0, 1000000.0, 1000000.0), New On3dVector(0, 0, 1)), 2.0), 0)(0))
+    Assert.Equal(32 * Math.PI / 3, Out(c, 0)(0).Value, 6)
+    AssertPoint(1000000.0, 1000000.0, 1000000.0, Out(c, 1)(0).Point)
     Assert.Contains("not solid", Warnings(Solve("Component_BRepVolumeProperties", Rect().BrepForm())))
   End Sub
 
@@ -21,6 +25,8 @@ Public Class AnalysisTests
     Dim c = Solve("Component_SurfaceCurvature", Sphere(2), P(1, 1, 0))
     Assert.Equal(0.25, Out(c, 1)(0).Value, 6)
     Assert.Equal(0.5, Math.Abs(Out(c, 2)(0).Value), 6)
+    ' At a pole the curvature can't be evaluated: the component's own message.
+    Assert.Contains("could not be determined", Errors(Solve("Component_SurfaceCurvature", Sphere(2), P(1, Math.PI / 2, 0))))
     ' Cylinder of radius 0.5: curvatures 0 (along the axis) and 2.
     Dim cyl As New OnCylinder(New OnCircle(New OnPlane(OnPlane.World_xy), 0.5), 1.0)
     c = Solve("Component_SurfacePrincipalCurvature", cyl.RevSurfaceForm(), P(1, 0.5, 0))

@@ -21,6 +21,18 @@ Public Class SurfaceTests
     Dim n As On3dVector = Out(c, 1)(0)
     AssertPoint(0, 0, 1, New On3dPoint(n.x, n.y, n.z))
     AssertPoint(1, 0.75, 0, CType(Out(c, 2)(0), OnPlane).origin)
+    ' A sphere's u is the angle around its axis, v the latitude; at a pole off the origin the normal and the frame's z are the axis.
+    Dim sphere = Out(Solve("Component_Sphere", New OnPlane(P(10, 20, 30), New On3dVector(0, 0, 1)), 2.0), 0)(0)
+    c = Solve("Component_EvaluateSurface", sphere, {P(Math.PI / 3, 0, 0), P(1, -Math.PI / 2, 0)})
+    AssertPoint(11, 20 + Math.Sqrt(3), 30, Out(c, 0)(0).Point)
+    n = Out(c, 1)(1)
+    Assert.Equal(-1.0, n.z, 12)
+    AssertPoint(0, 0, -1, New On3dPoint(CType(Out(c, 2)(1), OnPlane).zaxis))
+    ' So too on the NURBS form that Scale NU makes of it, where the u derivative at the pole is only rounding.
+    c = Solve("Component_EvaluateSurface", Out(Solve("Component_ScaleNU", sphere, New OnPlane(P(10, 20, 30), New On3dVector(0, 0, 1)), 2.0, 1.0, 1.0), 0)(0), P(2, Math.PI / 2, 0))
+    n = Out(c, 1)(0)
+    Assert.Equal(1.0, n.z, 12)
+    AssertPoint(0, 0, 1, New On3dPoint(CType(Out(c, 2)(0), OnPlane).zaxis))
     Dim d As EH_Interval2D = Out(Solve("Component_SurfaceDomain_OBSOLETE", Rect()), 0)(0)
     Assert.Equal(1.0, d.U1)
     Assert.Equal(1.0, d.V1)
@@ -104,6 +116,13 @@ Public Class SurfaceTests
     AssertCorners(Out(c, 0)(0).Surface, 1, 0, 0, 2, 0, 0, 1, 1.5, 0, 2, 1.5, 0)
     c = Solve("Component_SubSurface", Rect(), New EH_Interval2D(New OnInterval(0.5, 0.5), New OnInterval(0, 0.5)))
     Assert.Contains("zero-length", Warnings(c))
+    ' An extruded circle far off, cut at u 0..pi: u stays the circle's angle.
+    Dim ext = Emit("Component_Extrude")
+    CObj(ext.InputParams(0)).AddPersistentData(New EH_Curve(New OnArcCurve(New OnCircle(New OnPlane(P(100000.0, 0, 0), New On3dVector(1, 0, 0), New On3dVector(0, 1, 0)), 2))))
+    CObj(ext.InputParams(1)).AddPersistentData(New On3dVector(0, 0, 3))
+    Dim half As OnSurface = Out(Solve("Component_SubSurface", ext, New EH_Interval2D(New OnInterval(0, Math.PI), New OnInterval(0, 3))), 0)(0).Surface
+    AssertCorners(half, 100002, 0, 0, 99998, 0, 0, 100002, 0, 3, 99998, 0, 3)
+    AssertPoint(100000 + 2 * Math.Cos(1), 2 * Math.Sin(1), 0, half.PointAt(1, 0))
     c = Solve("Component_FlipSurface", Rect())
     Assert.True(Out(c, 1)(0).Value)
     Dim flipped = Out(c, 0)(0)

@@ -25,6 +25,7 @@ namespace RMA.OpenNURBS
     public override bool IsValid() { return m_brep != null && m_si >= 0 && m_si < m_brep.m_S.Count() && S.IsValid(); }
     public override OnSurface DuplicateSurface() { return S.DuplicateSurface(); }
     public override OnCurve IsoCurve(int dir, double c) { return S.IsoCurve(dir, c); }
+    internal override OnSurface Part(int dir, double t0, double t1) { return S.Part(dir, t0, t1); }
     public override bool Transform(IOnXform xform) { return S.Transform(xform); }
     internal override bool SetDomain(int dir, double t0, double t1)
     {
@@ -377,7 +378,7 @@ namespace RMA.OpenNURBS
     public bool VolumeMassProperties(OnMassProperties mp, bool bVolume, bool bFirstMoments, bool bSecondMoments, bool bProductMoments, IOn3dPoint base_point)
     {
       if (mp == null || !IsValid() || !IsSolid()) return false;
-      GV b = base_point == null ? new GV() : GV.Of(base_point);
+      GV b = GV.Of(base_point ?? BoundingBox().Center());
       double V = 0; GV m = new GV();
       Integrate((p, n, w) =>
       {

@@ -39,13 +39,23 @@ namespace RMA.OpenNURBS
     }
     public On3dPoint PointAt(double u, double v) { return Es(u, v, 0)[0].Pt(); }
 
+    /// <summary>Es(u, v, 2), where a first derivative is only rounding (a pole) with its limit a step into the domain
+    /// (the mixed derivative, turned to the step's side).</summary>
+    internal GV[] Lim(double u, double v)
+    {
+      GV[] e = Es(u, v, 2);
+      if (e[1].Length < 1e-8 * e[2].Length) e[1] = e[4] * (v < Hi(1) ? 1 : -1);
+      else if (e[2].Length < 1e-8 * e[1].Length) e[2] = e[4] * (u < Hi(0) ? 1 : -1);
+      return e;
+    }
+
     internal GV Normal(double u, double v)
     {
-      GV[] e = Es(u, v, 1);
+      GV[] e = Lim(u, v);
       GV n = GV.Cross(e[1], e[2]);
-      if (n.Length < 1e-14 * Math.Max(1e-300, e[1].Length * e[2].Length) || n.Length == 0 || Math.Min(e[1].Length, e[2].Length) < 1e-8 * Math.Max(e[1].Length, e[2].Length))
+      if (n.Length < 1e-14 * Math.Max(1e-300, e[1].Length * e[2].Length) || n.Length == 0)
       {
-        // Singular point (e.g. a pole, where one derivative is only rounding): step a little into the domain.
+        // Singular point with no limit there: step a little into the domain.
         double du = 1e-6 * (Hi(0) - Lo(0)), dv = 1e-6 * (Hi(1) - Lo(1));
         double uu = u + (u + du <= Hi(0) ? du : -du), vv = v + (v + dv <= Hi(1) ? dv : -dv);
         GV[] f = Es(uu, vv, 1);
@@ -72,9 +82,9 @@ namespace RMA.OpenNURBS
 
     public bool FrameAt(double u, double v, ref OnPlane plane)
     {
-      GV[] e = Es(u, v, 1);
-      GV n = Normal(u, v);
-      GV x = e[1].Length > 0 ? e[1] : GV.Cross(e[2], n);
+      GV[] e = Lim(u, v);
+      GV n = Normal(u, v), x = e[1] - n * GV.Dot(e[1], n);
+      if (x.Length == 0) x = GV.Cross(e[2], n);
       GPlane f;
       if (!GPlane.Frame(e[0], x, GV.Cross(n, x), out f)) return false;
       if (plane == null) plane = new OnPlane();
@@ -213,10 +223,16 @@ namespace RMA.OpenNURBS
     public bool Split(int dir, double c, ref OnSurface west_or_south_side, ref OnSurface east_or_north_side)
     {
       if (!IsValid() || c <= Lo(dir) || c >= Hi(dir)) return false;
-      OnNurbsSurface a = ToNurbs(), b = ToNurbs();
-      if (a == null || !a.Sub(dir, Lo(dir), c) || !b.Sub(dir, c, Hi(dir))) return false;
+      OnSurface a = Part(dir, Lo(dir), c), b = Part(dir, c, Hi(dir));
+      if (a == null || b == null) return false;
       west_or_south_side = a; east_or_north_side = b;
       return true;
+    }
+    /// <summary>The surface cut to t0..t1 in direction dir: a NURBS piece, unless the form cuts its own parts.</summary>
+    internal virtual OnSurface Part(int dir, double t0, double t1)
+    {
+      OnNurbsSurface n = ToNurbs();
+      return n != null && n.Sub(dir, t0, t1) ? n : null;
     }
 
     /// <summary>Offset: exact for plane surfaces; other surfaces need the CAD kernel and give Nothing.</summary>
@@ -498,10 +514,11 @@ namespace RMA.OpenNURBS
     {
       if (m_a == null) return null;
       OnNurbsCurve a = m_a.ToNurbs(), b = m_b.ToNurbs();
-      if (a == null || b == null || a.m_is_rat || b.m_is_rat) return null;
+      if (a == null || b == null) return null;
       OnNurbsSurface s = new OnNurbsSurface();
       s.Create(a.m_order, b.m_order, a.m_cv_count, b.m_cv_count);
-      for (int i = 0; i < a.m_cv_count; i++) for (int j = 0; j < b.m_cv_count; j++) s.SetCVPoint(i, j, a.CVPoint(i) + b.CVPoint(j) + m_base, 1);
+      // (sum wi Ni Pi / sum wi Ni) + (sum wj Nj Qj / sum wj Nj): weights wi wj on the points Pi + Qj.
+      for (int i = 0; i < a.m_cv_count; i++) for (int j = 0; j < b.m_cv_count; j++) s.SetCVPoint(i, j, a.CVPoint(i) + b.CVPoint(j) + m_base, a.m_cv[i * 4 + 3] * b.m_cv[j * 4 + 3]);
       s.m_knot[0] = (double[])a.m_knot.Clone(); s.m_knot[1] = (double[])b.m_knot.Clone();
       return s;
     }
@@ -514,87 +531,168 @@ namespace RMA.OpenNURBS
       return r;
     }
     internal override bool SetDomain(int dir, double t0, double t1) { return C(dir) != null && C(dir).SetDomain(t0, t1); }
+    internal override OnSurface Part(int dir, double t0, double t1)
+    {
+      OnSumSurface s = (OnSumSurface)DuplicateSurface();
+      return s.C(dir).Trim(new OnInterval(t0, t1)) ? s : null;
+    }
     public override bool Transform(IOnXform xform)
     {
-      // The sum form survives affine maps: A and the offset are mapped as points, B as a vector curve.
-      GV b0 = m_b.Ev(m_b.T0, 0)[0];
+      // The sum form survives affine maps: A is mapped as points, B and the offset as vectors.
       m_a.Transform(xform);
       OnXform lin = new OnXform(xform);
       lin.m[0, 3] = lin.m[1, 3] = lin.m[2, 3] = 0;
       m_b.Transform(lin);
-      m_base = -m_b.Ev(m_b.T0, 0)[0];
+      m_base = m_base.XformVector(xform);
       return true;
     }
   }
 
   // ---------------------------------------------------------------- revolved forms (onb1's types)
+  /// <summary>A profile curve revolved about an axis: u the angle around it (a0..a1 over u's domain), v the profile's own
+  /// parameter. The profile lies in local coordinates, the axis their z axis; o, x, y, z map them into the world
+  /// (any affine map, so transforms stay exact).</summary>
+  internal class RevSurface : OnSurface
+  {
+    internal OnCurve m_curve;
+    internal double m_a0, m_a1 = 2 * Math.PI, m_t0, m_t1 = 2 * Math.PI;
+    internal GV m_o, m_x, m_y, m_z;
+
+    internal RevSurface(OnCurve profile, GPlane p) { m_curve = profile; m_o = p.O; m_x = p.X; m_y = p.Y; m_z = p.Z; }
+
+    double K() { return (m_a1 - m_a0) / (m_t1 - m_t0); }
+    double Angle(double u) { return m_a0 + (u - m_t0) * K(); }
+    /// <summary>The world map with its x and y turned by the angle a about the axis.</summary>
+    OnXform Map(double a)
+    {
+      double c = Math.Cos(a), s = Math.Sin(a);
+      GV x = m_x * c + m_y * s, y = m_y * c - m_x * s;
+      return new OnXform(new[] { x.X, y.X, m_z.X, m_o.X, x.Y, y.Y, m_z.Y, m_o.Y, x.Z, y.Z, m_z.Z, m_o.Z, 0, 0, 0, 1 });
+    }
+    GV W(GV l) { return m_x * l.X + m_y * l.Y + m_z * l.Z; }
+    internal override void Dom(int dir, out double t0, out double t1) { if (dir == 0) { t0 = m_t0; t1 = m_t1; } else m_curve.Dom(out t0, out t1); }
+    internal override GV[] Ev(double u, double v, int nd)
+    {
+      double a = Angle(u), k = K(), c = Math.Cos(a), s = Math.Sin(a);
+      GV[] e = m_curve.Ev(v, 2);
+      Func<GV, GV> R = p => new GV(p.X * c - p.Y * s, p.X * s + p.Y * c, p.Z), D = p => new GV(-p.X * s - p.Y * c, p.X * c - p.Y * s, 0);
+      GV q = R(e[0]);
+      return new[] { m_o + W(q), W(D(e[0])) * k, W(R(e[1])), W(new GV(-q.X, -q.Y, 0)) * (k * k), W(D(e[1])) * k, W(R(e[2])) };
+    }
+    /// <summary>Spans of at most a quarter turn, as the rational form has.</summary>
+    static List<double> Quarters(double a0, double a1, double t0, double t1)
+    {
+      int n = Math.Max(1, (int)Math.Ceiling((a1 - a0) / (Math.PI / 2) - 1e-9));
+      List<double> l = new List<double>();
+      for (int i = 1; i < n; i++) l.Add(t0 + (t1 - t0) * i / n);
+      return l;
+    }
+    internal override List<double> Breaks(int dir)
+    {
+      OnArcCurve arc = m_curve as OnArcCurve;
+      if (dir == 0) return Quarters(m_a0, m_a1, m_t0, m_t1);
+      return arc != null ? Quarters(arc.m_a0, arc.m_a1, arc.m_t0, arc.m_t1) : m_curve.Breaks(true);
+    }
+    internal override IEnumerable<GV> Hull() { OnNurbsSurface n = ToNurbs(); return n == null ? base.Hull() : n.Hull(); }
+    public override bool IsValid() { return m_curve != null && m_curve.IsValid() && m_t1 > m_t0 && m_a1 > m_a0 && GV.Dot(GV.Cross(m_x, m_y), m_z) != 0; }
+    public override OnSurface DuplicateSurface() { RevSurface r = (RevSurface)MemberwiseClone(); r.m_curve = m_curve.DuplicateCurve(); return r; }
+    internal override OnNurbsSurface ToNurbs()
+    {
+      OnNurbsCurve prof = m_curve.ToNurbs();
+      if (prof == null) return null;
+      OnNurbsSurface n = Rev.Revolve(prof, m_a0, m_a1);
+      n.SetDomain(0, m_t0, m_t1);
+      n.Transform(Map(0));
+      return n;
+    }
+    public override OnCurve IsoCurve(int dir, double c)
+    {
+      if (!IsValid()) return null;
+      OnCurve r = m_curve.DuplicateCurve();
+      double a = dir == 1 ? Angle(c) : 0;
+      if (dir == 0)
+      {
+        // The circle of the profile point at v = c; at a pole it is the point, in the rational form.
+        GV p = m_curve.Ev(c, 0)[0];
+        double rho = Math.Sqrt(p.X * p.X + p.Y * p.Y), f = Math.Atan2(p.Y, p.X);
+        if (rho <= 1e-12 * Math.Max(1.0, m_curve.Scale())) return base.IsoCurve(dir, c);
+        r = new OnArcCurve(new GPlane(new GV(0, 0, p.Z), new GV(1, 0, 0), new GV(0, 1, 0), new GV(0, 0, 1)), rho, m_a0 + f, m_a1 + f);
+        r.SetDomain(m_t0, m_t1);
+      }
+      if (!r.Transform(Map(a))) { r = r.ToNurbs(); r.Transform(Map(a)); }
+      return r;
+    }
+    internal override OnSurface Part(int dir, double t0, double t1)
+    {
+      RevSurface r = (RevSurface)DuplicateSurface();
+      if (dir == 1) return r.m_curve.Trim(new OnInterval(t0, t1)) ? r : null;
+      r.m_a0 = Angle(t0); r.m_a1 = Angle(t1); r.m_t0 = t0; r.m_t1 = t1;
+      return r;
+    }
+    internal override bool SetDomain(int dir, double t0, double t1)
+    {
+      if (dir == 1) return m_curve.SetDomain(t0, t1);
+      if (!(t1 > t0)) return false;
+      m_t0 = t0; m_t1 = t1;
+      return true;
+    }
+    public override bool Transform(IOnXform xform)
+    {
+      m_o = m_o.XformPoint(xform); m_x = m_x.XformVector(xform); m_y = m_y.XformVector(xform); m_z = m_z.XformVector(xform);
+      return true;
+    }
+  }
+
   internal static class Rev
   {
-    /// <summary>Profile revolved a full turn about the axis: u around (0..2pi), v along the profile.</summary>
-    public static OnNurbsSurface Revolve(OnNurbsCurve profile, GV o, GV axis)
+    /// <summary>The profile's rational form revolved about the z axis from angle a0 to a1 (u on a0..a1).</summary>
+    public static OnNurbsSurface Revolve(OnNurbsCurve profile, double a0, double a1)
     {
-      axis = axis.Unit();
-      OnNurbsCurve circ = Conics.Arc(new GPlane(new GV(), new GV(1, 0, 0), new GV(0, 1, 0), new GV(0, 0, 1)), 1, 0, 2 * Math.PI);
+      OnNurbsCurve circ = Conics.Arc(new GPlane(new GV(), new GV(1, 0, 0), new GV(0, 1, 0), new GV(0, 0, 1)), 1, a0, a1);
       OnNurbsSurface s = new OnNurbsSurface();
       s.Create(3, profile.m_order, circ.m_cv_count, profile.m_cv_count);
       for (int j = 0; j < profile.m_cv_count; j++)
       {
         GV p = profile.CVPoint(j);
         double pw = profile.m_cv[j * 4 + 3];
-        GV c = o + axis * GV.Dot(p - o, axis), rx = p - c, ry = GV.Cross(axis, rx);
         for (int i = 0; i < circ.m_cv_count; i++)
         {
           GV q = circ.CVPoint(i);
-          s.SetCVPoint(i, j, c + rx * q.X + ry * q.Y, pw * circ.m_cv[i * 4 + 3]);
+          s.SetCVPoint(i, j, new GV(p.X * q.X - p.Y * q.Y, p.X * q.Y + p.Y * q.X, p.Z), pw * circ.m_cv[i * 4 + 3]);
         }
       }
       s.m_knot[0] = (double[])circ.m_knot.Clone();
       s.m_knot[1] = (double[])profile.m_knot.Clone();
       return s;
     }
-    public static OnNurbsCurve Line(GV a, GV b)
+    /// <summary>An arc of radius r about c in the local xz plane, angles a0..a1 from the x axis towards z.</summary>
+    public static OnArcCurve Arc(double c, double r, double a0, double a1)
     {
-      return new OnLineCurve(a.Pt(), b.Pt()).ToNurbs();
+      return new OnArcCurve(new GPlane(new GV(c, 0, 0), new GV(1, 0, 0), new GV(0, 0, 1), new GV(0, -1, 0)), r, a0, a1);
     }
   }
 
   public partial class IOnSphere
   {
-    public OnSurface RevSurfaceForm()
-    {
-      GPlane p = GPlane.Of(plane);
-      OnNurbsCurve prof = Conics.Arc(new GPlane(p.O, p.X, p.Z, -p.Y), radius, -0.5 * Math.PI, 0.5 * Math.PI);
-      return Rev.Revolve(prof, p.O, p.Z);
-    }
+    public OnSurface RevSurfaceForm() { return new RevSurface(Rev.Arc(0, radius, -0.5 * Math.PI, 0.5 * Math.PI), GPlane.Of(plane)); }
   }
 
   public partial class IOnCone
   {
-    public OnSurface RevSurfaceForm()
-    {
-      GPlane p = GPlane.Of(plane);
-      return Rev.Revolve(Rev.Line(p.O + p.Z * height + p.X * radius, p.O), p.O, p.Z);
-    }
+    public OnSurface RevSurfaceForm() { return new RevSurface(new OnLineCurve(new On3dPoint(radius, 0, height), new On3dPoint(0, 0, 0)), GPlane.Of(plane)); }
   }
 
   public partial class OnCylinder
   {
     public OnSurface RevSurfaceForm()
     {
-      GPlane p = GPlane.Of(circle.plane);
-      GV a = p.O + p.X * circle.radius;
-      return Rev.Revolve(Rev.Line(a + p.Z * height[0], a + p.Z * height[1]), p.O, p.Z);
+      return new RevSurface(new OnLineCurve(new On3dPoint(circle.radius, 0, height[0]), new On3dPoint(circle.radius, 0, height[1])), GPlane.Of(circle.plane));
     }
   }
 
   public partial class IOnTorus
   {
-    public OnSurface RevSurfaceForm()
-    {
-      GPlane p = GPlane.Of(plane);
-      OnNurbsCurve prof = Conics.Arc(new GPlane(p.O + p.X * major_radius, p.X, p.Z, -p.Y), minor_radius, 0, 2 * Math.PI);
-      return Rev.Revolve(prof, p.O, p.Z);
-    }
+    public OnSurface RevSurfaceForm() { return new RevSurface(Rev.Arc(major_radius, minor_radius, 0, 2 * Math.PI), GPlane.Of(plane)); }
   }
 
   public abstract partial class IOnBezierSurface : IOnGeometry

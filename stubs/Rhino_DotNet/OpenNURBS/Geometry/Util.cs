@@ -283,7 +283,8 @@ namespace RMA.OpenNURBS
       double E = GV.Dot(su, su), F = GV.Dot(su, sv), Gg = GV.Dot(sv, sv);
       double L = GV.Dot(GV.Of(Dss), n), M = GV.Dot(GV.Of(Dst), n), Nn = GV.Dot(GV.Of(Dtt), n);
       double det = E * Gg - F * F;
-      if (!(det > 0)) return false;
+      // At a singular point (one derivative only rounding, a pole) the forms can't be divided.
+      if (!(det > 0) || Math.Min(E, Gg) < 1e-16 * Math.Max(E, Gg)) return false;
       gauss = (L * Nn - M * M) / det;
       mean = (E * Nn - 2 * F * M + Gg * L) / (2 * det);
       double disc = Math.Sqrt(Math.Max(0.0, mean * mean - gauss));
