@@ -1,4 +1,5 @@
 using System;
+using System.Linq;
 using RMA.OpenNURBS;
 using Xunit;
 
@@ -31,6 +32,10 @@ namespace CurveComponents.Tests
       cp = new Comp(ClosestPoint, circle).In(0, P(3 * Math.Cos(-0.08), 3 * Math.Sin(-0.08))).Wire(1, circle, 0).Solve();
       Near(2 * Math.PI - 0.08, cp.Out1(1));
       Near(1, cp.Out1(2));
+      // A closed square, one unit of t a side: a point off a side near a corner, and points beside the seam.
+      var square = new Comp("71B5B089-500A-4ea6-81C5-2F960441A0E8").In(0, P(0, 0), P(2, 0), P(2, 2), P(0, 2)).In(1, true);
+      cp = new Comp(ClosestPoint, square).In(0, P(1.98, -3), P(-3, 0.02), P(-5, 0.02)).Wire(1, square, 0).Solve();
+      Assert.Equal(new[] { 0.99, 3.99, 3.99, 3, 3, 5 }, cp.Out(1).Concat(cp.Out(2)).Select(x => Math.Round((double)x, 6)));
 
       Near(10, new Comp(Length).In(0, line).Solve().Out1(0));
     }

@@ -47,6 +47,8 @@ namespace CurveComponents.Tests
       // Control points (0,0) (1,0) (3,0) (3,0): at t = 1/2 the cubic is at (3/8)*1 + (3/8)*3 + (1/8)*3 = 1.875.
       var bz = new Comp("30CE59CE-22A1-49ee-9E21-E6D16B3684A8").In(0, P(0, 0)).In(1, V(1, 0)).In(2, P(3, 0)).In(3, V(0, 0)).Solve();
       Near(3, bz.Out1(1)); Near(P(1.875, 0), ((OnCurve)bz.Out1(0)).PointAt(0.5));
+      // Out along x and back, turning twice (speed 0): the distance run along x.
+      Near(5.2761799, bz.In(1, V(5, 0)).In(2, P(1, 0)).In(3, V(-5, 0)).Solve().Out1(1));
       // Poly arc through (0,0) (1,1) (2,0) then on to (2,-2): a half circle and a tangent line.
       var pa = new Comp("A5E4F966-417E-465d-AFA9-F6607AFEA056").In(0, P(0, 0), P(1, 1), P(2, 0), P(2, -2)).Solve();
       Near(Math.PI + 2, Len(pa.Out1(0)));
@@ -87,11 +89,17 @@ namespace CurveComponents.Tests
     {
       var line = L(P(0, 0), P(10, 0));
       Near(3, Len(new Comp("429CBBA9-55EE-4e84-98EA-876C44DB879A").In(0, line).In(1, new OnInterval(5, 2)).Solve().Out1(0)));
+      OnCurve arc = new Comp("429CBBA9-55EE-4e84-98EA-876C44DB879A").In(0, Circle(2)).In(1, new OnInterval(1, 5)).Solve().Out1(0);
+      Near(8, Len(arc)); Near(P(2 * Math.Cos(1), 2 * Math.Sin(1)), arc.PointAtStart()); Near(P(2 * Math.Cos(5), 2 * Math.Sin(5)), arc.PointAtEnd());
       var sh = new Comp("2AD2A4D4-3DE1-42f6-A4B8-F71835F35710").In(0, line).In(1, 7.0, 3.0).Solve();
       Assert.Equal(new[] { 3.0, 4.0, 3.0 }, sh.Out(0).Cast<OnCurve>().Select(c => Math.Round(Len(c), 6)));
       Assert.Equal("Curve shattering failed", sh.In(1, 20.0).Solve().Errors);
       var cc = new Comp("84627490-0FB2-4498-8138-AD134EE4CB36").In(0, line).In(1, L(P(2, -1), P(2, 3))).Solve();
       Near(P(2, 0), cc.Out1(0)); Near(2, cc.Out1(1)); Near(1, cc.Out1(2));
+      // B lies on the circle A across A's seam: the overlaps run to B's ends and meet at the seam.
+      cc.In(0, Circle(2)).In(1, new OnArcCurve(new OnArc(new OnCircle(new OnPlane(OnPlane.World_xy), 2), new OnInterval(-0.5, 0.5)))).Solve();
+      Assert.Equal(new[] { 0, 0.5, 5.783185, 6.283185 }, cc.Out(1).Select(t => Math.Round((double)t, 6)).OrderBy(t => t));
+      Assert.Equal(new[] { -0.5, 0, 0, 0.5 }, cc.Out(2).Select(t => Math.Round((double)t, 6)).OrderBy(t => t));
       // The line is taken as infinite: the short segment on the x axis still cuts the circle twice.
       var cl = new Comp("9396BE03-8159-43bf-B3E7-2C86C8D04FC0").In(0, Circle(2)).In(1, new OnLine(P(0, 0), P(0.5, 0))).Solve();
       Assert.Equal(new[] { -2.0, 2.0 }, cl.Out(0).Cast<On3dPoint>().Select(p => Math.Round(p.x, 6)).OrderBy(x => x));

@@ -105,12 +105,20 @@ namespace CurveComponents.Tests
     {
       var line = L(P(-2, 0), P(2, 0));
       var circle = new OnArcCurve(new OnCircle(new OnPlane(OnPlane.World_xy), 1));
+      var circle2 = new OnArcCurve(new OnCircle(new OnPlane(OnPlane.World_xy), 2));
+      OnCurve box = new Comp("71B5B089-500A-4ea6-81C5-2F960441A0E8").In(0, P(1, -5), P(5, -5), P(5, 5), P(1, 5)).In(1, true).Solve().Out1(0);
       foreach (string id in new[] { "3092CAF0-7CF9-4885-BCC0-E635D878832A", "26949C81-9B50-43b7-AC49-3203DEB6EEC7" })
       {
         var trim = new Comp(id).In(0, line).In(1, circle).Solve();
         OnCurve inside = trim.Out1(0);
         Near(2, Len(inside));
         Assert.Equal(new[] { 1.0, 1.0 }, trim.Out(1).Cast<OnCurve>().Select(c => Math.Round(Len(c), 6)));
+        // The piece inside lies level with the region's seam; a polyline region cuts a circle where they cross.
+        trim.In(0, L(P(1.9, -3), P(1.9, 3))).In(1, circle2).In(2, new OnPlane(OnPlane.World_xy)).Solve();
+        Assert.Equal(new[] { 1.249, 2.3755, 2.3755 }, trim.Out(0).Concat(trim.Out(1)).Cast<OnCurve>().Select(c => Math.Round(Len(c), 6)));
+        trim.In(0, circle2).In(1, box).Solve();
+        Assert.Equal(new[] { 2.094395, 2.094395, 8.37758 }, trim.Out(0).Concat(trim.Out(1)).Cast<OnCurve>().Select(c => Math.Round(Len(c), 6)));
+        Near(P(1, Math.Sqrt(3)), ((OnCurve)trim.Out(0)[0]).PointAtEnd());
       }
     }
 

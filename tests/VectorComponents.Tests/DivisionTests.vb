@@ -32,6 +32,9 @@ Public Class DivisionTests
       Dim circle = Solve("1E531C08-9C80-46d6-8850-1B50D1DAE69F", New OnArcCurve(New OnCircle(pl, 10)), 1.0)
       Assert.Equal(63, Out(circle, 0).Count) : Near(62 * 2 * Math.Asin(0.05), Out(circle, 2)(62).Value)
     Next
+    ' A closed curve's seam is its start only: a circle r 2 by length π, as by count 4.
+    Dim quarters = Solve("FDC466A9-D3B8-4056-852A-09DBA0F74ACA", New OnArcCurve(New OnCircle(New OnPlane(), 2)), Math.PI)
+    Assert.Equal(4, Out(quarters, 0).Count) : Near(1.5 * Math.PI, Out(quarters, 2)(3).Value)
     For Each id As String In {"1E531C08-9C80-46d6-8850-1B50D1DAE69F", "FDC466A9-D3B8-4056-852A-09DBA0F74ACA"}
       Dim tiny = Solve(id, Line(10), 0.0)
       Assert.Single(tiny.RuntimeWarnings) : Assert.Empty(Out(tiny, 0))

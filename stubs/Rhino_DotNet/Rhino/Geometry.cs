@@ -101,7 +101,7 @@ namespace RMA.Rhino
         int n = (int)Math.Floor(total / length + 1e-9);
         if (n < 1) return false;
         for (int i = 0; i <= n; i++) targets.Add(Math.Min(i * length, total));
-        if (!bIncludeEnd && Math.Abs(targets[targets.Count - 1] - total) < 1e-9 * Math.Max(1.0, total)) targets.RemoveAt(targets.Count - 1);
+        if ((curve.IsClosed() || !bIncludeEnd) && Math.Abs(targets[targets.Count - 1] - total) < 1e-9 * Math.Max(1.0, total)) targets.RemoveAt(targets.Count - 1);
       }
 
       foreach (double s0 in targets)
@@ -334,7 +334,7 @@ namespace RMA.Rhino
       bool inside = false;
       for (int i = 1; i <= 512; i++, ax = bx, ay = by)
       {
-        plane.ClosestPointTo(curve.PointAt(t0 + i * (t1 - t0) / 512), ref bx, ref by);
+        plane.ClosestPointTo(curve.PointAt(i == 512 ? t0 : t0 + i * (t1 - t0) / 512), ref bx, ref by);
         double dx = bx - ax, dy = by - ay, l2 = dx * dx + dy * dy;
         double u = l2 > 0 ? Math.Max(0, Math.Min(1, ((px - ax) * dx + (py - ay) * dy) / l2)) : 0;
         if (Math.Sqrt(Math.Pow(ax + u * dx - px, 2) + Math.Pow(ay + u * dy - py, 2)) <= tolerance) return 2;

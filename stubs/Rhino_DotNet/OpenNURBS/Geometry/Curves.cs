@@ -107,7 +107,11 @@ namespace RMA.OpenNURBS
       for (int i = 0; i + 1 < br.Count; i++)
       {
         double u = Math.Max(a, br[i]), v = Math.Min(b, br[i + 1]);
-        if (v > u) s += G.Integrate(t => Ev(t, 1)[1].Length, u, v, 4);
+        if (!(v > u)) continue;
+        // Halved until within 1e-13 of the span's length or of its distance from the origin (the rounding of its points).
+        Func<double, double> f = t => Ev(t, 1)[1].Length;
+        double w = G.Gauss(f, u, v);
+        s += G.Integrate(f, u, v, w, 1e-13 * Math.Max(w, Ev(u, 0)[0].Length), 30);
       }
       return s;
     }
@@ -167,29 +171,36 @@ namespace RMA.OpenNURBS
     // ---------------------------------------------------------------- closest point
     internal double Closest(GV P, double a, double b)
     {
-      double best = a, bd = double.MaxValue;
-      foreach (double t in Samples(16))
-      {
-        if (t < a || t > b) continue;
-        double d = GV.Dist(Ev(t, 0)[0], P);
-        if (d < bd) { bd = d; best = t; }
-      }
-      // On a whole closed curve the search goes on across the seam; the result is given in the domain.
-      bool wrap = a <= T0 && b >= T1 && IsClosed();
-      double x = best;
-      for (int it = 0; it < 30; it++)
-      {
-        GV[] e = Ev(wrap ? G.Wrap(x, a, b) : x, 2);
-        GV r = e[0] - P;
-        double f = GV.Dot(e[1], r), df = GV.Dot(e[2], r) + GV.Dot(e[1], e[1]);
-        if (df <= 0) break;
-        double nx = wrap ? x - f / df : Math.Min(b, Math.Max(a, x - f / df));
-        if (Math.Abs(nx - x) <= 1e-15 * Math.Max(1.0, Math.Abs(x))) { x = nx; break; }
-        x = nx;
-      }
-      if (wrap) x = G.Wrap(x, a, b);
-      if (GV.Dist(Ev(x, 0)[0], P) > bd) x = best;
-      return x;
+      List<double> s = new List<double> { a }, d = new List<double>(), sp = Breaks(true);
+      foreach (double t in Samples(16)) if (t > a && t < b) s.Add(t);
+      s.Add(b);
+      int k = 0;
+      foreach (double t in s) { d.Add(GV.Dist(Ev(t, 0)[0], P)); if (d[d.Count - 1] < d[k]) k = d.Count - 1; }
+      // The samples either side of the nearest bracket the search (and its start); on a whole closed curve the seam is both ends.
+      List<double[]> br = new List<double[]> { new[] { s[Math.Max(0, k - 1)], s[Math.Min(s.Count - 1, k + 1)], s[k] } };
+      if (a <= T0 && b >= T1 && IsClosed() && (k == 0 || k == s.Count - 1)) br.Add(k == 0 ? new[] { s[s.Count - 2], b, b } : new[] { a, s[1], a });
+      sp.Insert(0, T0); sp.Add(T1);
+      double best = s[k], bd = d[k];
+      // A Newton search kept in each span's part of a bracket, from the part's point nearest the start.
+      foreach (double[] c in br)
+        for (int i = 0; i + 1 < sp.Count; i++)
+        {
+          double lo = Math.Max(c[0], sp[i]), hi = Math.Min(c[1], sp[i + 1]), x = Math.Min(hi, Math.Max(lo, c[2]));
+          if (!(hi > lo)) continue;
+          for (int it = 0; it < 30; it++)
+          {
+            GV[] e = Ev(x, 2);
+            GV r = e[0] - P;
+            double f = GV.Dot(e[1], r), df = GV.Dot(e[2], r) + GV.Dot(e[1], e[1]);
+            if (df <= 0) break;
+            double nx = Math.Min(hi, Math.Max(lo, x - f / df));
+            if (Math.Abs(nx - x) <= 1e-15 * Math.Max(1.0, Math.Abs(x))) { x = nx; break; }
+            x = nx;
+          }
+          double dx = GV.Dist(Ev(x, 0)[0], P);
+          if (dx < bd) { bd = dx; best = x; }
+        }
+      return best;
     }
 
     public bool GetClosestPoint(IOn3dPoint point, ref double t)
@@ -318,9 +329,11 @@ namespace RMA.OpenNURBS
     public OnNurbsCurve NurbsCurve(OnNurbsCurve nurbs_curve, double tolerance, IOnInterval sub_domain)
     {
       if (!IsValid()) return null;
-      OnNurbsCurve n = ToNurbs();
+      // A sub-domain is the curve's own: the curve is trimmed before its NURBS form is made.
+      OnCurve c = DuplicateCurve();
+      if (c == null || sub_domain != null && !c.Trim(sub_domain)) return null;
+      OnNurbsCurve n = c.ToNurbs();
       if (n == null) return null;
-      if (sub_domain != null && !n.Trim(sub_domain)) return null;
       if (nurbs_curve == null) return n;
       nurbs_curve.CopyFrom(n);
       return nurbs_curve;
@@ -875,8 +888,21 @@ namespace RMA.OpenNURBS
         }
         merged.Add(e);
       }
-      foreach (OnX_EVENT e in merged) x.Append(e);
+      foreach (OnX_EVENT e in merged) { if (e.m_overlap) { Part(A, B, e, 0, tol); Part(A, B, e, 1, tol); } x.Append(e); }
       return merged.Count;
+    }
+
+    /// <summary>Carries end k (0 start, 1 end) of an overlap on along A to where A leaves B: A's end, B's end projected onto A, or the parting point.</summary>
+    static void Part(IOnCurve A, IOnCurve B, OnX_EVENT e, int k, double tol)
+    {
+      double h = (k == 0 ? -1 : 1) * (A.T1 - A.T0) / (16 * A.SpanCount()), t = e.m_a[k], n, sb = 0;
+      Func<double, bool> on = u => B.GetClosestPoint(A.Ev(u, 0)[0].Pt(), ref sb) && GV.Dist(B.Ev(sb, 0)[0], A.Ev(u, 0)[0]) <= tol;
+      while ((n = Math.Min(A.T1, Math.Max(A.T0, t + h))) != t && on(n)) t = n;
+      for (int it = 0; it < 60 && n != t; it++) { double m = 0.5 * (t + n); if (on(m)) t = m; else n = m; }
+      on(t);
+      if (t > A.T0 && t < A.T1 && (sb == B.T0 || sb == B.T1)) t = A.Closest(B.Ev(sb, 0)[0], Math.Max(A.T0, t - Math.Abs(h)), Math.Min(A.T1, t + Math.Abs(h)));
+      GV p = A.Ev(t, 0)[0];
+      e.m_a[k] = t; e.m_b[k] = sb; e.m_pointA[k] = p.Pt(); e.m_pointB[k] = B.Ev(sb, 0)[0].Pt();
     }
 
     /// <summary>Distance between segments ab and cd, with the parameters of the closest points.</summary>

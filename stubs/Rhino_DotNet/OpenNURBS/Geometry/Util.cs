@@ -102,16 +102,20 @@ namespace RMA.OpenNURBS
     public static readonly double[] GX = { -0.9602898564975363, -0.7966664774136267, -0.5255324099163290, -0.1834346424956498, 0.1834346424956498, 0.5255324099163290, 0.7966664774136267, 0.9602898564975363 };
     public static readonly double[] GW = { 0.1012285362903763, 0.2223810344533745, 0.3137066458778873, 0.3626837833783620, 0.3626837833783620, 0.3137066458778873, 0.2223810344533745, 0.1012285362903763 };
 
-    /// <summary>Integral of f over [a,b] with 8-point Gauss on n equal parts.</summary>
-    public static double Integrate(Func<double, double> f, double a, double b, int n)
+    /// <summary>Integral of f over [a,b] with 8-point Gauss.</summary>
+    public static double Gauss(Func<double, double> f, double a, double b)
     {
-      double s = 0, h = (b - a) / n;
-      for (int k = 0; k < n; k++)
-      {
-        double c = a + (k + 0.5) * h, r = 0.5 * h;
-        for (int i = 0; i < 8; i++) s += GW[i] * r * f(c + r * GX[i]);
-      }
+      double s = 0, c = 0.5 * (a + b), r = 0.5 * (b - a);
+      for (int i = 0; i < 8; i++) s += GW[i] * r * f(c + r * GX[i]);
       return s;
+    }
+
+    /// <summary>Integral of f over [a,b] whose Gauss value is w: the halves, each halved again until they agree with it to tol (depth times at most).</summary>
+    public static double Integrate(Func<double, double> f, double a, double b, double w, double tol, int depth)
+    {
+      double m = 0.5 * (a + b), l = Gauss(f, a, m), r = Gauss(f, m, b);
+      if (depth <= 0 || Math.Abs(l + r - w) <= tol) return l + r;
+      return Integrate(f, a, m, l, tol, depth - 1) + Integrate(f, m, b, r, tol, depth - 1);
     }
   }
 
