@@ -608,9 +608,10 @@ namespace RMA.OpenNURBS
     public override OnCurve IsoCurve(int dir, double c)
     {
       if (!IsValid()) return null;
-      OnCurve r = m_curve.DuplicateCurve();
-      double a = dir == 1 ? Angle(c) : 0;
-      if (dir == 0)
+      OnCurve r;
+      double a = 0;
+      if (dir == 1) { r = m_curve.DuplicateCurve(); a = Angle(c); }
+      else
       {
         // The circle of the profile point at v = c; at a pole it is the point, in the rational form.
         GV p = m_curve.Ev(c, 0)[0];
