@@ -16,6 +16,11 @@ Public Class AnalysisTests
     c = Solve("Component_BRepVolumeProperties", Out(Solve("Component_Sphere", New OnPlane(P(1000000.0, 1000000.0, 1000000.0), New On3dVector(0, 0, 1)), 2.0), 0)(0))
     Assert.Equal(32 * Math.PI / 3, Out(c, 0)(0).Value, 6)
     AssertPoint(1000000.0, 1000000.0, 1000000.0, Out(c, 1)(0).Point)
+    ' Mirrored in the plane x = 1, the sphere keeps its volume (the kernel flips a mirrored brep, once).
+    Dim mirrored = Out(Solve("Component_Mirror", Out(Solve("Component_Sphere", New OnPlane(OnPlane.World_xy), 2.0), 0)(0), New OnPlane(P(1, 0, 0), New On3dVector(1, 0, 0))), 0)(0)
+    c = Solve("Component_BRepVolumeProperties", mirrored)
+    Assert.Equal(32 * Math.PI / 3, Out(c, 0)(0).Value, 6)
+    AssertPoint(2, 0, 0, Out(c, 1)(0).Point)
     Assert.Contains("not solid", Warnings(Solve("Component_BRepVolumeProperties", Rect().BrepForm())))
   End Sub
 

@@ -28,6 +28,9 @@ Public Class SurfaceTests
     n = Out(c, 1)(1)
     Assert.Equal(-1.0, n.z, 12)
     AssertPoint(0, 0, -1, New On3dPoint(CType(Out(c, 2)(1), OnPlane).zaxis))
+    ' Just below the north pole the normal is the axis, not its reverse.
+    n = Out(Solve("Component_EvaluateSurface", sphere, P(0, Math.PI / 2 - 0.000000001, 0)), 1)(0)
+    Assert.Equal(1.0, n.z, 9)
     ' So too on the NURBS form that Scale NU makes of it, where the u derivative at the pole is only rounding.
     c = Solve("Component_EvaluateSurface", Out(Solve("Component_ScaleNU", sphere, New OnPlane(P(10, 20, 30), New On3dVector(0, 0, 1)), 2.0, 1.0, 1.0), 0)(0), P(2, Math.PI / 2, 0))
     n = Out(c, 1)(0)
@@ -60,6 +63,11 @@ Public Class SurfaceTests
     c = Solve("Component_SurfaceClosestPoint", P(3 * Math.Cos(-0.08), 3 * Math.Sin(-0.08), 1), cylinder)
     AssertPoint(2 * Math.Cos(-0.08), 2 * Math.Sin(-0.08), 1, Out(c, 0)(0).Point)
     Assert.Equal(1.0, Out(c, 2)(0).Value, 9)
+    ' From far off a tilted cone, the nearest point is on its rim (v at its bound), not the nearest sample.
+    Dim cone = Out(Solve("Component_Cone", New OnPlane(P(10, 20, 30), New On3dVector(1, 1, 0), New On3dVector(-1, 1, 1)), 2.0, 4.0), 0)(0)
+    c = Solve("Component_SurfaceClosestPoint", P(-90, 20, 30), cone)
+    AssertPoint(8.1742581416, 19.6348516283, 30.7302967433, Out(c, 0)(0).Point)
+    Assert.Equal(98.1776534061, Out(c, 2)(0).Value, 9)
   End Sub
 
   ' Points of the surface sampled over its domain.

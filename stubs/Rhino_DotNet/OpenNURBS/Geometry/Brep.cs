@@ -333,9 +333,6 @@ namespace RMA.OpenNURBS
       foreach (OnSurface s in m_S) ok &= s.Transform(xform);
       foreach (OnCurve c in m_C3) ok &= c.Transform(xform);
       foreach (OnBrepVertex v in m_V) v.point = GV.Of(v.point).XformPoint(xform).Pt();
-      double[,] m = xform.m;
-      double det = m[0, 0] * (m[1, 1] * m[2, 2] - m[1, 2] * m[2, 1]) - m[0, 1] * (m[1, 0] * m[2, 2] - m[1, 2] * m[2, 0]) + m[0, 2] * (m[1, 0] * m[2, 1] - m[1, 1] * m[2, 0]);
-      if (det < 0) Flip();
       return ok;
     }
     public bool Translate(IOn3dVector delta) { OnXform x = new OnXform(); x.Translation(delta); return Transform(x); }

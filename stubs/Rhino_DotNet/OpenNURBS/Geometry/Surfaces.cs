@@ -39,13 +39,13 @@ namespace RMA.OpenNURBS
     }
     public On3dPoint PointAt(double u, double v) { return Es(u, v, 0)[0].Pt(); }
 
-    /// <summary>Es(u, v, 2), where a first derivative is only rounding (a pole) with its limit a step into the domain
-    /// (the mixed derivative, turned to the step's side).</summary>
+    /// <summary>Es(u, v, 2), where a first derivative is only rounding (a pole) with its limit from inside the domain
+    /// (the mixed derivative, turned away from the pole's end: the nearer end of the domain).</summary>
     internal GV[] Lim(double u, double v)
     {
       GV[] e = Es(u, v, 2);
-      if (e[1].Length < 1e-8 * e[2].Length) e[1] = e[4] * (v < Hi(1) ? 1 : -1);
-      else if (e[2].Length < 1e-8 * e[1].Length) e[2] = e[4] * (u < Hi(0) ? 1 : -1);
+      if (e[1].Length < 1e-8 * e[2].Length) e[1] = e[4] * (v - Lo(1) <= Hi(1) - v ? 1 : -1);
+      else if (e[2].Length < 1e-8 * e[1].Length) e[2] = e[4] * (u - Lo(0) <= Hi(0) - u ? 1 : -1);
       return e;
     }
 
@@ -124,13 +124,22 @@ namespace RMA.OpenNURBS
         GV r = e[0] - P;
         double gu = GV.Dot(e[1], r), gv = GV.Dot(e[2], r);
         double huu = GV.Dot(e[1], e[1]) + GV.Dot(e[3], r), huv = GV.Dot(e[1], e[2]) + GV.Dot(e[4], r), hvv = GV.Dot(e[2], e[2]) + GV.Dot(e[5], r);
+        // On a bound that the descent would cross, that parameter is held: the search goes on along the edge.
+        if (!closed[0] && (x <= Lo(0) && gu > 0 || x >= Hi(0) && gu < 0)) { gu = huv = 0; huu = 1; }
+        if (!closed[1] && (y <= Lo(1) && gv > 0 || y >= Hi(1) && gv < 0)) { gv = huv = 0; hvv = 1; }
         double det = huu * hvv - huv * huv;
-        double sx, sy;
+        double sx, sy, nx = x, ny = y, d = GV.Dist(e[0], P), eps = 1e-14 * (1 + Math.Abs(x) + Math.Abs(y));
         if (det > 1e-300 && huu > 0) { sx = (hvv * gu - huv * gv) / det; sy = (huu * gv - huv * gu) / det; }
         else { double l = GV.Dot(e[1], e[1]) + GV.Dot(e[2], e[2]); if (l <= 0) break; sx = gu / l; sy = gv / l; }
-        double nx = closed[0] ? x - sx : Math.Min(Hi(0), Math.Max(Lo(0), x - sx)), ny = closed[1] ? y - sy : Math.Min(Hi(1), Math.Max(Lo(1), y - sy));
-        if (GV.Dist(Ev(W(0, nx), W(1, ny), 0)[0], P) > GV.Dist(e[0], P)) { nx = 0.5 * (x + nx); ny = 0.5 * (y + ny); }
-        bool done = Math.Abs(nx - x) + Math.Abs(ny - y) < 1e-14 * (1 + Math.Abs(x) + Math.Abs(y));
+        // The step is halved until it comes no farther; where none does, the search ends.
+        int k = 0;
+        for (; k < 30; k++, sx *= 0.5, sy *= 0.5)
+        {
+          nx = closed[0] ? x - sx : Math.Min(Hi(0), Math.Max(Lo(0), x - sx)); ny = closed[1] ? y - sy : Math.Min(Hi(1), Math.Max(Lo(1), y - sy));
+          if (Math.Abs(nx - x) + Math.Abs(ny - y) < eps || GV.Dist(Ev(W(0, nx), W(1, ny), 0)[0], P) <= d) break;
+        }
+        if (k == 30) break;
+        bool done = Math.Abs(nx - x) + Math.Abs(ny - y) < eps;
         x = nx; y = ny;
         if (done) break;
       }
