@@ -36,6 +36,10 @@ namespace CurveComponents.Tests
       var square = new Comp("71B5B089-500A-4ea6-81C5-2F960441A0E8").In(0, P(0, 0), P(2, 0), P(2, 2), P(0, 2)).In(1, true);
       cp = new Comp(ClosestPoint, square).In(0, P(1.98, -3), P(-3, 0.02), P(-5, 0.02)).Wire(1, square, 0).Solve();
       Assert.Equal(new[] { 0.99, 3.99, 3.99, 3, 3, 5 }, cp.Out(1).Concat(cp.Out(2)).Select(x => Math.Round((double)x, 6)));
+      // A long side and a short one: the nearest point lies on the long side although the short side's samples lie nearer.
+      var hook = new Comp("71B5B089-500A-4ea6-81C5-2F960441A0E8").In(0, P(-16, 0), P(0, 0), P(0, 0.16));
+      cp = new Comp(ClosestPoint, hook).In(0, P(-0.4, 0.3), P(-0.4, 0.1)).Wire(1, hook, 0).Solve();
+      Assert.Equal(new[] { 0.975, 0.975, 0.3, 0.1 }, cp.Out(1).Concat(cp.Out(2)).Select(x => Math.Round((double)x, 6)));
 
       Near(10, new Comp(Length).In(0, line).Solve().Out1(0));
     }

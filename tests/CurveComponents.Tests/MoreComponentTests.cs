@@ -48,7 +48,10 @@ namespace CurveComponents.Tests
       var bz = new Comp("30CE59CE-22A1-49ee-9E21-E6D16B3684A8").In(0, P(0, 0)).In(1, V(1, 0)).In(2, P(3, 0)).In(3, V(0, 0)).Solve();
       Near(3, bz.Out1(1)); Near(P(1.875, 0), ((OnCurve)bz.Out1(0)).PointAt(0.5));
       // Out along x and back, turning twice (speed 0): the distance run along x.
-      Near(5.2761799, bz.In(1, V(5, 0)).In(2, P(1, 0)).In(3, V(-5, 0)).Solve().Out1(1));
+      double at0 = bz.In(1, V(5, 0)).In(2, P(1, 0)).In(3, V(-5, 0)).Solve().Out1(1);
+      Near(5.2761799, at0);
+      // Moved to (1e6, 1e6) it keeps that length, to the rounding of its points.
+      Assert.Equal(at0, (double)bz.In(0, P(1e6, 1e6)).In(2, P(1e6 + 1, 1e6)).Solve().Out1(1), 10);
       // Poly arc through (0,0) (1,1) (2,0) then on to (2,-2): a half circle and a tangent line.
       var pa = new Comp("A5E4F966-417E-465d-AFA9-F6607AFEA056").In(0, P(0, 0), P(1, 1), P(2, 0), P(2, -2)).Solve();
       Near(Math.PI + 2, Len(pa.Out1(0)));
@@ -100,6 +103,14 @@ namespace CurveComponents.Tests
       cc.In(0, Circle(2)).In(1, new OnArcCurve(new OnArc(new OnCircle(new OnPlane(OnPlane.World_xy), 2), new OnInterval(-0.5, 0.5)))).Solve();
       Assert.Equal(new[] { 0, 0.5, 5.783185, 6.283185 }, cc.Out(1).Select(t => Math.Round((double)t, 6)).OrderBy(t => t));
       Assert.Equal(new[] { -0.5, 0, 0, 0.5 }, cc.Out(2).Select(t => Math.Round((double)t, 6)).OrderBy(t => t));
+      // Open polylines sharing the edge x = 4 between corners of both: the overlap ends at the corners.
+      const string PolyLine = "71B5B089-500A-4ea6-81C5-2F960441A0E8";
+      cc.In(0, new Comp(PolyLine).In(0, P(0, 0), P(4, 0), P(4, 4), P(0, 4)).Solve().Out1(0)).In(1, new Comp(PolyLine).In(0, P(5, 0), P(4, 0), P(4, 4), P(5, 4)).Solve().Out1(0)).Solve();
+      Assert.Equal(new[] { 1.0, 2.0 }, cc.Out(1).Select(t => Math.Round((double)t, 6)));
+      Near(P(4, 0), (On3dPoint)cc.Out(0)[0]); Near(P(4, 4), (On3dPoint)cc.Out(0)[1]);
+      // Closed squares sharing that edge: B runs it from its seam backwards, so its seam is given as 4, not 0.
+      cc.In(0, new Comp(PolyLine).In(0, P(0, 0), P(4, 0), P(4, 4), P(0, 4)).In(1, true).Solve().Out1(0)).In(1, new Comp(PolyLine).In(0, P(4, 0), P(8, 0), P(8, 4), P(4, 4)).In(1, true).Solve().Out1(0)).Solve();
+      Assert.Equal(new[] { 1.0, 2.0, 4.0, 3.0 }, cc.Out(1).Concat(cc.Out(2)).Select(t => Math.Round((double)t, 6)));
       // The line is taken as infinite: the short segment on the x axis still cuts the circle twice.
       var cl = new Comp("9396BE03-8159-43bf-B3E7-2C86C8D04FC0").In(0, Circle(2)).In(1, new OnLine(P(0, 0), P(0.5, 0))).Solve();
       Assert.Equal(new[] { -2.0, 2.0 }, cl.Out(0).Cast<On3dPoint>().Select(p => Math.Round(p.x, 6)).OrderBy(x => x));

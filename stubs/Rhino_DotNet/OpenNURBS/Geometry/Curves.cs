@@ -108,10 +108,11 @@ namespace RMA.OpenNURBS
       {
         double u = Math.Max(a, br[i]), v = Math.Min(b, br[i + 1]);
         if (!(v > u)) continue;
-        // Halved until within 1e-13 of the span's length or of its distance from the origin (the rounding of its points).
+        // Halved until within 1e-13 of the span's length, and no finer than a tenth of the rounding of its points
+        // (2.2e-16 of their distance from the origin), which bounds the work far out.
         Func<double, double> f = t => Ev(t, 1)[1].Length;
         double w = G.Gauss(f, u, v);
-        s += G.Integrate(f, u, v, w, 1e-13 * Math.Max(w, Ev(u, 0)[0].Length), 30);
+        s += G.Integrate(f, u, v, w, 1e-13 * w + 2.2e-17 * Ev(u, 0)[0].Length, 30);
       }
       return s;
     }
@@ -171,35 +172,40 @@ namespace RMA.OpenNURBS
     // ---------------------------------------------------------------- closest point
     internal double Closest(GV P, double a, double b)
     {
-      List<double> s = new List<double> { a }, d = new List<double>(), sp = Breaks(true);
-      foreach (double t in Samples(16)) if (t > a && t < b) s.Add(t);
-      s.Add(b);
-      int k = 0;
-      foreach (double t in s) { d.Add(GV.Dist(Ev(t, 0)[0], P)); if (d[d.Count - 1] < d[k]) k = d.Count - 1; }
-      // The samples either side of the nearest bracket the search (and its start); on a whole closed curve the seam is both ends.
-      List<double[]> br = new List<double[]> { new[] { s[Math.Max(0, k - 1)], s[Math.Min(s.Count - 1, k + 1)], s[k] } };
-      if (a <= T0 && b >= T1 && IsClosed() && (k == 0 || k == s.Count - 1)) br.Add(k == 0 ? new[] { s[s.Count - 2], b, b } : new[] { a, s[1], a });
+      List<double> sp = Breaks(true);
       sp.Insert(0, T0); sp.Add(T1);
-      double best = s[k], bd = d[k];
-      // A Newton search kept in each span's part of a bracket, from the part's point nearest the start.
-      foreach (double[] c in br)
-        for (int i = 0; i + 1 < sp.Count; i++)
+      double best = a, bd = GV.Dist(Ev(a, 0)[0], P);
+      // Each span's part of a..b on its own (a short span's samples lie closer together than a long one's), sampled 16
+      // times a span, its ends included: each sample no farther than its neighbours brackets a search with them.
+      for (int i = 0; i + 1 < sp.Count; i++)
+      {
+        double lo = Math.Max(a, sp[i]), hi = Math.Min(b, sp[i + 1]);
+        if (!(hi > lo)) continue;
+        List<double> s = new List<double> { lo }, d = new List<double>();
+        for (int k = 1; k < 16; k++) { double t = sp[i] + (sp[i + 1] - sp[i]) * k / 16; if (t > lo && t < hi) s.Add(t); }
+        s.Add(hi);
+        foreach (double t in s) d.Add(GV.Dist(Ev(t, 0)[0], P));
+        for (int k = 0; k < s.Count; k++)
         {
-          double lo = Math.Max(c[0], sp[i]), hi = Math.Min(c[1], sp[i + 1]), x = Math.Min(hi, Math.Max(lo, c[2]));
-          if (!(hi > lo)) continue;
+          if (k > 0 && d[k - 1] < d[k] || k + 1 < s.Count && d[k + 1] < d[k]) continue;
+          if (d[k] < bd) { bd = d[k]; best = s[k]; }
+          // A Newton search kept in the bracket, from the sample, or from the bracket's middle where the sample is the
+          // part's end (evaluated there, the derivative can be the next span's).
+          double l = s[Math.Max(0, k - 1)], h = s[Math.Min(s.Count - 1, k + 1)], x = k == 0 || k == s.Count - 1 ? 0.5 * (l + h) : s[k];
           for (int it = 0; it < 30; it++)
           {
             GV[] e = Ev(x, 2);
             GV r = e[0] - P;
             double f = GV.Dot(e[1], r), df = GV.Dot(e[2], r) + GV.Dot(e[1], e[1]);
             if (df <= 0) break;
-            double nx = Math.Min(hi, Math.Max(lo, x - f / df));
+            double nx = Math.Min(h, Math.Max(l, x - f / df));
             if (Math.Abs(nx - x) <= 1e-15 * Math.Max(1.0, Math.Abs(x))) { x = nx; break; }
             x = nx;
           }
           double dx = GV.Dist(Ev(x, 0)[0], P);
           if (dx < bd) { bd = dx; best = x; }
         }
+      }
       return best;
     }
 
@@ -317,10 +323,17 @@ namespace RMA.OpenNURBS
         GV[] l = Ev(b - eps, 1), r = Ev(b + eps, 1);
         // C0: a gap in position (both sides carried to b); otherwise a kink in the tangent.
         if (c == IOn.continuity.C0_continuous || c == IOn.continuity.unknown_continuity) { if (GV.Dist(l[0] + l[1] * eps, r[0] - r[1] * eps) > Tol()) { t = b; return true; } continue; }
-        if (GV.Dist(l[1].Unit(), r[1].Unit()) > 1e-6) { t = b; return true; }
+        if (Kink(b)) { t = b; return true; }
       }
       if (t1 >= T1 && t0 < T1 && !(IsClosed() && c != IOn.continuity.C0_continuous)) { t = T1; return true; }
       return false;
+    }
+
+    /// <summary>True where the tangent turns at b (a break).</summary>
+    internal bool Kink(double b)
+    {
+      double eps = 1e-8 * Math.Max(1e-300, T1 - T0);
+      return GV.Dist(Ev(b - eps, 1)[1].Unit(), Ev(b + eps, 1)[1].Unit()) > 1e-6;
     }
 
     // ---------------------------------------------------------------- NURBS form
@@ -892,7 +905,8 @@ namespace RMA.OpenNURBS
       return merged.Count;
     }
 
-    /// <summary>Carries end k (0 start, 1 end) of an overlap on along A to where A leaves B: A's end, B's end projected onto A, or the parting point.</summary>
+    /// <summary>Carries end k (0 start, 1 end) of an overlap on along A to where A leaves B: A's end, B's end or kink projected
+    /// onto A, A's kink, or the parting point.</summary>
     static void Part(IOnCurve A, IOnCurve B, OnX_EVENT e, int k, double tol)
     {
       double h = (k == 0 ? -1 : 1) * (A.T1 - A.T0) / (16 * A.SpanCount()), t = e.m_a[k], n, sb = 0;
@@ -900,7 +914,25 @@ namespace RMA.OpenNURBS
       while ((n = Math.Min(A.T1, Math.Max(A.T0, t + h))) != t && on(n)) t = n;
       for (int it = 0; it < 60 && n != t; it++) { double m = 0.5 * (t + n); if (on(m)) t = m; else n = m; }
       on(t);
-      if (t > A.T0 && t < A.T1 && (sb == B.T0 || sb == B.T1)) t = A.Closest(B.Ev(sb, 0)[0], Math.Max(A.T0, t - Math.Abs(h)), Math.Min(A.T1, t + Math.Abs(h)));
+      if (t > A.T0 && t < A.T1)
+      {
+        double t0 = t;
+        // The curves part at an end or kink of B (its point projected onto A), else at a kink of A on B within the last step.
+        if (sb == B.T0 || sb == B.T1 || B.Breaks(false).Contains(sb) && B.Kink(sb)) t = A.Closest(B.Ev(sb, 0)[0], Math.Max(A.T0, t - Math.Abs(h)), Math.Min(A.T1, t + Math.Abs(h)));
+        else
+        {
+          foreach (double c in A.Breaks(false))
+            if ((c - t0) * h <= 0 && Math.Abs(c - t0) < Math.Abs(h) && (t == t0 || Math.Abs(c - t0) < Math.Abs(t - t0)) && A.Kink(c) && on(c)) t = c;
+          on(t);
+        }
+      }
+      // B's seam is given as the end of B's domain that the overlap comes from.
+      if ((sb == B.T0 || sb == B.T1) && B.IsClosed())
+      {
+        double si = 0;
+        B.GetClosestPoint(A.Ev(t - Math.Sign(h) * Math.Min(Math.Abs(h), 0.5 * Math.Abs(e.m_a[1] - e.m_a[0])), 0)[0].Pt(), ref si);
+        sb = si - B.T0 < B.T1 - si ? B.T0 : B.T1;
+      }
       GV p = A.Ev(t, 0)[0];
       e.m_a[k] = t; e.m_b[k] = sb; e.m_pointA[k] = p.Pt(); e.m_pointB[k] = B.Ev(sb, 0)[0].Pt();
     }

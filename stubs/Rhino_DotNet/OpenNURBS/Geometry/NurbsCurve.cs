@@ -68,8 +68,8 @@ namespace RMA.OpenNURBS
       return ders;
     }
 
-    /// <summary>Homogeneous derivatives (dim values each) up to nd.</summary>
-    public static double[][] EvalH(double[] cv, int dim, int n, int p, double[] K, double t, int nd)
+    /// <summary>Homogeneous derivatives (dim values each) up to nd; with an origin o (dim 4), of the control points less o.</summary>
+    public static double[][] EvalH(double[] cv, int dim, int n, int p, double[] K, double t, int nd, double[] o = null)
     {
       double[] U = Full(K);
       int k = Span(U, n, p, t);
@@ -83,7 +83,7 @@ namespace RMA.OpenNURBS
         for (int j = 0; j <= p; j++)
         {
           int ci = (k - p + j) * dim;
-          for (int c = 0; c < dim; c++) r[d][c] += B[d, j] * cv[ci + c];
+          for (int c = 0; c < dim; c++) r[d][c] += B[d, j] * (o == null || c == 3 ? cv[ci + c] : cv[ci + c] - o[c] * cv[ci + 3]);
         }
       }
       return r;
@@ -263,7 +263,12 @@ namespace RMA.OpenNURBS
 
     internal override GV[] Ev(double t, int nd)
     {
-      return Nurbs.Rational(Nurbs.EvalH(m_cv, 4, m_cv_count, Degree, m_knot, t, nd), nd);
+      // Summed about the first control point, so that far from the origin the derivatives keep the curve's own precision.
+      double w = m_cv[3] == 0 ? 1 : m_cv[3];
+      double[] o = { m_cv[0] / w, m_cv[1] / w, m_cv[2] / w };
+      GV[] r = Nurbs.Rational(Nurbs.EvalH(m_cv, 4, m_cv_count, Degree, m_knot, t, nd, o), nd);
+      r[0] = r[0] + new GV(o[0], o[1], o[2]);
+      return r;
     }
 
     internal override List<double> Breaks(bool all)
