@@ -111,6 +111,15 @@ namespace CurveComponents.Tests
       // Closed squares sharing that edge: B runs it from its seam backwards, so its seam is given as 4, not 0.
       cc.In(0, new Comp(PolyLine).In(0, P(0, 0), P(4, 0), P(4, 4), P(0, 4)).In(1, true).Solve().Out1(0)).In(1, new Comp(PolyLine).In(0, P(4, 0), P(8, 0), P(8, 4), P(4, 4)).In(1, true).Solve().Out1(0)).Solve();
       Assert.Equal(new[] { 1.0, 2.0, 4.0, 3.0 }, cc.Out(1).Concat(cc.Out(2)).Select(t => Math.Round((double)t, 6)));
+      // B is A started at (4,0): B's parameter wraps round at its seam inside the overlap, which is cut in two there.
+      cc.In(1, new Comp(PolyLine).In(0, P(4, 0), P(4, 4), P(0, 4), P(0, 0)).In(1, true).Solve().Out1(0)).Solve();
+      Assert.Equal(new[] { 0.0, 1.0, 1.0, 4.0, 3.0, 4.0, 0.0, 3.0 }, cc.Out(1).Concat(cc.Out(2)).Select(t => Math.Round((double)t, 6)));
+      // B meets the closed A at A's seam and runs on along A's last edge: one overlap, no point event at A's start.
+      cc.In(1, new Comp(PolyLine).In(0, P(-2, 0), P(0, 0), P(0, 2)).Solve().Out1(0)).Solve();
+      Assert.Equal(new[] { 3.5, 4.0, 2.0, 1.0 }, cc.Out(1).Concat(cc.Out(2)).Select(t => Math.Round((double)t, 6)));
+      // B leaves the line A at shallow corners: the overlap ends at them, not where B is a tolerance off A.
+      cc.In(0, L(P(0, 0), P(10, 0))).In(1, new Comp(PolyLine).In(0, P(-2, 1), P(3, 0), P(7, 0), P(9, 1)).Solve().Out1(0)).Solve();
+      Assert.Equal(new[] { 3.0, 7.0, 1.0, 2.0 }, cc.Out(1).Concat(cc.Out(2)).Select(t => Math.Round((double)t, 6)));
       // The line is taken as infinite: the short segment on the x axis still cuts the circle twice.
       var cl = new Comp("9396BE03-8159-43bf-B3E7-2C86C8D04FC0").In(0, Circle(2)).In(1, new OnLine(P(0, 0), P(0.5, 0))).Solve();
       Assert.Equal(new[] { -2.0, 2.0 }, cl.Out(0).Cast<On3dPoint>().Select(p => Math.Round(p.x, 6)).OrderBy(x => x));

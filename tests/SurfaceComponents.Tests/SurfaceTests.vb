@@ -51,13 +51,18 @@ Public Class SurfaceTests
     c = Solve("Component_BRepClosestPoint", P(1, 9, 3), box.BRep)
     AssertPoint(1, 4, 3, Out(c, 0)(0).Point)
     Assert.Equal(5.0, Out(c, 1)(0).Value, 9)
-    ' A sphere and a cylinder (radius 2) from their components: points just before the seam and over the pole.
-    Dim sphere As OnSurface = Out(Solve("Component_Sphere", New OnPlane(OnPlane.World_xy), 2.0), 0)(0).Surface
-    For Each q As On3dPoint In {P(3 * Math.Cos(-0.09), 3 * Math.Sin(-0.09), 0.3), P(-0.05, -0.01, 3)}
-      Dim r As Double = q.DistanceTo(P(0, 0, 0))
-      c = Solve("Component_SurfaceClosestPoint", q, sphere)
-      AssertPoint(2 * q.x / r, 2 * q.y / r, 2 * q.z / r, Out(c, 0)(0).Point)
-      Assert.Equal(r - 2, Out(c, 2)(0).Value, 9)
+    ' A sphere and a cylinder (radius 2) from their components: points just before the seam and over the pole. Far off,
+    ' where the distance is rounded, the search still goes on to the exact point.
+    For Each o As On3dPoint In {P(0, 0, 0), P(100000.0, 0, 0)}
+      Dim sphere As OnSurface = Out(Solve("Component_Sphere", New OnPlane(o, New On3dVector(0, 0, 1)), 2.0), 0)(0).Surface
+      For Each q As On3dPoint In {P(3 * Math.Cos(-0.09), 3 * Math.Sin(-0.09), 0.3), P(-0.05, -0.01, 3)}
+        Dim r As Double = q.DistanceTo(P(0, 0, 0))
+        c = Solve("Component_SurfaceClosestPoint", P(o.x + q.x, q.y, q.z), sphere)
+        AssertPoint(o.x + 2 * q.x / r, 2 * q.y / r, 2 * q.z / r, Out(c, 0)(0).Point)
+        Assert.Equal(2 * q.y / r, Out(c, 0)(0).Point.y, 9)
+        Assert.Equal(2 * q.z / r, Out(c, 0)(0).Point.z, 9)
+        Assert.Equal(r - 2, Out(c, 2)(0).Value, 9)
+      Next
     Next
     Dim cylinder As OnSurface = Out(Solve("Component_Cylinder", New OnPlane(OnPlane.World_xy), 2.0, 5.0), 0)(0).Surface
     c = Solve("Component_SurfaceClosestPoint", P(3 * Math.Cos(-0.08), 3 * Math.Sin(-0.08), 1), cylinder)

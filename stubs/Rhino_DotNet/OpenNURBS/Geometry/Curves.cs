@@ -901,8 +901,42 @@ namespace RMA.OpenNURBS
         }
         merged.Add(e);
       }
-      foreach (OnX_EVENT e in merged) { if (e.m_overlap) { Part(A, B, e, 0, tol); Part(A, B, e, 1, tol); } x.Append(e); }
-      return merged.Count;
+      foreach (OnX_EVENT e in merged) if (e.m_overlap) { Part(A, B, e, 0, tol); Part(A, B, e, 1, tol); }
+      int n = 0;
+      foreach (OnX_EVENT e in merged)
+      {
+        // A point at an overlap's end is that end (a closed A's seam sorts them apart).
+        if (!e.m_overlap && merged.Exists(o => o.m_overlap && (GV.Dist(GV.Of(o.m_pointA[0]), GV.Of(e.m_pointA[0])) <= tol || GV.Dist(GV.Of(o.m_pointA[1]), GV.Of(e.m_pointA[0])) <= tol))) continue;
+        OnX_EVENT s = e.m_overlap && B.IsClosed() ? Seam(A, B, e, tol) : null;
+        x.Append(e); n++;
+        if (s != null) { x.Append(s); n++; }
+      }
+      return n;
+    }
+
+    /// <summary>Where B's seam lies inside an overlap, B's parameter wraps round there: the overlap is cut in two at the seam,
+    /// and the second part is returned.</summary>
+    static OnX_EVENT Seam(IOnCurve A, IOnCurve B, OnX_EVENT e, double tol)
+    {
+      GV q = B.Ev(B.T0, 0)[0];
+      double t = A.Closest(q, e.m_a[0], e.m_a[1]);
+      GV p = A.Ev(t, 0)[0];
+      if (GV.Dist(p, q) > tol || GV.Dist(p, GV.Of(e.m_pointA[0])) <= tol || GV.Dist(p, GV.Of(e.m_pointA[1])) <= tol) return null;
+      double s = SeamEnd(A, B, t - Math.Min((A.T1 - A.T0) / (16 * A.SpanCount()), 0.5 * (t - e.m_a[0])));
+      OnX_EVENT f = new OnX_EVENT();
+      f.m_overlap = true;
+      f.m_a[0] = t; f.m_b[0] = B.T0 + B.T1 - s; f.m_pointA[0] = p.Pt(); f.m_pointB[0] = q.Pt();
+      f.m_a[1] = e.m_a[1]; f.m_b[1] = e.m_b[1]; f.m_pointA[1] = e.m_pointA[1]; f.m_pointB[1] = e.m_pointB[1];
+      e.m_a[1] = t; e.m_b[1] = s; e.m_pointA[1] = p.Pt(); e.m_pointB[1] = q.Pt();
+      return f;
+    }
+
+    /// <summary>B's seam as the end of B's domain (T0 or T1) nearer B's closest point to A at t.</summary>
+    static double SeamEnd(IOnCurve A, IOnCurve B, double t)
+    {
+      double si = 0;
+      B.GetClosestPoint(A.Ev(t, 0)[0].Pt(), ref si);
+      return si - B.T0 < B.T1 - si ? B.T0 : B.T1;
     }
 
     /// <summary>Carries end k (0 start, 1 end) of an overlap on along A to where A leaves B: A's end, B's end or kink projected
@@ -917,22 +951,26 @@ namespace RMA.OpenNURBS
       if (t > A.T0 && t < A.T1)
       {
         double t0 = t;
-        // The curves part at an end or kink of B (its point projected onto A), else at a kink of A on B within the last step.
+        // The curves part at an end or kink of B (its point projected onto A), else at the nearest kink of A on B, or of B on A
+        // (where B turns off A at a shallow angle), within the last step.
         if (sb == B.T0 || sb == B.T1 || B.Breaks(false).Contains(sb) && B.Kink(sb)) t = A.Closest(B.Ev(sb, 0)[0], Math.Max(A.T0, t - Math.Abs(h)), Math.Min(A.T1, t + Math.Abs(h)));
         else
         {
+          double kb = double.NaN;
           foreach (double c in A.Breaks(false))
             if ((c - t0) * h <= 0 && Math.Abs(c - t0) < Math.Abs(h) && (t == t0 || Math.Abs(c - t0) < Math.Abs(t - t0)) && A.Kink(c) && on(c)) t = c;
+          foreach (double c in B.Breaks(false))
+          {
+            GV q = B.Ev(c, 0)[0];
+            double ta = A.Closest(q, Math.Max(A.T0, t0 - Math.Abs(h)), Math.Min(A.T1, t0 + Math.Abs(h)));
+            if ((ta - t0) * h <= 0 && (t == t0 || Math.Abs(ta - t0) < Math.Abs(t - t0)) && GV.Dist(A.Ev(ta, 0)[0], q) <= tol && B.Kink(c)) { t = ta; kb = c; }
+          }
           on(t);
+          if (!double.IsNaN(kb)) sb = kb;
         }
       }
       // B's seam is given as the end of B's domain that the overlap comes from.
-      if ((sb == B.T0 || sb == B.T1) && B.IsClosed())
-      {
-        double si = 0;
-        B.GetClosestPoint(A.Ev(t - Math.Sign(h) * Math.Min(Math.Abs(h), 0.5 * Math.Abs(e.m_a[1] - e.m_a[0])), 0)[0].Pt(), ref si);
-        sb = si - B.T0 < B.T1 - si ? B.T0 : B.T1;
-      }
+      if ((sb == B.T0 || sb == B.T1) && B.IsClosed()) sb = SeamEnd(A, B, t - Math.Sign(h) * Math.Min(Math.Abs(h), 0.5 * Math.Abs(e.m_a[1] - e.m_a[0])));
       GV p = A.Ev(t, 0)[0];
       e.m_a[k] = t; e.m_b[k] = sb; e.m_pointA[k] = p.Pt(); e.m_pointB[k] = B.Ev(sb, 0)[0].Pt();
     }

@@ -131,12 +131,13 @@ namespace RMA.OpenNURBS
         double sx, sy, nx = x, ny = y, d = GV.Dist(e[0], P), eps = 1e-14 * (1 + Math.Abs(x) + Math.Abs(y));
         if (det > 1e-300 && huu > 0) { sx = (hvv * gu - huv * gv) / det; sy = (huu * gv - huv * gu) / det; }
         else { double l = GV.Dot(e[1], e[1]) + GV.Dot(e[2], e[2]); if (l <= 0) break; sx = gu / l; sy = gv / l; }
-        // The step is halved until it comes no farther; where none does, the search ends.
+        // The step is halved until it comes no farther (within the rounding of the distance far from the origin); where none
+        // does, the search ends.
         int k = 0;
         for (; k < 30; k++, sx *= 0.5, sy *= 0.5)
         {
           nx = closed[0] ? x - sx : Math.Min(Hi(0), Math.Max(Lo(0), x - sx)); ny = closed[1] ? y - sy : Math.Min(Hi(1), Math.Max(Lo(1), y - sy));
-          if (Math.Abs(nx - x) + Math.Abs(ny - y) < eps || GV.Dist(Ev(W(0, nx), W(1, ny), 0)[0], P) <= d) break;
+          if (Math.Abs(nx - x) + Math.Abs(ny - y) < eps || GV.Dist(Ev(W(0, nx), W(1, ny), 0)[0], P) <= d + 1e-15 * (P.Length + e[0].Length)) break;
         }
         if (k == 30) break;
         bool done = Math.Abs(nx - x) + Math.Abs(ny - y) < eps;
