@@ -906,7 +906,7 @@ namespace RMA.OpenNURBS
       foreach (OnX_EVENT e in merged)
       {
         // A point at an overlap's end is that end (a closed A's seam sorts them apart).
-        if (!e.m_overlap && merged.Exists(o => o.m_overlap && (GV.Dist(GV.Of(o.m_pointA[0]), GV.Of(e.m_pointA[0])) <= tol || GV.Dist(GV.Of(o.m_pointA[1]), GV.Of(e.m_pointA[0])) <= tol))) continue;
+        if (!e.m_overlap && merged.Exists(o => o.m_overlap && Array.Exists(o.m_pointA, q => GV.Dist(GV.Of(q), GV.Of(e.m_pointA[0])) <= tol))) continue;
         OnX_EVENT s = e.m_overlap && B.IsClosed() ? Seam(A, B, e, tol) : null;
         x.Append(e); n++;
         if (s != null) { x.Append(s); n++; }
@@ -951,15 +951,16 @@ namespace RMA.OpenNURBS
       if (t > A.T0 && t < A.T1)
       {
         double t0 = t;
+        List<double> bb = B.Breaks(false);
         // The curves part at an end or kink of B (its point projected onto A), else at the nearest kink of A on B, or of B on A
         // (where B turns off A at a shallow angle), within the last step.
-        if (sb == B.T0 || sb == B.T1 || B.Breaks(false).Contains(sb) && B.Kink(sb)) t = A.Closest(B.Ev(sb, 0)[0], Math.Max(A.T0, t - Math.Abs(h)), Math.Min(A.T1, t + Math.Abs(h)));
+        if (sb == B.T0 || sb == B.T1 || bb.Contains(sb) && B.Kink(sb)) t = A.Closest(B.Ev(sb, 0)[0], Math.Max(A.T0, t - Math.Abs(h)), Math.Min(A.T1, t + Math.Abs(h)));
         else
         {
           double kb = double.NaN;
           foreach (double c in A.Breaks(false))
             if ((c - t0) * h <= 0 && Math.Abs(c - t0) < Math.Abs(h) && (t == t0 || Math.Abs(c - t0) < Math.Abs(t - t0)) && A.Kink(c) && on(c)) t = c;
-          foreach (double c in B.Breaks(false))
+          foreach (double c in bb)
           {
             GV q = B.Ev(c, 0)[0];
             double ta = A.Closest(q, Math.Max(A.T0, t0 - Math.Abs(h)), Math.Min(A.T1, t0 + Math.Abs(h)));

@@ -128,16 +128,16 @@ namespace RMA.OpenNURBS
         if (!closed[0] && (x <= Lo(0) && gu > 0 || x >= Hi(0) && gu < 0)) { gu = huv = 0; huu = 1; }
         if (!closed[1] && (y <= Lo(1) && gv > 0 || y >= Hi(1) && gv < 0)) { gv = huv = 0; hvv = 1; }
         double det = huu * hvv - huv * huv;
-        double sx, sy, nx = x, ny = y, d = GV.Dist(e[0], P), eps = 1e-14 * (1 + Math.Abs(x) + Math.Abs(y));
+        double sx, sy, nx = x, ny = y, d = GV.Dist(e[0], P) + 1e-15 * (P.Length + e[0].Length), eps = 1e-14 * (1 + Math.Abs(x) + Math.Abs(y));
         if (det > 1e-300 && huu > 0) { sx = (hvv * gu - huv * gv) / det; sy = (huu * gv - huv * gu) / det; }
         else { double l = GV.Dot(e[1], e[1]) + GV.Dot(e[2], e[2]); if (l <= 0) break; sx = gu / l; sy = gv / l; }
-        // The step is halved until it comes no farther (within the rounding of the distance far from the origin); where none
-        // does, the search ends.
+        // The step is halved until it comes no farther (d holds the rounding of the distance far from the origin); where
+        // none does, the search ends.
         int k = 0;
         for (; k < 30; k++, sx *= 0.5, sy *= 0.5)
         {
           nx = closed[0] ? x - sx : Math.Min(Hi(0), Math.Max(Lo(0), x - sx)); ny = closed[1] ? y - sy : Math.Min(Hi(1), Math.Max(Lo(1), y - sy));
-          if (Math.Abs(nx - x) + Math.Abs(ny - y) < eps || GV.Dist(Ev(W(0, nx), W(1, ny), 0)[0], P) <= d + 1e-15 * (P.Length + e[0].Length)) break;
+          if (Math.Abs(nx - x) + Math.Abs(ny - y) < eps || GV.Dist(Ev(W(0, nx), W(1, ny), 0)[0], P) <= d) break;
         }
         if (k == 30) break;
         bool done = Math.Abs(nx - x) + Math.Abs(ny - y) < eps;
