@@ -6,13 +6,13 @@ cd "$(dirname "$0")"
 export MONO_IOMAP=all PATH="$PWD/stubs/vbnc:$PATH"
 projects=(
   GH_IO/GH_IO.vbproj
-  004_Grasshopper/src/Grasshopper.vbproj
+  Grasshopper/Grasshopper.vbproj
   stubs/CadHost/CadHost.csproj
-  001_CurveComponents/src/CurveComponents.csproj
-  002_VectorComponents/src/VectorComponents.vbproj
-  003_MathComponents/src/MathComponents.vbproj
-  005_SurfaceComponents/src/SurfaceComponents.vbproj
-  006_LinearXForms/src/XformComponents.csproj
+  CurveComponents/CurveComponents.csproj
+  VectorComponents/VectorComponents.vbproj
+  MathComponents/MathComponents.vbproj
+  SurfaceComponents/SurfaceComponents.vbproj
+  XformComponents/XformComponents.csproj
 )
 tests=(tests/*/*.??proj)
 for p in "${projects[@]}" "${tests[@]}"; do
