@@ -420,7 +420,7 @@ Namespace Kernel.Graphs
       Dim x As Single
       Dim t As Single = 0.1F
       Do
-        x = CSng(grp_rect.X + t * grp_rect.Width)
+        x = grp_rect.X + t * grp_rect.Width
         G.DrawLine(grid_pen_light, x, grp_rect.Top, x, grp_rect.Bottom)
         t += 0.1F
       Loop While t <= 0.99F
@@ -428,7 +428,7 @@ Namespace Kernel.Graphs
       Dim y As Single
       Dim u As Single = 0.1F
       Do
-        y = CSng(grp_rect.Y + u * grp_rect.Height)
+        y = grp_rect.Y + u * grp_rect.Height
         G.DrawLine(grid_pen_light, grp_rect.Left, y, grp_rect.Right, y)
         u += 0.1F
       Loop While (u <= 0.99F)
