@@ -43,8 +43,7 @@ Namespace Kernel
     ''' </summary>
     Private Shared Function CreateFont(ByVal family As String, ByVal size As Single, ByVal style As FontStyle) As Font
       Try
-        Dim myFont As Font = New Font(family, size, style)
-        Return myFont
+        Return New Font(family, size, style)
       Catch ex As Exception
         EH_LogServer.AddMessage("Font family: " & family & " is not available on this system", EH_RuntimeMessageType.Warning, "EH_FontServer")
       End Try

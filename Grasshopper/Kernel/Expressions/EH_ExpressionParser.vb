@@ -475,8 +475,7 @@ Namespace Kernel.Expressions
             If (m_ThrowExceptions) Then Return Evaluate_Internal(qHint)
 
             Try
-                Dim vRes As IEH_ParserVariant = Evaluate_Internal(qHint)
-                Return vRes
+                Return Evaluate_Internal(qHint)
             Catch ex As Exception
                 Return New VAR_Null
             End Try
