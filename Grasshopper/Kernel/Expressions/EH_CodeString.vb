@@ -192,7 +192,7 @@ Namespace Kernel.Expressions
             'A double quote pair is skipped and remains part of the current literal.
             'A single quote ends the literal; anything after that quote is not part of this literal.
 
-            If (nCurrentPosition < input.Length - 1) AndAlso input.Chars(nCurrentPosition + 1) = """"c Then
+            If (nCurrentPosition < input.Length - 1) AndAlso input.Chars(nCurrentPosition + 1) = DoubleQuote Then
               ' Both quotes of an escaped pair stay in the literal, and the second one is skipped
               ' so it cannot close the literal.
               nCurrentPosition = nCurrentPosition + 2
