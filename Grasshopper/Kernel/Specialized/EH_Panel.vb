@@ -415,8 +415,8 @@ Namespace Kernel.Specialized
             End If
           End If
 
-          Dim ean As List(Of EH_BorderComponent) = EH_BorderComponent.CreateBorderComponents(Attributes.Extents, 6)
-          For Each bc As EH_BorderComponent In ean
+          Dim brds As List(Of EH_BorderComponent) = EH_BorderComponent.CreateBorderComponents(Attributes.Extents, 6)
+          For Each bc As EH_BorderComponent In brds
             If Not (bc.Region.Contains(e.CanvasLocation)) Then Continue For
             m_Size_Border = New EH_ResizeBorderComponent(bc)
             m_Size_Border.Size_Start(Attributes.Extents, e.CanvasLocation, New Size(40, 20))
@@ -444,8 +444,8 @@ Namespace Kernel.Specialized
             End If
           End If
 
-          Dim ean As List(Of EH_BorderComponent) = EH_BorderComponent.CreateBorderComponents(Attributes.Extents, 6)
-          For Each bc As EH_BorderComponent In ean
+          Dim brds As List(Of EH_BorderComponent) = EH_BorderComponent.CreateBorderComponents(Attributes.Extents, 6)
+          For Each bc As EH_BorderComponent In brds
             If Not (bc.Region.Contains(e.CanvasLocation)) Then Continue For
 
             sender.Cursor = bc.Size_Cursor

@@ -195,14 +195,14 @@ Public shared Function GetModuleHandle( _
     End Function
     Public Function Read(ByVal reader As GH_IO.Serialization.GH_IReader) As Boolean Implements IEH_Goo.Read
       ' Only RGB is kept; any alpha in the stored colours is ignored.
-      Dim mono = reader.GetDrawingColor("diffuse")
+      Dim dif = reader.GetDrawingColor("diffuse")
       Dim amb = reader.GetDrawingColor("ambient")
       Dim ref = reader.GetDrawingColor("reflect")
       Dim tra = reader.GetDrawingColor("refract")
       Dim spc = reader.GetDrawingColor("specular")
       Dim emi = reader.GetDrawingColor("emission")
       ' The existing OnColor instances are updated in place rather than replaced.
-      m_diffuse.SetRGB(mono.R, mono.G, mono.B)
+      m_diffuse.SetRGB(dif.R, dif.G, dif.B)
       m_ambient.SetRGB(amb.R, amb.G, amb.B)
       m_reflection.SetRGB(ref.R, ref.G, ref.B)
       m_transparent.SetRGB(tra.R, tra.G, tra.B)
