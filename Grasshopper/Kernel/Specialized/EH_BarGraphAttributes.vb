@@ -205,7 +205,7 @@ Namespace Kernel.Specialized
 
       Dim x_max As Double = CDbl(m_Owner.Bars(mx_ix).m_count) / CDbl(vData)
       Dim series As Double() = ScaleSeries(x_max)
-      factor = x_max / series(CInt(series.Length - 1))
+      factor = x_max / series(series.Length - 1)
       Return (series)
     End Function
 

@@ -431,7 +431,7 @@ Namespace Kernel.Types
           Return CInt(Me.m_owner.R)
         End Get
         Set(ByVal value_ As Integer)
-          Dim nA As Integer = CInt(value_)
+          Dim nA As Integer = value_
           ' Clamps to [0;255] before FromArgb, so typed values out of range never throw.
           nA = Math.Max(nA, 0)
           nA = Math.Min(nA, 255)
@@ -446,7 +446,7 @@ Namespace Kernel.Types
           Return CInt(Me.m_owner.G)
         End Get
         Set(ByVal value_ As Integer)
-          Dim nA As Integer = CInt(value_)
+          Dim nA As Integer = value_
           nA = Math.Max(nA, 0)
           nA = Math.Min(nA, 255)
           m_owner.Value = Color.FromArgb(CInt(m_owner.A), CInt(m_owner.R), nA, CInt(m_owner.B))
@@ -460,7 +460,7 @@ Namespace Kernel.Types
           Return CInt(Me.m_owner.B)
         End Get
         Set(ByVal value_ As Integer)
-          Dim nA As Integer = CInt(value_)
+          Dim nA As Integer = value_
           nA = Math.Max(nA, 0)
           nA = Math.Min(nA, 255)
           m_owner.Value = Color.FromArgb(CInt(m_owner.A), CInt(m_owner.R), CInt(m_owner.G), nA)
@@ -474,7 +474,7 @@ Namespace Kernel.Types
           Return CInt(Me.m_owner.A)
         End Get
         Set(ByVal value_ As Integer)
-          Dim nA As Integer = CInt(value_)
+          Dim nA As Integer = value_
           nA = Math.Max(nA, 0)
           nA = Math.Min(nA, 255)
           m_owner.Value = Color.FromArgb(nA, CInt(m_owner.R), CInt(m_owner.G), CInt(m_owner.B))

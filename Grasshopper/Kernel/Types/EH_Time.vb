@@ -204,12 +204,12 @@ Namespace Kernel.Types
           Case "TODAY" : Me.m_owner.Value = New DateTime(DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day) : Return True
           ' YESTERDAY and TOMORROW keep the current hour and drop minutes and seconds: at 14:37
           ' they give 14:00 one day earlier or later.
-          Case "YESTERDAY" : Me.m_owner.Value = New DateTime(DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day, DateTime.Now.Hour, 0, 0) : Me.m_owner.Value = CType(Me.m_owner.Value - New TimeSpan(24, 0, 0), DateTime) : Return True
-          Case "TOMORROW" : Me.m_owner.Value = New DateTime(DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day, DateTime.Now.Hour, 0, 0) : Me.m_owner.Value = CType(Me.m_owner.Value + New TimeSpan(24, 0, 0), DateTime) : Return True
+          Case "YESTERDAY" : Me.m_owner.Value = New DateTime(DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day, DateTime.Now.Hour, 0, 0) : Me.m_owner.Value = Me.m_owner.Value - New TimeSpan(24, 0, 0) : Return True
+          Case "TOMORROW" : Me.m_owner.Value = New DateTime(DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day, DateTime.Now.Hour, 0, 0) : Me.m_owner.Value = Me.m_owner.Value + New TimeSpan(24, 0, 0) : Return True
           ' The 5-minute keywords drop the current seconds first, so 10:42:50 becomes 10:37:00 or
           ' 10:47:00.
-          Case "5MINSAGO", "5MINUTESAGO", "5 MINUTES AGO" : Me.m_owner.Value = New DateTime(DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day, DateTime.Now.Hour, DateTime.Now.Minute, 0) : Me.m_owner.Value = CType(Me.m_owner.Value - New TimeSpan(0, 5, 0), DateTime) : Return True
-          Case "5MINSFROMNOW", "5MINUTESFROMNOW", "5 MINUTES FROM NOW" : Me.m_owner.Value = New DateTime(DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day, DateTime.Now.Hour, DateTime.Now.Minute, 0) : Me.m_owner.Value = CType(Me.m_owner.Value + New TimeSpan(0, 5, 0), DateTime) : Return True
+          Case "5MINSAGO", "5MINUTESAGO", "5 MINUTES AGO" : Me.m_owner.Value = New DateTime(DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day, DateTime.Now.Hour, DateTime.Now.Minute, 0) : Me.m_owner.Value = Me.m_owner.Value - New TimeSpan(0, 5, 0) : Return True
+          Case "5MINSFROMNOW", "5MINUTESFROMNOW", "5 MINUTES FROM NOW" : Me.m_owner.Value = New DateTime(DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day, DateTime.Now.Hour, DateTime.Now.Minute, 0) : Me.m_owner.Value = Me.m_owner.Value + New TimeSpan(0, 5, 0) : Return True
           ' Noon of the current day.
           Case "LUNCH", "LUNCHTIME" : Me.m_owner.Value = New DateTime(DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day, 12, 0, 0) : Return True
         End Select
