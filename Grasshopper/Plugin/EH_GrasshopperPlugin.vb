@@ -337,16 +337,16 @@ Namespace Plugin
       Dim DirectoryPath As String = EH_InstanceServer.BaseDirectory
       Dim ComponentsDir As String = DirectoryPath & "\Components"
       Dim CursorsDir As String = DirectoryPath & "\Cursors"
-      Dim SevenBitCursorsDir As String = DirectoryPath & "\Cursors\8bit"
-      Dim FourtyBitCursorsDir As String = DirectoryPath & "\Cursors\32bit"
+      Dim EightBitCursorsDir As String = DirectoryPath & "\Cursors\8bit"
+      Dim ThirtyTwoBitCursorsDir As String = DirectoryPath & "\Cursors\32bit"
       Dim IconsDir As String = DirectoryPath & "\Icons"
 
       ' When every folder exists, return without prompting; the user is only asked when at least
       ' one is missing.
       If IO.Directory.Exists(ComponentsDir) _
          AndAlso IO.Directory.Exists(CursorsDir) _
-         AndAlso IO.Directory.Exists(SevenBitCursorsDir) _
-         AndAlso IO.Directory.Exists(FourtyBitCursorsDir) _
+         AndAlso IO.Directory.Exists(EightBitCursorsDir) _
+         AndAlso IO.Directory.Exists(ThirtyTwoBitCursorsDir) _
          AndAlso IO.Directory.Exists(IconsDir) Then
         Return True
       Else
@@ -378,13 +378,13 @@ Namespace Plugin
           log.m_folderscreated += 1
         End If
 
-        If IO.Directory.Exists(SevenBitCursorsDir) = False Then
-          IO.Directory.CreateDirectory(SevenBitCursorsDir)
+        If IO.Directory.Exists(EightBitCursorsDir) = False Then
+          IO.Directory.CreateDirectory(EightBitCursorsDir)
           log.m_folderscreated += 1
         End If
 
-        If IO.Directory.Exists(FourtyBitCursorsDir) = False Then
-          IO.Directory.CreateDirectory(FourtyBitCursorsDir)
+        If IO.Directory.Exists(ThirtyTwoBitCursorsDir) = False Then
+          IO.Directory.CreateDirectory(ThirtyTwoBitCursorsDir)
           log.m_folderscreated += 1
         End If
 
@@ -411,8 +411,8 @@ Namespace Plugin
       Dim ComponentsDir As String = FolderBase & "\Components"
       Dim IconsDir As String = FolderBase & "\Icons"
       Dim CursorsDir As String = FolderBase & "\Cursors"
-      Dim SevenBitCursorsDir As String = FolderBase & "\Cursors\8bit"
-      Dim FourtyBitCursorsDir As String = FolderBase & "\Cursors\32bit"
+      Dim EightBitCursorsDir As String = FolderBase & "\Cursors\8bit"
+      Dim ThirtyTwoBitCursorsDir As String = FolderBase & "\Cursors\32bit"
 
       'Clean up
       Try
@@ -446,10 +446,10 @@ Namespace Plugin
               ' anything else to the 32bit folder.
               If Data.Length < 3000 Then
                 'this cursor is 8 bit
-                AttemptMoveFile(FilePath, SevenBitCursorsDir, log)
+                AttemptMoveFile(FilePath, EightBitCursorsDir, log)
               Else
                 'this cursor is 32 bit
-                AttemptMoveFile(FilePath, FourtyBitCursorsDir, log)
+                AttemptMoveFile(FilePath, ThirtyTwoBitCursorsDir, log)
               End If
 
 
