@@ -74,9 +74,9 @@ Namespace GUI
       If (rc = System.Windows.Forms.DialogResult.OK) Then
         ' This writes the current filtered page, so only the kinds toggled on are saved (built anew:
         ' under Mono the browser's DocumentText reads back empty).
-        Dim qw As New System.IO.StreamWriter(sfd.FileName)
-        qw.Write(EH_LogServer.CreateHTML(btnInfo.Checked, btnWarnings.Checked, btnErrors.Checked))
-        qw.Close()
+        Dim writer As New System.IO.StreamWriter(sfd.FileName)
+        writer.Write(EH_LogServer.CreateHTML(btnInfo.Checked, btnWarnings.Checked, btnErrors.Checked))
+        writer.Close()
       End If
 
     End Sub

@@ -65,11 +65,11 @@ Public Class EH_MRU_TimeLine
     AddPanel("Time immemorial", DateTime.MinValue, d0)
 
     Me.Controls.Clear()
-    For Each Rom As EH_MRU_SpanPanel In m_span_panels
-      Me.Controls.Add(Rom)
+    For Each spanPanel As EH_MRU_SpanPanel In m_span_panels
+      Me.Controls.Add(spanPanel)
       ' Moving each new panel to index 0 makes the first span created dock at the top, so the
       ' newest span sits at the top.
-      Me.Controls.SetChildIndex(Rom, 0)
+      Me.Controls.SetChildIndex(spanPanel, 0)
     Next
 
   End Sub
@@ -109,9 +109,9 @@ Public Class EH_MRU_TimeLine
       AddHandler nItem.MouseClick, AddressOf Label_MouseClick
 
       ' A date later than the Now used in CreatePanels fits no span and is not shown.
-      For Each Rnt As EH_MRU_SpanPanel In m_span_panels
-        If Rnt.ContainsDate(nDate) Then
-          Rnt.Controls.Add(nItem)
+      For Each spanPanel As EH_MRU_SpanPanel In m_span_panels
+        If spanPanel.ContainsDate(nDate) Then
+          spanPanel.Controls.Add(nItem)
           Exit For
         End If
       Next
