@@ -202,14 +202,14 @@ Public Class EH_ArchiveChunk
     ASSERT_Util.ASSERT(Not x Is Nothing, String.Format("Internal binary buffer of EH_Archive object {0} is null", m_Name))
 
     If x Is Nothing Then
-      iWriter.Write(CInt(0))
+      iWriter.Write(0)
       iLog.Add(New EH_ArchiveMessage(String.Format("Stream of {0} instance is null.", Name()), EH_ArchiveMessageLevel.Error))
     Else
-      iWriter.Write(CInt(x.Length))
+      iWriter.Write(x.Length)
       iWriter.BaseStream.Write(x, 0, x.Length)
     End If
 
-    iWriter.Write(CInt(m_SubChunks.Count))
+    iWriter.Write(m_SubChunks.Count)
     For Each chunk As EH_ArchiveChunk In m_SubChunks
       chunk.WriteToStream(iWriter, iLog)
     Next

@@ -655,7 +655,7 @@ Namespace GUI.Canvas
           ' The transform is saved and put back after the rotated caption, so later drawing is not
           ' rotated.
           Dim m0 As Matrix = G.Transform.Clone
-          Dim m1 As Matrix = CType(m0.Clone, Matrix)
+          Dim m1 As Matrix = m0.Clone
 
           Dim TP As PointF = Me.TextPos
           m1.Translate(TP.X, TP.Y)

@@ -241,7 +241,7 @@ Namespace GUI.Canvas
       G.Transform = tMatrix
       ' Moving the rendering origin with the target keeps hatch and dither patterns fixed to the
       ' canvas while panning.
-      G.RenderingOrigin = New Point(CInt(Target.X), CInt(Target.Y))
+      G.RenderingOrigin = New Point(Target.X, Target.Y)
     End Sub
     ''' <summary>
     ''' Get the rectangle that encompasses the current visible region of the canvas given the clipping rectangle.
@@ -255,16 +255,16 @@ Namespace GUI.Canvas
     ''' (120 - 100) × 0.5 = 10 back.
     ''' </summary>
     Public Function ProjectX(ByVal x As Single) As Single
-      Return CSng(Tx + Zoom * x)
+      Return Tx + Zoom * x
     End Function
     Public Function ProjectY(ByVal y As Single) As Single
-      Return CSng(Ty + Zoom * y)
+      Return Ty + Zoom * y
     End Function
     Public Function UnprojectX(ByVal x As Single) As Single
-      Return CSng(x - Tx) * ZoomInverse
+      Return (x - Tx) * ZoomInverse
     End Function
     Public Function UnprojectY(ByVal y As Single) As Single
-      Return CSng(y - Ty) * ZoomInverse
+      Return (y - Ty) * ZoomInverse
     End Function
     Public Function ProjectPoint(ByVal pt As PointF) As PointF
       Return New PointF(ProjectX(pt.X), ProjectY(pt.Y))
