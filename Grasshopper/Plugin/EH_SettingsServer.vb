@@ -342,26 +342,22 @@ Namespace Plugin
       End Property
       Public ReadOnly Property _Color() As System.Drawing.Color
         Get
-          Dim nR As System.Drawing.Color = CType(val, System.Drawing.Color)
-          Return nR
+          Return CType(val, System.Drawing.Color)
         End Get
       End Property
       Public ReadOnly Property _Size() As System.Drawing.Size
         Get
-          Dim nR As System.Drawing.Size = CType(val, System.Drawing.Size)
-          Return nR
+          Return CType(val, System.Drawing.Size)
         End Get
       End Property
       Public ReadOnly Property _Rectangle() As System.Drawing.Rectangle
         Get
-          Dim nR As System.Drawing.Rectangle = CType(val, System.Drawing.Rectangle)
-          Return nR
+          Return CType(val, System.Drawing.Rectangle)
         End Get
       End Property
       Public ReadOnly Property _Point() As System.Drawing.Point
         Get
-          Dim nR As System.Drawing.Point = CType(val, System.Drawing.Point)
-          Return nR
+          Return CType(val, System.Drawing.Point)
         End Get
       End Property
 

@@ -73,8 +73,7 @@ Public Class EH_NamedView
         Get
             ' Convert.ToInt32 rounds half to even, so 2.5 becomes 2 and 3.5 becomes 4, and it
             ' throws OverflowException outside the Int32 range.
-            Dim _P As Point = New Point(Convert.ToInt32(m_Point.X), Convert.ToInt32(m_Point.Y))
-            Return _P
+            Return New Point(Convert.ToInt32(m_Point.X), Convert.ToInt32(m_Point.Y))
         End Get
     End Property
 
