@@ -26,8 +26,8 @@ Partial Public Class EH_DefinitionEditor
         m_PasteOffset += 10
         io.Definition.TranslateObjects(New Drawing.Size(m_PasteOffset, m_PasteOffset), False)
 
-        ' Selected before the merge and after the deselect at 51, so the pasted objects alone end
-        ' up selected.
+        ' Selected before the merge; the DeselectAll below clears only the objects already in the
+        ' active definition, so the pasted objects alone end up selected.
         io.Definition.SelectAll()
         io.Definition.ExpireSolution()
         ' Fresh IDs let the same clipboard contents be merged again next to objects that already
@@ -37,7 +37,7 @@ Partial Public Class EH_DefinitionEditor
         Plugin.EH_InstanceServer.ActiveDefinition.DeselectAll()
         Plugin.EH_InstanceServer.ActiveDefinition.MergeDefinition(io.Definition, True)
         Plugin.EH_InstanceServer.ActiveDefinition.ClearProxySources()
-        ' The pasted objects were expired at 48; this solution computes them.
+        ' The pasted objects were expired above; this solution computes them.
         Plugin.EH_InstanceServer.ActiveDefinition.NewSolution(False, Grasshopper.Kernel.EH_SolutionCause.CanvasEvent)
 
         Plugin.EH_InstanceServer.RegenCanvas()
@@ -118,8 +118,8 @@ Partial Public Class EH_DefinitionEditor
     ''' menu shows.
     ''' </summary>
     Private Sub ViewToolStripMenuItem_DropDownOpening(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuView.DropDownOpening
-        ' These defaults must match the ones in the click handlers at 180 and 189, or the check
-        ' mark would disagree with the setting that is in effect.
+        ' These defaults must match the ones in mnuOpenGLSprites_Click and mnuDeferredRedraw_Click,
+        ' or the check mark would disagree with the setting that is in effect.
         mnuOpenGLSprites.Checked = Plugin.EH_InstanceServer.SettingsServer.GetValue("UseOpenGLExtensions", True)
         mnuDeferredRedraw.Checked = Plugin.EH_InstanceServer.SettingsServer.GetValue("DeferredRedraw", False)
 
