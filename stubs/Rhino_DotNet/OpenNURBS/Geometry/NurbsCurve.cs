@@ -387,7 +387,7 @@ namespace RMA.OpenNURBS
     }
   }
 
-  // ---------------------------------------------------------------- NURBS forms of the conics (onb1's types)
+  // ---------------------------------------------------------------- NURBS forms of the conics (the types of Circles.cs)
 
   internal static class Conics
   {

@@ -558,7 +558,7 @@ namespace RMA.OpenNURBS
     }
   }
 
-  // ---------------------------------------------------------------- revolved forms (onb1's types)
+  // ---------------------------------------------------------------- revolved forms (RevSurface, and RevSurfaceForm of the solids in Solids.cs)
   /// <summary>A profile curve revolved about an axis: u the angle around it (a0..a1 over u's domain), v the profile's own
   /// parameter. The profile lies in local coordinates, the axis their z axis; o, x, y, z map them into the world
   /// (any affine map, so transforms stay exact).</summary>
