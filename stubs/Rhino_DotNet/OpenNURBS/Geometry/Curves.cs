@@ -772,9 +772,8 @@ namespace RMA.OpenNURBS
       }
       List<double> cv = new List<double>(), kn = new List<double>();
       bool rat = false;
-      foreach (OnNurbsCurve n0 in parts)
+      foreach (OnNurbsCurve n in parts)
       {
-        OnNurbsCurve n = n0;
         n.Trim(n.Domain());
         n.RaiseDegree(p);
         rat |= n.m_is_rat;
