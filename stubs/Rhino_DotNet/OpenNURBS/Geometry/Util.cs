@@ -237,7 +237,7 @@ namespace RMA.OpenNURBS
   {
     public static readonly double On_DEGREES_TO_RADIANS = Math.PI / 180.0;
     public static readonly double On_SQRT_EPSILON = 1.490116119385000000e-8;
-    public static readonly double On_ZERO_TOLERANCE = 2.3283064365386962890625e-10;
+    public static readonly double On_ZERO_TOLERANCE = IOn.ZeroTolerance;
     public static readonly On3dVector On_UNSET_VECTOR = new On3dVector(-1.23432101234321e+308, -1.23432101234321e+308, -1.23432101234321e+308);
 
     public static On3dVector ON_CrossProduct(IOn3dVector a, IOn3dVector b) { return GV.Cross(GV.Of(a), GV.Of(b)).Vec(); }
