@@ -12,7 +12,7 @@ using Xunit;
 
 // Creates components as the ribbon does (through the component server), feeds their inputs
 // persistent data, solves them in a definition and reads their outputs.
-static class H
+static class Harness
 {
 	public static IEH_Component Make(EH_Definition def, string guid, params object[] inputs)
 	{

@@ -2,7 +2,7 @@ using System;
 using Grasshopper.Kernel.Types;
 using RMA.OpenNURBS;
 using Xunit;
-using static H;
+using static Harness;
 
 public class LinearXFormTests
 {
@@ -20,7 +20,7 @@ public class LinearXFormTests
 		// Rotate: 90 degrees about world Z (the default plane).
 		Points(Solve("B661519D-43FD-4E5A-B244-D54D9FAE2BDE", Pt(1, 0, 0), Q), 0, 1, 0);
 		// Rotate Axis: 90 degrees about the vertical line through (1,0,0).
-		Points(Solve("55959599-0B44-4333-8427-A73564EA7FFB", Pt(2, 0, 0), Q, new EH_Line(H.P(1, 0, 0), H.P(1, 0, 5))), 1, 1, 0);
+		Points(Solve("55959599-0B44-4333-8427-A73564EA7FFB", Pt(2, 0, 0), Q, new EH_Line(Harness.P(1, 0, 0), Harness.P(1, 0, 5))), 1, 1, 0);
 		// The obsolete Rotate Axis takes start and end points and refuses a zero-length axis.
 		Points(Solve("BEF50D22-E6B3-45FD-B7BE-1C501502186B", Pt(2, 0, 0), Q, Pt(1, 0, 0), Pt(1, 0, 5)), 1, 1, 0);
 		Fails(Solve("BEF50D22-E6B3-45FD-B7BE-1C501502186B", Pt(2, 0, 0), Q, Pt(1, 0, 0), Pt(1, 0, 0)), "Cannot rotate around zero-length axis");
@@ -39,7 +39,7 @@ public class LinearXFormTests
 	public void Mirror_Project_CameraObscura()
 	{
 		// Mirror in the plane x = 1.
-		Points(Solve("A70BDAC1-1ED2-40D3-B687-3437BC150AF0", Pt(3, 2, 1), new EH_Plane(H.P(1, 0, 0), new On3dVector(1, 0, 0))), -1, 2, 1);
+		Points(Solve("A70BDAC1-1ED2-40D3-B687-3437BC150AF0", Pt(3, 2, 1), new EH_Plane(Harness.P(1, 0, 0), new On3dVector(1, 0, 0))), -1, 2, 1);
 		// Project onto the plane z = 5.
 		Points(Solve("24E913C9-7530-436D-B81D-BC3AA27296A4", Pt(1, 2, 3), Plane(0, 0, 5)), 1, 2, 5);
 		// Point mirror through (1,0,0) with factor 2.
@@ -50,7 +50,7 @@ public class LinearXFormTests
 	public void Orient_PlaneToPlane_AndDirection()
 	{
 		// World XY to the plane at (10,0,0) whose x axis is world Y: (1,2,3) -> (10,0,0) + 1*Y - 2*X + 3*Z.
-		EH_Plane target = new EH_Plane(H.P(10, 0, 0), new On3dVector(0, 1, 0), new On3dVector(-1, 0, 0));
+		EH_Plane target = new EH_Plane(Harness.P(10, 0, 0), new On3dVector(0, 1, 0), new On3dVector(-1, 0, 0));
 		Points(Solve("A35811BC-1034-4491-ACB8-608A8CFA27B1", Pt(1, 2, 3), null, target), 8, 1, 3);
 		// Orient Direction: scale by |dB|/|dA| = 1.5 about pA, turn Z onto X, move pA to (5,0,0).
 		string orientDir = "4041BE93-6746-4CDB-AA95-929BFF544FB0";
@@ -69,5 +69,5 @@ public class LinearXFormTests
 		Fails(Solve(shear, Pt(0, 0, 2), null, Pt(0, 0, 0), Pt(1, 0, 1)), "Shear vector is zero-length. Transform is infinite.");
 	}
 
-	static EH_Plane Plane(double x, double y, double z) { return new EH_Plane(H.P(x, y, z), new On3dVector(0, 0, 1)); }
+	static EH_Plane Plane(double x, double y, double z) { return new EH_Plane(Harness.P(x, y, z), new On3dVector(0, 0, 1)); }
 }

@@ -3,7 +3,7 @@ using Grasshopper.Kernel;
 using Grasshopper.Kernel.Types;
 using RMA.OpenNURBS;
 using Xunit;
-using static H;
+using static Harness;
 
 public class MorphTests
 {
