@@ -49,7 +49,7 @@ static class Harness
 
 	public static IList Out(IEH_Component c, int index = 0) { return c.OutputParams[index].VolatileData; }
 
-	/// <summary>Output index holds exactly the given points, in order.</summary>
+	/// <summary>Output 0 holds exactly the given points, in order.</summary>
 	public static void Points(IEH_Component c, params double[] xyz)
 	{
 		IList data = Out(c);
