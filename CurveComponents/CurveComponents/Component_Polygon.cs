@@ -127,7 +127,7 @@ namespace CurveComponents
                 }
             }
 
-            return (OnCurve)pc;
+            return pc;
         }
 
         public override Guid ComponentGuid

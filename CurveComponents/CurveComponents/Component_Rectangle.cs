@@ -147,7 +147,7 @@ namespace CurveComponents
             if (ly != uy) pc.AppendAndMatch(new OnLineCurve(pt6, pt7));
             OnArc arc43 = new OnArc(); arc43.Create(pt7, new On3dVector(0.0, -1.0, 0.0), pt0); pc.AppendAndMatch(new OnArcCurve(arc43));
 
-            return (OnCurve)pc;
+            return pc;
         }
 
         public override Guid ComponentGuid

@@ -185,7 +185,7 @@ namespace CurveComponents
             // curve.
             crv.GetClosestPoint(pts[0], ref t);
 
-            var nCrv = crv.DuplicateCurve() as OnCurve;
+            var nCrv = crv.DuplicateCurve();
             // If moving the seam fails, the original curve is kept instead of the duplicate.
             bool check = nCrv.ChangeClosedCurveSeam(t);
 

@@ -47,7 +47,7 @@ namespace LinearXForms
 			if (!pt.IsValid) return;
 			if (!numscale.IsValid) return;
 
-			IEH_GeometricGoo m = (IEH_GeometricGoo)gmain.DuplicateGeometry();
+			IEH_GeometricGoo m = gmain.DuplicateGeometry();
 
 			double scale = numscale.Value;
 			IOn3dPoint pt_eval = pt.Point;

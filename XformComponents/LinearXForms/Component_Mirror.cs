@@ -43,7 +43,7 @@ namespace LinearXForms
 			if (!gmain.IsValid) return;
 			if (!plane.IsValid) return;
 
-			IEH_GeometricGoo m = (IEH_GeometricGoo)gmain.DuplicateGeometry();
+			IEH_GeometricGoo m = gmain.DuplicateGeometry();
 			OnXform xform = new OnXform();
 			OnPlane pln = (OnPlane)plane;
 			xform.Mirror(pln.origin, pln.zaxis);

@@ -73,7 +73,7 @@ namespace LinearXForms
                 On3dVector pTangentAt = pCurve.Curve.TangentAt(dT);
                 // An infinite line through the closest point along the tangent, so points past the
                 // curve ends still get a perpendicular foot.
-                OnLine pInf = new OnLine(pTest, pTest + (On3dVector)pTangentAt);
+                OnLine pInf = new OnLine(pTest, pTest + pTangentAt);
 
                 // Moving the test point onto the tangent line makes the reflection use the
                 // perpendicular foot on that line instead of the curve point.
@@ -81,7 +81,7 @@ namespace LinearXForms
 
                 // Reflection through the foot point: the result lies the same distance beyond it,
                 // and the reported distance is twice the point-to-line distance.
-                On3dPoint pR = (On3dPoint)pTest + (On3dVector)(pTest - pPoint.Point);
+                On3dPoint pR = pTest + (pTest - pPoint.Point);
 
                 iData.SetData(0, pR);
                 iData.SetData(1, pPoint.Point.DistanceTo(pR));
@@ -90,7 +90,7 @@ namespace LinearXForms
             {
                 // Point reflection through the closest curve point; the reported distance is twice
                 // the point-to-curve distance.
-                On3dPoint pR = (On3dPoint)pTest + (On3dVector)(pTest - pPoint.Point);
+                On3dPoint pR = pTest + (pTest - pPoint.Point);
 
                 iData.SetData(0, pR);
                 iData.SetData(1, pPoint.Point.DistanceTo(pR));

@@ -99,7 +99,7 @@ namespace LinearXForms
             {
                 // Point reflection through the closest point: P(0,0,2) with closest point (0,0,0)
                 // gives (0,0,-2) and a distance of 4.
-                On3dPoint pR = (On3dPoint)pTest + (On3dVector)(pTest - pPoint.Point);
+                On3dPoint pR = pTest + (pTest - pPoint.Point);
 
                 iData.SetData(0, pR);
                 iData.SetData(1, pPoint.Point.DistanceTo(pR));

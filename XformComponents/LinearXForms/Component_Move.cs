@@ -43,7 +43,7 @@ namespace LinearXForms
 			if (!trans.IsValid) return;
 
 			// Translate is applied to the duplicate itself.
-			IEH_GeometricGoo m = (IEH_GeometricGoo)gmain.DuplicateGeometry();
+			IEH_GeometricGoo m = gmain.DuplicateGeometry();
 			m.Translate(trans);
 			iData.SetData(0, m);
 		}
