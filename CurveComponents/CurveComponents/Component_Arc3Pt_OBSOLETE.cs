@@ -30,7 +30,7 @@ namespace CurveComponents
       pManager.Register_CurveParam("Arc", "A", "Resulting arc");
       pManager.Register_PlaneParam("Plane", "P", "Arc plane");
       pManager.Register_DoubleParam("Radius", "R", "Arc radius");
-      ((IEH_ActiveObject)OutputParams[1]).PreviewGeometry = false;
+      OutputParams[1].PreviewGeometry = false;
     }
   
     /// <summary>

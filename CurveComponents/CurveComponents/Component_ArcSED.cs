@@ -27,7 +27,7 @@ namespace CurveComponents
       pManager.Register_ArcParam("Arc", "A", "Resulting arc");
       // As in the three-point arc, the plane output has its preview turned off so it does not
       // clutter the view.
-      pManager.Register_PlaneParam("Plane", "P", "Arc plane"); ((IEH_ActiveObject)OutputParams[1]).PreviewGeometry = false;
+      pManager.Register_PlaneParam("Plane", "P", "Arc plane"); OutputParams[1].PreviewGeometry = false;
       pManager.Register_DoubleParam("Radius", "R", "Arc radius");
     }
     protected override void SolveInstance(EH_Component.EH_IndexList iData)

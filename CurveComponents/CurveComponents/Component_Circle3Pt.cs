@@ -31,7 +31,7 @@ namespace CurveComponents
       pManager.Register_CircleParam("Circle", "C", "Resulting circle");
       pManager.Register_PlaneParam("Plane", "P", "Circle plane");
       pManager.Register_DoubleParam("Radius", "R", "Circle radius");
-      ((IEH_ActiveObject)OutputParams[1]).PreviewGeometry = false;
+      OutputParams[1].PreviewGeometry = false;
     }
 
     protected override void SolveInstance(EH_IndexList iData)

@@ -30,8 +30,8 @@ namespace CurveComponents
       pManager.Register_CurveParam("Ellipse", "E", "Resulting ellipse");
       pManager.Register_PointParam("Focus 1", "F1", "First focus point");
       pManager.Register_PointParam("Focus 2", "F2", "Second focus point");
-      ((IEH_ActiveObject)OutputParams[1]).PreviewGeometry = false;
-      ((IEH_ActiveObject)OutputParams[2]).PreviewGeometry = false;
+      OutputParams[1].PreviewGeometry = false;
+      OutputParams[2].PreviewGeometry = false;
     }
 
     protected override void SolveInstance(EH_IndexList iData)

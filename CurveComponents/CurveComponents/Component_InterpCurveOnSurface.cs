@@ -28,7 +28,7 @@ namespace CurveComponents
             // Only the x and y of each input point are used, as surface u and v; z is ignored.
             pManager.Register_PointParam("UV coordinates", "uv", "{v} coordinates of interpolation points", true);
             pManager.Register_BooleanParam("Closed", "C", "Closed curve", false, false);
-            ((IEH_ActiveObject)InputParams[0]).PreviewGeometry = false;
+            InputParams[0].PreviewGeometry = false;
         }
         protected override void RegisterOutputParams(EH_OutputParamManager pManager)
         {

@@ -41,7 +41,7 @@ namespace CurveComponents
             // point output; preview is switched off below because those coordinates are not a
             // location in model space.
             pManager.Register_PointParam("Param P", "uv", "Parameter {uv} on plane");
-            ((IEH_ActiveObject)OutputParams[2]).PreviewGeometry = false;
+            OutputParams[2].PreviewGeometry = false;
         }
 
         /// <summary>
