@@ -56,31 +56,31 @@ namespace CurveComponents
       // placed at the plane origin.
       if (rad1 == rad2)
       {
-        pA = new On3dPoint(((OnPlane)plane).origin);
-        pB = new On3dPoint(((OnPlane)plane).origin);        
+        pA = new On3dPoint(plane.origin);
+        pB = new On3dPoint(plane.origin);        
       }
       else
       {
         // The distances are measured in world space along the plane axes. That way the foci stay
         // correct even if the axes are not unit length.
-        double d1 = ((OnPlane)plane).origin.DistanceTo(((OnPlane)plane).PointAt(rad1.Value, 0));
-        double d2 = ((OnPlane)plane).origin.DistanceTo(((OnPlane)plane).PointAt(0, rad2.Value));
+        double d1 = plane.origin.DistanceTo(plane.PointAt(rad1.Value, 0));
+        double d2 = plane.origin.DistanceTo(plane.PointAt(0, rad2.Value));
 
         if (rad1.Value > rad2.Value)
         {
           // The focal distance is c = sqrt(a² − b²). For example, radii 5 and 3 put the foci at ±4
           // along the x axis.
           double c = Math.Sqrt(d1 * d1 - d2 * d2);
-          pA = new On3dPoint(((OnPlane)plane).PointAt(-c, 0));
-          pB = new On3dPoint(((OnPlane)plane).PointAt(c, 0));
+          pA = new On3dPoint(plane.PointAt(-c, 0));
+          pB = new On3dPoint(plane.PointAt(c, 0));
         }
         else
         {
           // When the second radius is the larger, the foci lie on the y axis instead. Here pA is
           // placed at +c and pB at −c.
           double c = Math.Sqrt(d2 * d2 - d1 * d1);
-          pA = new On3dPoint(((OnPlane)plane).PointAt(0, c));
-          pB = new On3dPoint(((OnPlane)plane).PointAt(0, -c));
+          pA = new On3dPoint(plane.PointAt(0, c));
+          pB = new On3dPoint(plane.PointAt(0, -c));
         }
       }
 

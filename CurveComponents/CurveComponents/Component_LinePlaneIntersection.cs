@@ -67,11 +67,11 @@ namespace CurveComponents
             // A false result, as for a line parallel to the plane, sets no outputs at all, so all
             // three outputs stay empty together. The t value is on the infinite line, so it can
             // fall outside 0 to 1 when the hit lies beyond the line's end points.
-            if (RMA.OpenNURBS.OnUtil.ON_Intersect((RMA.OpenNURBS.IOnLine)l, (RMA.OpenNURBS.IOnPlane)p, ref t)) {
+            if (RMA.OpenNURBS.OnUtil.ON_Intersect(l, p, ref t)) {
                 // The point is evaluated from t and then projected back onto the plane to get u
                 // and v in the plane's own frame.
-                var pt = ((RMA.OpenNURBS.OnLine)l).PointAt(t);
-                ((RMA.OpenNURBS.OnPlane)p).ClosestPointTo(pt, ref u, ref v);
+                var pt = l.PointAt(t);
+                p.ClosestPointTo(pt, ref u, ref v);
 
                 iData.SetData(0, pt);
                 iData.SetData(1, t);

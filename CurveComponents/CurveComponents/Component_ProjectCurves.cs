@@ -60,7 +60,7 @@ namespace CurveComponents
 
             // A zero vector gives no projection direction; it is caught here so a warning is shown
             // instead of a failure from the core call. Only an exact zero length is rejected.
-            if (((RMA.OpenNURBS.On3dVector)d).Length() == 0) {
+            if (d.Length() == 0) {
                 AddRuntimeMessage(EH_RuntimeMessageLevel.Warning, "Projection vector is zero-length");
                 return;
             }
@@ -75,7 +75,7 @@ namespace CurveComponents
 
             // The tolerance comes from the active Rhino document, which means a document must be
             // open.
-            if (RMA.Rhino.RhUtil.RhinoProjectCurvesToBreps(breps, crvs, (RMA.OpenNURBS.IOn3dVector)d, out pcrvs, out faceIds, out idx, RMA.Rhino.RhUtil.RhinoApp().ActiveDoc().AbsoluteTolerance())) {
+            if (RMA.Rhino.RhUtil.RhinoProjectCurvesToBreps(breps, crvs, d, out pcrvs, out faceIds, out idx, RMA.Rhino.RhUtil.RhinoApp().ActiveDoc().AbsoluteTolerance())) {
                 // Success can still yield no curve array; in that case nothing is output and no
                 // message is raised.
                 if (pcrvs == null)

@@ -80,7 +80,7 @@ namespace LinearXForms
 
             // Both directions must be non-zero: dA is the scale divisor and neither can define a
             // rotation when zero.
-            if (((On3dVector)vA).IsZero() || ((On3dVector)vB).IsZero())
+            if (vA.IsZero() || vB.IsZero())
             {
                 AddRuntimeMessage(EH_RuntimeMessageLevel.Error, "Direction vector is zero-length. No orientation possible.");
                 return;
@@ -95,7 +95,7 @@ namespace LinearXForms
             // Uniform scale about pA by |dB|/|dA|, so the source direction ends up as long as the
             // target; e.g. |dA|=2 and |dB|=3 gives a factor of 1.5. The zero-length check above
             // keeps the divisor nonzero.
-            scale.Scale(ptA.Point, (((On3dVector)vB).Length()) / (((On3dVector)vA).Length()));
+            scale.Scale(ptA.Point, vB.Length() / vA.Length());
 
             // Transform may hand back a new object instead of changing this one; a null result
             // means the previous copy is kept, and the same pattern repeats after each step.
@@ -107,7 +107,7 @@ namespace LinearXForms
             // Scale, then rotate, both about pA, and translate last; pA stays fixed through the
             // first two steps, so the final move by pB - pA lands it exactly on pB.
             OnXform rot = new OnXform();
-            rot.Rotation((On3dVector)vA, (On3dVector)vB, ptA.Point);
+            rot.Rotation(vA, vB, ptA.Point);
 
             touch = workingCopy.Transform(rot);
 

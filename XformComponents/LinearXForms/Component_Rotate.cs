@@ -66,7 +66,7 @@ namespace LinearXForms
             // The plane's z-axis is the rotation axis and its origin the center, so a positive
             // angle turns counter-clockwise when viewed down that normal. The default World XY
             // turns about the global Z axis.
-            xform.Rotation((double)rad, ((OnPlane)plane).zaxis, ((OnPlane)plane).origin);
+            xform.Rotation((double)rad, plane.zaxis, plane.origin);
 
             // Duplicate before transforming so the upstream geometry stays untouched; a null
             // Transform result falls back to the copy.

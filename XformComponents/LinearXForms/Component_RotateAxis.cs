@@ -156,7 +156,7 @@ namespace LinearXForms
             // Tangent gives the line's unit direction from 'from' toward 'to', and the rotation
             // pivots on 'from'; flipping the line reverses the direction of turn for the same
             // angle.
-            xform.Rotation((double)rad, ((OnLine)axis).Tangent(), ((OnLine)axis).from);
+            xform.Rotation((double)rad, axis.Tangent(), axis.from);
 
             IEH_GeometricGoo workingCopy = geometry.DuplicateGeometry();
             // Transform may return a replacement object; it is used when non-null and otherwise

@@ -54,8 +54,8 @@ namespace LinearXForms
             if (!pGrip.IsValid) return;
             if (!pTarget.IsValid) return;
 
-            On3dVector pA = pGrip.Point - (On3dPoint)pPlane.origin;
-            On3dVector pB = pTarget.Point - (On3dPoint)pPlane.origin;
+            On3dVector pA = pGrip.Point - pPlane.origin;
+            On3dVector pB = pTarget.Point - pPlane.origin;
 
             // A grip at the plane origin gives a zero length that cannot be divided by or rotated
             // from.
