@@ -145,12 +145,12 @@ namespace SquishyXMorphs
 					SetBasePoint(m_original_pts[0]);
 					// Mean length of the two bottom edges that leave corner 0; it sizes the
 					// vertical guide so it matches the bottom face.
-					double m_planar_length =
+					double planar_length =
 						0.5 * ((corners[0].DistanceTo(corners[1]) + corners[0].DistanceTo(corners[3])));
 					m_guides.Add(EH_TwistedBoxGetterGuide.PerpGuide(corners[0], corners[0], corners[1], corners[2], corners[3]));
 					m_guides.Add(EH_TwistedBoxGetterGuide.TangentGuide(
-						corners[0] - plane.zaxis * m_planar_length,
-						plane.zaxis * (2.0 * m_planar_length)));
+						corners[0] - plane.zaxis * planar_length,
+						plane.zaxis * (2.0 * planar_length)));
 					break;
 
 				case 5:
