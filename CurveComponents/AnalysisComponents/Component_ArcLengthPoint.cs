@@ -85,14 +85,14 @@ namespace AnalysisComponents
         }
       }
 
-      double dLen = 0.0;
-      // dLen holds the curve parameter, not a length, and is what the point and tangent are
-      // evaluated at.
-      if (eCrv.Curve.GetNormalizedArcLengthPoint(dLength, ref dLen))
+      double dParam = 0.0;
+      // dParam receives the curve parameter at that length, and the point and tangent are
+      // evaluated there.
+      if (eCrv.Curve.GetNormalizedArcLengthPoint(dLength, ref dParam))
       {
-        iData.SetData(0, eCrv.Curve.PointAt(dLen));
-        iData.SetData(1, eCrv.Curve.TangentAt(dLen));
-        iData.SetData(2, dLen);
+        iData.SetData(0, eCrv.Curve.PointAt(dParam));
+        iData.SetData(1, eCrv.Curve.TangentAt(dParam));
+        iData.SetData(2, dParam);
       }
       else AddRuntimeMessage(EH_RuntimeMessageLevel.Warning, string.Format("Curve could not be evaluated at: {0:0.00}", dLength));
     }
