@@ -159,9 +159,9 @@ Namespace MeshUtil
             Dim surface As RMA.OpenNURBS.IOnSurface = srf.Surface
             Dim trimmed As Boolean = srf.Trimmed
             ' The reference curves are built once and reused for every U row.
-            Dim item0 As List(Of RMA.OpenNURBS.OnCurve) = GenerateUIsoSeries(surface, 2.0)
+            Dim isoCurves As List(Of RMA.OpenNURBS.OnCurve) = GenerateUIsoSeries(surface, 2.0)
             For U As Integer = 0 To Nu
-                Dim curve As RMA.OpenNURBS.OnCurve = FitEqualizedIsoCurve(surface, item0, CDbl(U) / CDbl(Nu))
+                Dim curve As RMA.OpenNURBS.OnCurve = FitEqualizedIsoCurve(surface, isoCurves, CDbl(U) / CDbl(Nu))
                 If curve Is Nothing Then
                     Return False
                 End If

@@ -41,36 +41,36 @@ Public Class Component_AlignPlane
         pManager.Register_DoubleParam("Angle", "A", "Rotation angle")
     End Sub
     Protected Overrides Sub SolveInstance(ByVal iData As EH_Component.EH_IndexList)
-        Dim R8 As EH_Plane = Nothing
-        Dim D8 As EH_Vector = Nothing
+        Dim pln As EH_Plane = Nothing
+        Dim guide As EH_Vector = Nothing
 
-        If Not iData.GetData(Of EH_Plane)(0, R8) Then Exit Sub
-        If Not iData.GetData(Of EH_Vector)(1, D8) Then Exit Sub
-        If Not R8.IsValid Then Exit Sub
-        If Not D8.IsValid Then Exit Sub
+        If Not iData.GetData(Of EH_Plane)(0, pln) Then Exit Sub
+        If Not iData.GetData(Of EH_Vector)(1, guide) Then Exit Sub
+        If Not pln.IsValid Then Exit Sub
+        If Not guide.IsValid Then Exit Sub
 
-        If D8.Length = 0.0 Then
+        If guide.Length = 0.0 Then
             AddRuntimeMessage(Grasshopper.Kernel.EH_RuntimeMessageLevel.Error, "Cannot straighten a plane with a zero-length guide vector.")
             ' A zero-length guide passes the plane through unchanged with angle 0, so downstream
             ' components still get values alongside the error.
-            iData.SetData(0, R8)
+            iData.SetData(0, pln)
             iData.SetData(1, 0.0)
             Exit Sub
         End If
 
         ' Rotate works in place, so the input plane is duplicated first and stays unchanged.
-        R8 = R8.DuplicatePlaneGeometry
+        pln = pln.DuplicatePlaneGeometry
 
         Dim cpU As Double, cpV As Double
-        R8.ClosestPointTo(R8.origin + D8, cpU, cpV)
+        pln.ClosestPointTo(pln.origin + guide, cpU, cpV)
         ' Atan2(u, v) is measured from the plane's y-axis, so 0.5*PI - Angle is the
         ' counter-clockwise turn from x-axis to guide. Example: a guide along the plane's y-axis
         ' gives u=0, v=1, Angle 0, turn PI/2.
         Dim Angle As Double = System.Math.Atan2(cpU, cpV)
 
-        R8.Rotate(-Angle + 0.5 * Math.PI, R8.zaxis, R8.origin)
+        pln.Rotate(-Angle + 0.5 * Math.PI, pln.zaxis, pln.origin)
 
-        iData.SetData(0, R8)
+        iData.SetData(0, pln)
         ' This reports the same angle that was applied in Rotate.
         iData.SetData(1, 0.5 * Math.PI - Angle)
     End Sub

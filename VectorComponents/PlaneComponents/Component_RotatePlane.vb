@@ -39,22 +39,22 @@ Public Class Component_RotatePlane
         pManager.Register_PlaneParam("Plane", "P", "Rotated plane")
     End Sub
     Protected Overrides Sub SolveInstance(ByVal iData As EH_Component.EH_IndexList)
-        Dim R8 As EH_Plane = Nothing
+        Dim pln As EH_Plane = Nothing
         Dim Ang As EH_Number = Nothing
 
-        If Not iData.GetData(Of EH_Plane)(0, R8) Then Exit Sub
+        If Not iData.GetData(Of EH_Plane)(0, pln) Then Exit Sub
         If Not iData.GetData(Of EH_Number)(1, Ang) Then Exit Sub
-        If Not R8.IsValid Then Exit Sub
+        If Not pln.IsValid Then Exit Sub
         If Not Ang.IsValid Then Exit Sub
 
         ' Rotate acts in place, so the plane is duplicated first and the incoming plane is left as
         ' it was.
-        R8 = R8.DuplicatePlaneGeometry
+        pln = pln.DuplicatePlaneGeometry
         ' The angle is in radians and is not range-limited. PI/2 turns the x-axis onto the former
         ' y-axis, and 2*PI gives the same axes back.
-        R8.Rotate(Ang.Value, R8.zaxis, R8.origin)
+        pln.Rotate(Ang.Value, pln.zaxis, pln.origin)
 
-        iData.SetData(0, R8)
+        iData.SetData(0, pln)
     End Sub
 End Class
 End Namespace
