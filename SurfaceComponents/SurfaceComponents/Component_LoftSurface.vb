@@ -46,7 +46,7 @@ Public Class Component_LoftSurface_OBSOLETE
 
     Dim inProfiles As List(Of EH_Curve) = New List(Of EH_Curve)()
     ' Returns quietly when no sections are connected, before GetDataList is reached.
-    If Me.InputParams(0).VolatileDataCount = 0 Then Return
+    If Me.InputParams(PARAM_PROFILE).VolatileDataCount = 0 Then Return
     If Not iData.GetDataList(PARAM_PROFILE, inProfiles) Then Return
 
     Dim loftCrvs As List(Of MRhinoLoftCurve) = New List(Of MRhinoLoftCurve)()
