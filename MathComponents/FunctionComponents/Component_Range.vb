@@ -63,9 +63,7 @@ Namespace FunctionComponents
                 Dim t As Double = CDbl(i) / CDbl(eh_N.Value)
                 ' t runs from 0 to 1 and is mapped onto the domain, so a reversed domain such as
                 ' 10 to 0 gives descending values.
-                Dim OutP As Double = D.ParameterAt(t)
-
-                iData.SetData(0, OutP)
+                iData.SetData(0, D.ParameterAt(t))
             Next i
 
         End Sub

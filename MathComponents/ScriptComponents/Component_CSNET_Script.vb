@@ -398,9 +398,7 @@ Namespace ScriptComponents
       t_head.Add(String.Format("  void RunScript({0})", dim_head))
       t_head.Add("  {")
 
-      Dim T As String = String.Join(vbNewLine, t_head.ToArray)
-
-      Return T
+      Return String.Join(vbNewLine, t_head.ToArray)
     End Function
     ''' <summary>
     ''' Closes the RunScript body opened by ScriptHeader.

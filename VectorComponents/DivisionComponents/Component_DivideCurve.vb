@@ -113,8 +113,7 @@ Namespace DivisionComponents
         End Property
         Public Overrides ReadOnly Property ComponentGuid() As System.Guid
             Get
-                Dim g As New System.Guid("{2162E72E-72FC-4bf8-9459-D4D82FA8AA14}")
-                Return g
+                Return New System.Guid("{2162E72E-72FC-4bf8-9459-D4D82FA8AA14}")
             End Get
         End Property
     #End Region

@@ -83,8 +83,7 @@ Namespace DivisionComponents
         End Property
         Public Overrides ReadOnly Property ComponentGuid() As System.Guid
             Get
-                Dim g As New System.Guid("{1E531C08-9C80-46d6-8850-1B50D1DAE69F}")
-                Return g
+                Return New System.Guid("{1E531C08-9C80-46d6-8850-1B50D1DAE69F}")
             End Get
         End Property
         #End Region

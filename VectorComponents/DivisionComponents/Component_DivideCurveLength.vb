@@ -62,8 +62,7 @@ Namespace DivisionComponents
         End Property
         Public Overrides ReadOnly Property ComponentGuid() As System.Guid
             Get
-                Dim g As New System.Guid("{FDC466A9-D3B8-4056-852A-09DBA0F74ACA}")
-                Return g
+                Return New System.Guid("{FDC466A9-D3B8-4056-852A-09DBA0F74ACA}")
             End Get
         End Property
     #End Region

@@ -69,8 +69,7 @@ Namespace DivisionComponents
         ''' </summary>
         Public Overrides ReadOnly Property ComponentGuid() As System.Guid
             Get
-                Dim g As New System.Guid("{93B1066F-060E-440d-A638-AAE8CBE7ACB7}")
-                Return g
+                Return New System.Guid("{93B1066F-060E-440d-A638-AAE8CBE7ACB7}")
             End Get
         End Property
         Public Overrides ReadOnly Property ExposeInUI() As Boolean

@@ -67,8 +67,7 @@ Namespace DivisionComponents
         End Property
         Public Overrides ReadOnly Property ComponentGuid() As System.Guid
             Get
-                Dim g As New System.Guid("{6B2A5853-07AA-4329-BA84-0A5D46B51DBD}")
-                Return g
+                Return New System.Guid("{6B2A5853-07AA-4329-BA84-0A5D46B51DBD}")
             End Get
         End Property
     #End Region
@@ -136,8 +135,7 @@ Namespace DivisionComponents
         End Property
         Public Overrides ReadOnly Property ComponentGuid() As System.Guid
             Get
-                Dim g As New System.Guid("{8D058945-CE47-4e7c-82AF-3269295D7890}")
-                Return g
+                Return New System.Guid("{8D058945-CE47-4e7c-82AF-3269295D7890}")
             End Get
         End Property
         #End Region
@@ -211,8 +209,7 @@ Namespace DivisionComponents
         End Property
         Public Overrides ReadOnly Property ComponentGuid() As System.Guid
             Get
-                Dim g As New System.Guid("{0E94542A-2E46-4793-9F98-2200B06B28F4}")
-                Return g
+                Return New System.Guid("{0E94542A-2E46-4793-9F98-2200B06B28F4}")
             End Get
         End Property
     #End Region
