@@ -95,7 +95,7 @@ Namespace EquationComponents
             For iParam As Integer = 0 To MyBase.InputParams.Count - 1
                 If TypeOf MyBase.InputParams(iParam) Is Parameter_ExpressionVariant Then
                     Dim eh_V As IEH_ParserVariant = Nothing
-                    lVariableNames.Add(CType(MyBase.InputParams(iParam), IEH_InstanceDescription).NickName)
+                    lVariableNames.Add(MyBase.InputParams(iParam).NickName)
                     iData.GetData(Of IEH_ParserVariant)(iParam, eh_V)
                     ' Also covers a failed GetData, whose result is ignored, so every name gets a
                     ' value and the two lists stay the same length.

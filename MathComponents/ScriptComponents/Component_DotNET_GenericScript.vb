@@ -756,7 +756,7 @@ Namespace ScriptComponents
             ' Write input signature.
             _in.SetInt32("Count", Me.m_InputParams.Count)
             For i As Integer = 0 To Me.m_InputParams.Count - 1
-                _in.SetString("Param", i, DirectCast(Me.m_InputParams(i), IEH_InstanceDescription).NickName)
+                _in.SetString("Param", i, Me.m_InputParams(i).NickName)
             Next
 
             ' Write outputs.
@@ -764,7 +764,7 @@ Namespace ScriptComponents
             ' Write output signature.
             _out.SetInt32("Count", Me.m_OutputParams.Count - 1)
             For i As Integer = 1 To Me.m_OutputParams.Count - 1
-                _out.SetString("Param", i - 1, DirectCast(Me.m_OutputParams(i), IEH_InstanceDescription).NickName)
+                _out.SetString("Param", i - 1, Me.m_OutputParams(i).NickName)
             Next
 
             Return MyBase.Write(writer)

@@ -41,7 +41,7 @@ Public Class Component_SurfaceCurveIntersect
         pManager.Register_VectorParam("Tangent", "T", "Curve tangent vector at intersection events")
 
         'Deactivate preview geometry
-        CType(MyBase.OutputParams(2), Grasshopper.Kernel.IEH_ActiveObject).PreviewGeometry = False
+        MyBase.OutputParams(2).PreviewGeometry = False
     End Sub
 
     Protected Overrides Sub SolveInstance(ByVal iData As EH_IndexList)

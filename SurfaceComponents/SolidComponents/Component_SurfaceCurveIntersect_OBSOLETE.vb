@@ -48,7 +48,7 @@ Public Class Component_SurfaceCurveIntersect_OBSOLETE
         pManager.Register_VectorParam("Normal", "N", "Normal vector at intersection")
 
         'Deactivate preview geometry
-        CType(MyBase.OutputParams(2), Grasshopper.Kernel.IEH_ActiveObject).PreviewGeometry = False
+        MyBase.OutputParams(2).PreviewGeometry = False
     End Sub
 
     Protected Overrides Sub SolveInstance(ByVal iData As EH_IndexList)

@@ -49,7 +49,7 @@ Public Class Component_SurfaceLineIntersect_OBSOLETE
         pManager.Register_VectorParam("Normal", "N", "Surface normal vector at intersection events")
 
         'Deactivate preview geometry
-        CType(pManager.Param(2), Grasshopper.Kernel.IEH_ActiveObject).PreviewGeometry = False
+        pManager.Param(2).PreviewGeometry = False
     End Sub
 
     Protected Overrides Sub SolveInstance(ByVal iData As EH_IndexList)

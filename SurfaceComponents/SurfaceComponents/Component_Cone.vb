@@ -34,7 +34,7 @@ Namespace SurfaceComponents
             pManager.Register_SurfaceParam("Cone", "C", "Resulting cone")
             pManager.Register_PointParam("Tip", "T", "Tip of cone")
             ' Tip preview is switched off, so only the cone surface is drawn.
-            CType(MyBase.OutputParams(1), IEH_ActiveObject).PreviewGeometry = False
+            MyBase.OutputParams(1).PreviewGeometry = False
         End Sub
 
         Protected Overrides Sub SolveInstance(ByVal iData As EH_IndexList)
@@ -59,11 +59,11 @@ Namespace SurfaceComponents
 
             ' The plane moves by length along its z axis, then flips so its axis points back
             ' toward the base. With the base at the origin and L = 3, the tip is at (0,0,3).
-            Dim hv As On3dVector = CType(tmpPlane, OnPlane).zaxis * length
+            Dim hv As On3dVector = tmpPlane.zaxis * length
             tmpPlane = tmpPlane.DuplicatePlaneGeometry()
             tmpPlane.Translate(hv)
-            CType(tmpPlane, OnPlane).Flip()
-            Dim tmpCone As New OnCone(CType(tmpPlane, OnPlane), length, radius)
+            tmpPlane.Flip()
+            Dim tmpCone As New OnCone(tmpPlane, length, radius)
 
             iData.SetData(0, tmpCone)
             ' The apex is the moved plane origin, which is the tip.

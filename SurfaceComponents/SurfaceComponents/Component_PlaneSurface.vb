@@ -45,7 +45,7 @@ Public Class Component_PlaneSurface
     If geoYInt.IsValid = False Then Exit Sub
 
     'validate domains
-    If (Math.Abs(CType(geoXInt, OnInterval).Length()) < 1.0E-12) OrElse (Math.Abs(CType(geoYInt, OnInterval).Length()) < 1.0E-12) Then
+    If (Math.Abs(geoXInt.Length()) < 1.0E-12) OrElse (Math.Abs(geoYInt.Length()) < 1.0E-12) Then
       ' The absolute value is tested so that reversed intervals, such as 5 to -5, still pass. Only
       ' a length under 1e-12 in either direction is rejected.
       Me.AddRuntimeMessage(EH_RuntimeMessageLevel.Remark, "Plane surface cannot be constructed with zero dimensions")

@@ -63,7 +63,7 @@ Namespace SurfaceComponents
           Return
         End If
         ' Points keep their input order, so the list order decides each point's place in the grid.
-        pointList.Append(CType(points(i).Point, IOn3dPoint))
+        pointList.Append(points(i).Point)
       Next
 
       'Construct the surface.

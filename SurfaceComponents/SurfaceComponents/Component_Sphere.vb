@@ -46,7 +46,7 @@ Namespace SurfaceComponents
             ' The radius above was raised to a tiny positive floor. R = 0 or R = -1 therefore
             ' yields a near-point sphere, not an error.
             Dim theSphere As New OnSphere
-            theSphere.plane = CType(tmpPlane, OnPlane)
+            theSphere.plane = tmpPlane
             theSphere.radius = radius
             iData.SetData(0, theSphere)
         End Sub

@@ -23,7 +23,7 @@ Public Class Component_DivideSurface
         pManager.Register_VectorParam("Normals", "N", "Normal vectors at division points")
         pManager.Register_PointParam("Parameters", "uv", "Parameter coordinates at division points")
         ' Output 2 holds uv parameter coordinates, not model positions, so it is not previewed.
-        DirectCast(pManager.Param(2), IEH_ActiveObject).PreviewGeometry = False
+        pManager.Param(2).PreviewGeometry = False
     End Sub
 
     Protected Overrides Sub SolveInstance(ByVal iData As EH_IndexList)

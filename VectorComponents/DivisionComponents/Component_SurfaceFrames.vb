@@ -22,7 +22,7 @@ Public Class Component_SurfaceFrames
         pManager.Register_PlaneParam("Frames", "F", "Surface Frames")
         pManager.Register_PointParam("Parameters", "uv", "Parameter coordinates at division points")
         ' Output 1 holds uv parameter coordinates, not model positions, so it is not previewed.
-        DirectCast(pManager.Param(1), IEH_ActiveObject).PreviewGeometry = False
+        pManager.Param(1).PreviewGeometry = False
     End Sub
 
     Protected Overrides Sub SolveInstance(ByVal iData As EH_IndexList)

@@ -36,7 +36,7 @@ Public Class Component_PointGridHexagonal
         pManager.Register_CurveParam("Cells", "C", "Cell outlines of the grid")
         pManager.Register_PlaneParam("Centers", "M", "Center plane for each cell")
         ' Centre planes are hidden from the preview.
-        CType(Me.OutputParams(2), IEH_ActiveObject).PreviewGeometry = False
+        Me.OutputParams(2).PreviewGeometry = False
     End Sub
 
     'SolveInstance
@@ -82,7 +82,7 @@ Public Class Component_PointGridHexagonal
                     Dim x, y As Double
                     ' This converts the 3D point back to plane parameters, because
                     ' HorizontalHexagon takes its centre in plane coordinates.
-                    CType(inPlane, OnPlane).ClosestPointTo(pt, x, y)
+                    inPlane.ClosestPointTo(pt, x, y)
                     hx.HorizontalHexagon(inPlane, New On2dPoint(x, y), inSize.Value)
                     AddHexagonToOutputParams(hx)
                 Next

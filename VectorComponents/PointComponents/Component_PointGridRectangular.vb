@@ -37,7 +37,7 @@ Public Class Component_PointGridRectangular
         pManager.Register_CurveParam("Cells", "C", "Grid cell outlines")
         pManager.Register_PlaneParam("Centers", "M", "Grid cell centers")
         ' Centre planes are hidden from the preview so they do not clutter the view.
-        CType(pManager.Param(2), IEH_ActiveObject).PreviewGeometry = False
+        pManager.Param(2).PreviewGeometry = False
     End Sub
 
     'SolveInstance
@@ -72,7 +72,7 @@ Public Class Component_PointGridRectangular
                 ' the grid through the origin, and a zero size puts every point on the origin.
                 u = i * inSize.Value
                 v = j * inSize.Value
-                DA.SetData(0, CType(inPlane, OnPlane).PointAt(u, v))
+                DA.SetData(0, inPlane.PointAt(u, v))
             Next
         Next
 
@@ -87,18 +87,18 @@ Public Class Component_PointGridRectangular
                 pol = New OnPolyline
                 ' Corners run (a,b), (a+1,b), (a+1,b+1), (a,b+1) in plane coordinates, which is
                 ' counter-clockwise for a positive size.
-                pol.Append(CType(inPlane, OnPlane).PointAt((a + 0) * inSize.Value, (b + 0) * inSize.Value))
-                pol.Append(CType(inPlane, OnPlane).PointAt((a + 1) * inSize.Value, (b + 0) * inSize.Value))
-                pol.Append(CType(inPlane, OnPlane).PointAt((a + 1) * inSize.Value, (b + 1) * inSize.Value))
-                pol.Append(CType(inPlane, OnPlane).PointAt((a + 0) * inSize.Value, (b + 1) * inSize.Value))
+                pol.Append(inPlane.PointAt((a + 0) * inSize.Value, (b + 0) * inSize.Value))
+                pol.Append(inPlane.PointAt((a + 1) * inSize.Value, (b + 0) * inSize.Value))
+                pol.Append(inPlane.PointAt((a + 1) * inSize.Value, (b + 1) * inSize.Value))
+                pol.Append(inPlane.PointAt((a + 0) * inSize.Value, (b + 1) * inSize.Value))
                 ' Repeating the first corner closes the outline, giving five vertices.
                 pol.Append(pol.First)
                 DA.SetData(1, pol)
 
                 ' Copying the base plane keeps its axes, and only the origin moves to the cell
                 ' middle. For example, a=0, b=0 with size 1 puts it at plane (0.5,0.5).
-                pl = New OnPlane(CType(inPlane, IOnPlane))
-                pl.origin = CType(inPlane, OnPlane).PointAt((a + 0.5) * inSize.Value, (b + 0.5) * inSize.Value)
+                pl = New OnPlane(inPlane)
+                pl.origin = inPlane.PointAt((a + 0.5) * inSize.Value, (b + 0.5) * inSize.Value)
                 DA.SetData(2, pl)
 
             Next

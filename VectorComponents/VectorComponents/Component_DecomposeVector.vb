@@ -42,9 +42,9 @@ Public Class Component_DecomposeVector
 
         ' Output indices follow the registration order (0 x, 1 y, 2 z), so reordering registration
         ' means changing these indices too.
-        DA.SetData(0, New EH_Number(CType(inV, On3dVector).x))
-        DA.SetData(1, New EH_Number(CType(inV, On3dVector).y))
-        DA.SetData(2, New EH_Number(CType(inV, On3dVector).z))
+        DA.SetData(0, New EH_Number(inV.x))
+        DA.SetData(1, New EH_Number(inV.y))
+        DA.SetData(2, New EH_Number(inV.z))
     End Sub
 
     'Icon

@@ -45,7 +45,7 @@ Public Class Component_UnitVector
         Dim uUnit As EH_Vector = u.DuplicateVector()
         ' Unitizes a duplicate rather than the retrieved instance. Example: (0,3,4) becomes
         ' (0,0.6,0.8).
-        CType(uUnit, On3dVector).Unitize()
+        uUnit.Unitize()
 
         ' Push data to Grasshopper.
         iData.SetData(0, uUnit)

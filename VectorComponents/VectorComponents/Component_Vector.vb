@@ -55,7 +55,7 @@ Public Class Component_Vector
         Dim Vector As New EH_Vector(inX.Value, inY.Value, inZ.Value)
         DA.SetData(0, Vector)
         ' Length is sqrt(x²+y²+z²). For example, (3,4,12) gives 13, and the zero vector gives 0.
-        DA.SetData(1, CType(Vector, On3dVector).Length())
+        DA.SetData(1, Vector.Length())
     End Sub
 
     'Icon

@@ -54,8 +54,8 @@ Public Class Component_VectorDotProduct
         If CBool(u) Then
             a = a.DuplicateVector()
             b = b.DuplicateVector()
-            CType(a, On3dVector).Unitize()
-            CType(b, On3dVector).Unitize()
+            a.Unitize()
+            b.Unitize()
         End If
 
         ' Push data to Grasshopper.

@@ -39,7 +39,7 @@ Public Class Component_VectorLength
         If (Not iV.IsValid) Then Return
         ' The result is never negative and is 0 only for the zero vector. For example, (1,2,2)
         ' gives 3.
-        DA.SetData(0, CType(iV, On3dVector).Length())
+        DA.SetData(0, iV.Length())
     End Sub
 
     'Icon

@@ -48,7 +48,7 @@ Public Class Component_VectorMultiply
         ' Each component is multiplied, so the length scales by |F|. A negative factor also flips
         ' direction, and zero gives the zero vector. For example, (1,2,2)*-2 gives (-4 on z),
         ' namely (-2,-4,-4), with length 6.
-        Dim Vector As On3dVector = CType(inV, On3dVector) * CDbl(inF)
+        Dim Vector As On3dVector = inV * CDbl(inF)
         DA.SetData(0, Vector)
         DA.SetData(1, Vector.Length())
     End Sub

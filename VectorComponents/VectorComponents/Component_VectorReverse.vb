@@ -42,7 +42,7 @@ Public Class Component_VectorReverse
         ' Reverse negates in place, so it is applied to the result of DuplicateVector rather than
         ' to inV. For example, (1,-2,3) becomes (-1,2,-3).
         Dim Vector As EH_Vector = inV.DuplicateVector()
-        CType(Vector, On3dVector).Reverse()
+        Vector.Reverse()
         DA.SetData(0, Vector)
     End Sub
 
