@@ -143,13 +143,13 @@ Partial Public Class ScriptEditor
 
             Do
                 r = stream.IndexOf(delim, s)
-                If CBool(r < 0) Then
+                If r < 0 Then
                     Result.Add(stream.Substring(s))
                     Exit Do
 
                 Else
                     Result.Add(stream.Substring(s, r - s))
-                    s = CInt(r + delim.Length)
+                    s = r + delim.Length
 
                     If s >= stream.Length Then Exit Do
                 End If

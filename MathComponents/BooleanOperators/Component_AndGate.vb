@@ -30,7 +30,7 @@ Namespace BooleanOperators
       Dim right As EH_Boolean = Nothing : If Not iData.GetData(Of EH_Boolean)(1, right) Then Return
 
       ' Both operands have already been read, so evaluation order makes no difference here.
-      iData.SetData(0, CBool(left.Value And right.Value))
+      iData.SetData(0, left.Value And right.Value)
 
     End Sub
 
@@ -90,7 +90,7 @@ Namespace BooleanOperators
       ' If any of the three inputs is missing, there is no output.
       Dim C As EH_Boolean = Nothing : If Not iData.GetData(Of EH_Boolean)(2, C) Then Return
 
-      iData.SetData(0, CBool(A.Value And B.Value And C.Value))
+      iData.SetData(0, A.Value And B.Value And C.Value)
     End Sub
 
     Public Overrides ReadOnly Property Icon_24x24 As System.Drawing.Bitmap
@@ -132,7 +132,7 @@ Namespace BooleanOperators
       Dim left As EH_Boolean = Nothing : If Not iData.GetData(Of EH_Boolean)(0, left) Then Return
       Dim right As EH_Boolean = Nothing : If Not iData.GetData(Of EH_Boolean)(1, right) Then Return
 
-      iData.SetData(0, CBool(left.Value Or right.Value))
+      iData.SetData(0, left.Value Or right.Value)
 
     End Sub
 
@@ -189,7 +189,7 @@ Namespace BooleanOperators
       Dim B As EH_Boolean = Nothing : If Not iData.GetData(Of EH_Boolean)(1, B) Then Return
       Dim C As EH_Boolean = Nothing : If Not iData.GetData(Of EH_Boolean)(2, C) Then Return
 
-      iData.SetData(0, CBool(A.Value Or B.Value Or C.Value))
+      iData.SetData(0, A.Value Or B.Value Or C.Value)
     End Sub
 
     Public Overrides ReadOnly Property Icon_24x24 As System.Drawing.Bitmap
@@ -271,7 +271,7 @@ Namespace BooleanOperators
 
       ' This is the negation of the And expression used by the AND gate, so the two gates always
       ' give opposite results for the same inputs.
-      iData.SetData(0, Not CBool(left.Value And right.Value))
+      iData.SetData(0, Not (left.Value And right.Value))
 
     End Sub
 

@@ -46,7 +46,7 @@ Namespace ColourComponents
 
             ' All four arguments are Double, so the fractional overload is chosen, which scales by
             ' 255 and clamps.
-            iData.SetData(0, ColourUtil.ColourFromARGB(A, CDbl(R), CDbl(G), CDbl(B)))
+            iData.SetData(0, ColourUtil.ColourFromARGB(A, R, G, B))
         End Sub
 
 
