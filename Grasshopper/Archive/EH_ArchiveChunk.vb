@@ -276,8 +276,7 @@ Public Class EH_ArchiveChunk
       End If
     End If
 
-    Dim chunk_count As Integer = iReader.ReadInt32
-    Return chunk_count
+    Return iReader.ReadInt32
 
   End Function
 
@@ -333,8 +332,7 @@ Public Class EH_ArchiveChunk
   End Function
   Public Function ReadDate() As Date Implements IEH_ArchiveReader.ReadDate
     Dim t As Long = m_Reader.ReadInt64
-    Dim d As New System.DateTime(t)
-    Return d
+    Return New System.DateTime(t)
   End Function
   Public Function ReadDouble() As Double Implements IEH_ArchiveReader.ReadDouble
     Return m_Reader.ReadDouble
@@ -354,8 +352,7 @@ Public Class EH_ArchiveChunk
   Public Function ReadGUID() As Guid Implements IEH_ArchiveReader.ReadGUID
     ' A Guid is always 16 bytes. If fewer remain, the Guid constructor throws.
     Dim byteguid As Byte() = m_Reader.ReadBytes(16)
-    Dim G As New Guid(byteguid)
-    Return G
+    Return New Guid(byteguid)
   End Function
 
   ' Rhino OpenNURBS
@@ -432,8 +429,7 @@ Public Class EH_ArchiveChunk
     Dim x As Double = ReadDouble()
     Dim y As Double = ReadDouble()
     Dim z As Double = ReadDouble()
-    Dim p As New RMA.OpenNURBS.On3dPoint(x, y, z)
-    Return p
+    Return New RMA.OpenNURBS.On3dPoint(x, y, z)
   End Function
   Public Function ReadOn3dPointArray() As RMA.OpenNURBS.On3dPointArray Implements IEH_ArchiveReader.ReadOn3dPointArray
     Dim nArray As New RMA.OpenNURBS.On3dPointArray
@@ -453,8 +449,7 @@ Public Class EH_ArchiveChunk
     Dim x As Double = ReadDouble()
     Dim y As Double = ReadDouble()
     Dim z As Double = ReadDouble()
-    Dim p As New RMA.OpenNURBS.On3dVector(x, y, z)
-    Return p
+    Return New RMA.OpenNURBS.On3dVector(x, y, z)
   End Function
   Public Function ReadOnInterval() As RMA.OpenNURBS.OnInterval Implements IEH_ArchiveReader.ReadOnInterval
     Dim t0 As Double = ReadDouble()

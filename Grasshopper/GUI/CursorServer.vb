@@ -126,8 +126,7 @@ Namespace GUI
                 Try
                     iName = iName.ToUpper
                     If Not m_Cursors.ContainsKey(iName) Then Return Windows.Forms.Cursors.Default
-                    Dim c As New Windows.Forms.Cursor(LoadCursorFromFile(m_Cursors.Item(iName)))
-                    Return c
+                    Return New Windows.Forms.Cursor(LoadCursorFromFile(m_Cursors.Item(iName)))
                 Catch ex As Exception
                     Return Windows.Forms.Cursors.Default
                 End Try

@@ -267,8 +267,7 @@ Public Class EH_CategoryFrontend
     End Sub
     Protected Function FrameRegion() As Rectangle
 
-        Dim FrameRect As New Rectangle(Me.Padding.Left, Me.Padding.Top, Me.Width - Me.Padding.Horizontal - 1, Me.Height - Me.Padding.Vertical - 1)
-        Return FrameRect
+        Return New Rectangle(Me.Padding.Left, Me.Padding.Top, Me.Width - Me.Padding.Horizontal - 1, Me.Height - Me.Padding.Vertical - 1)
 
     End Function
     Protected Function ContentRegion() As Rectangle

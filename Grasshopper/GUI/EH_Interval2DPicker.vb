@@ -26,8 +26,7 @@ Partial Public Class EH_Interval2DPicker
 #Region " Value properties and Methods "
     Public Property Interval() As Grasshopper.Kernel.Types.EH_Interval2D
         Get
-            Dim start As New Kernel.Types.EH_Interval2D(numUMin.Value, numUMax.Value, numVMin.Value, numVMax.Value)
-            Return start
+            Return New Kernel.Types.EH_Interval2D(numUMin.Value, numUMax.Value, numVMin.Value, numVMax.Value)
         End Get
         Set(ByVal value As Grasshopper.Kernel.Types.EH_Interval2D)
             ' Nothing zeroes all four boxes. Each box accepts only -100000000 to 100000000, so a

@@ -73,8 +73,7 @@ Namespace Kernel
 
                 Dim px As Single = m_ObjectBox.Left
                 Dim py As Single = 0.5F * (m_ObjectBox.Top + m_ObjectBox.Bottom)
-                Dim p As New PointF(px, py)
-                Return p
+                Return New PointF(px, py)
 
             End Get
         End Property
@@ -91,8 +90,7 @@ Namespace Kernel
 
                 Dim px As Single = m_ObjectBox.Right
                 Dim py As Single = 0.5F * (m_ObjectBox.Top + m_ObjectBox.Bottom)
-                Dim p As New PointF(px, py)
-                Return p
+                Return New PointF(px, py)
 
             End Get
         End Property

@@ -192,8 +192,7 @@ Public Class EH_MultiColourPalette
     Next
   End Sub
   Protected Function FirstBucket() As Rectangle
-    Dim rR As New Rectangle(m_layoutarea.X, m_layoutarea.Y, 24, 24)
-    Return rR
+    Return New Rectangle(m_layoutarea.X, m_layoutarea.Y, 24, 24)
   End Function
   ''' <summary>
   ''' Steps one bucket width right and wraps to a new row when the right edge passes the layout

@@ -646,8 +646,7 @@ Namespace Kernel.Gradient
     Private Function GripPoint(ByVal grip As EH_GradientGrip, ByVal dest As RectangleF) As PointF
       Dim gf As Single = CType(dest.X + grip.Factor * dest.Width, Single)
       Dim gy As Single = 0.5F * (dest.Top + dest.Bottom)
-      Dim gp As New PointF(gf, gy)
-      Return gp
+      Return New PointF(gf, gy)
     End Function
     Private Function DistanceTo(ByVal grip As EH_GradientGrip, ByVal dest As RectangleF, ByVal pt As PointF) As Double
       Dim gp As PointF = GripPoint(grip, dest)

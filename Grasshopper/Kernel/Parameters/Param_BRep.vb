@@ -60,8 +60,7 @@ Namespace Kernel.Parameters
       For Each b As EH_Brep In Me.m_VolatileData
         If Not (b.BRep Is Nothing) Then allmeshes.Add(b.BRep)
       Next
-      Dim bucket As New Display.EH_BRepBucket(Me, allmeshes)
-      Return bucket
+      Return New Display.EH_BRepBucket(Me, allmeshes)
     End Function
 #End Region
 

@@ -105,8 +105,7 @@ Namespace Kernel.Parameters
     End Property
 
     Protected Overrides Function CreatePreviewBucket() As Display.IEH_ConduitBucket
-      Dim bucket As New Display.EH_BoxBucket(Me, Me.m_VolatileData)
-      Return bucket
+      Return New Display.EH_BoxBucket(Me, Me.m_VolatileData)
     End Function
 #End Region
 

@@ -67,8 +67,7 @@ Namespace Kernel.Parameters
                 Dim pItem As RMA.OpenNURBS.OnCurve = CType(item, RMA.OpenNURBS.OnCurve)
                 If Not pItem Is Nothing Then pLines.Add(pItem)
             Next
-            Dim pBucket As New EH_CurveBucket(Me, pLines)
-            Return pBucket
+            Return New EH_CurveBucket(Me, pLines)
         End Function
 
         Public Overrides ReadOnly Property TypeName() As String

@@ -121,8 +121,7 @@ Namespace Kernel.Parameters
 
     Public Overrides ReadOnly Property ComponentGuid() As System.Guid
       Get
-        Dim id As New Guid("{8EC86459-BF01-4409-BAEE-174D0D2B13D0}")
-        Return id
+        Return New Guid("{8EC86459-BF01-4409-BAEE-174D0D2B13D0}")
       End Get
     End Property
 

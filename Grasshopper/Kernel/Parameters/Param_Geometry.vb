@@ -96,8 +96,7 @@ Public Class Param_Geometry
 			nData.Add(geo)
 		Next
 
-		Dim nBucket As New EH_GenericBucket(Me, nData)
-		Return nBucket
+		Return New EH_GenericBucket(Me, nData)
 
 	End Function
 #End Region

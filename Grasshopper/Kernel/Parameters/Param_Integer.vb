@@ -319,8 +319,7 @@ Namespace Kernel.Parameters
 
     Public Overrides ReadOnly Property ComponentGuid() As System.Guid
       Get
-        Dim id As New Guid("{2E3AB970-8545-46bb-836C-1C11E5610BCE}")
-        Return id
+        Return New Guid("{2E3AB970-8545-46bb-836C-1C11E5610BCE}")
       End Get
     End Property
 

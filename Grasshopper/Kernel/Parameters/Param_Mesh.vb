@@ -79,8 +79,7 @@ Namespace Kernel.Parameters
           attList.Add(refObject.Mesh)
         End If
       Next
-      Dim myBucket As New EH_MeshBucket(Me, attList)
-      Return myBucket
+      Return New EH_MeshBucket(Me, attList)
     End Function
 #End Region
 
@@ -119,8 +118,7 @@ Namespace Kernel.Parameters
 
     Public Overrides ReadOnly Property ComponentGuid() As System.Guid
       Get
-        Dim id As New Guid("{1E936DF3-0EEA-4246-8549-514CB8862B7A}")
-        Return id
+        Return New Guid("{1E936DF3-0EEA-4246-8549-514CB8862B7A}")
       End Get
     End Property
 

@@ -115,8 +115,7 @@ Namespace Kernel.Parameters
 
     Public Overrides ReadOnly Property ComponentGuid() As System.Guid
       Get
-        Dim id As New Guid("{6F54D4B5-3D9D-483f-A46C-1DF63881122B}")
-        Return id
+        Return New Guid("{6F54D4B5-3D9D-483f-A46C-1DF63881122B}")
       End Get
     End Property
 

@@ -50,8 +50,7 @@ Namespace Kernel.Parameters
         ' Null points are skipped, so the preview may hold fewer points than the data.
         If (Not (pt Is Nothing)) Then lrpoints.Add(pt)
       Next
-      Dim lrbucket As EH_PointBucket = New EH_PointBucket(Me, lrpoints)
-      Return lrbucket
+      Return New EH_PointBucket(Me, lrpoints)
     End Function
 #End Region
 

@@ -142,8 +142,7 @@ Namespace Kernel.Parameters
 #Region "GUID"
     Public Overrides ReadOnly Property ComponentGuid() As System.Guid
         Get
-            Dim g As Guid = New System.Guid("{3EDE854E-C753-40eb-84CB-B48008F14FD4}")
-            Return g
+            Return New System.Guid("{3EDE854E-C753-40eb-84CB-B48008F14FD4}")
         End Get
     End Property
 

@@ -179,8 +179,7 @@ Namespace Kernel.Parameters
 #Region "GUID"
         Public Overrides ReadOnly Property ComponentGuid() As System.Guid
             Get
-                Dim g As Guid = New System.Guid("{DEAF8653-5528-4286-807C-3DE8B8DAD781}")
-                Return g
+                Return New System.Guid("{DEAF8653-5528-4286-807C-3DE8B8DAD781}")
             End Get
         End Property
 #End Region

@@ -123,8 +123,7 @@ Namespace Kernel.Parameters
 #Region "GUID"
         Public Overrides ReadOnly Property ComponentGuid() As System.Guid
             Get
-                Dim g As Guid = New System.Guid("{81DFFF08-0C83-4f1b-A358-14791D642D9E}")
-                Return g
+                Return New System.Guid("{81DFFF08-0C83-4f1b-A358-14791D642D9E}")
             End Get
         End Property
 #End Region

@@ -41,8 +41,7 @@ Partial Public Class EH_ColourSwatchAttributes
     Public Overrides ReadOnly Property InputGrip() As System.Drawing.PointF
         Get
             ' Both coordinates are NaN, so this node exposes no finite input grip point.
-            Dim rc As New PointF(Single.NaN, Single.NaN)
-            Return rc
+            Return New PointF(Single.NaN, Single.NaN)
         End Get
     End Property
 

@@ -112,8 +112,7 @@ Namespace Kernel.Specialized
         If Ratio < 0 Then Ratio = 0
         If Ratio > 1 Then Ratio = 1
         Dim rail As RectangleF = Me.RailBox
-        Dim grp As New PointF(rail.Left + Ratio * rail.Width, rail.Top + 0.5F * rail.Height)
-        Return grp
+        Return New PointF(rail.Left + Ratio * rail.Width, rail.Top + 0.5F * rail.Height)
       End Get
     End Property
 #End Region

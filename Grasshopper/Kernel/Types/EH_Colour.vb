@@ -123,8 +123,7 @@ Namespace Kernel.Types
     ''' </summary>
     Public Property Value() As Color
       Get
-        Dim ci As Color = m_col
-        Return ci
+        Return m_col
       End Get
       Set(ByVal value_ As Color)
         m_col = value_

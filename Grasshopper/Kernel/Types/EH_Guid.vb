@@ -66,8 +66,7 @@ Namespace Kernel.Types
     ''' <returns>Value of Guid</returns>
     Public Property Value() As Guid
       Get
-        Dim ci As Guid = m_guid
-        Return ci
+        Return m_guid
       End Get
       Set(ByVal value_ As Guid)
         Me.m_guid = value_

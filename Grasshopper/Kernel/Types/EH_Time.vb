@@ -59,8 +59,7 @@ Namespace Kernel.Types
     ''' </summary>
     Public Property Value() As DateTime
       Get
-        Dim ci As DateTime = m_time
-        Return ci
+        Return m_time
       End Get
       Set(ByVal value_ As DateTime)
         Me.m_time = value_
