@@ -107,13 +107,11 @@ namespace SquishyXMorphs
           pt = ln.ClosestPointTo(point);
           // Point reflection through pt: a point at (3,4,0) with foot (0,1,0) maps to (-3,-2,0),
           // so the point lands as far beyond the curve as it started.
-          On3dPoint pt1 = pt + (pt - point);
-          return pt1;
+          return pt + (pt - point);
         }
         else
         {
-          On3dPoint pt1 = pt + (pt - point);
-          return pt1;
+          return pt + (pt - point);
         }
       }
     }

@@ -107,8 +107,7 @@ namespace SquishyXMorphs
                 {
                     // Point reflection through the closest point: a point 2 units off the surface
                     // lands 2 units on the other side along the same line.
-                    On3dPoint mirror = p + (p - point);
-                    return mirror;
+                    return p + (p - point);
                 }
             }
         }
