@@ -144,6 +144,19 @@ namespace AnalysisComponents
                 }
                 t0 = t;
             }
+            if (L.Count > count)
+            {
+                OnInterval last = new OnInterval(t0, t1);
+                if (last.Length() >= 1e-10)
+                {
+                    OnNurbsCurve nl = new OnNurbsCurve(n);
+                    nl.Trim(last);
+                    if (nl.IsValid())
+                    {
+                        L.Add(nl);
+                    }
+                }
+            }
             // Nothing added means no interior discontinuity was found, so the whole NURBS curve is
             // output as one segment.
             if (L.Count == count)
