@@ -41,9 +41,10 @@ namespace CurveComponents
       if (!eB.IsValid) return;
       if (!eC.IsValid) return;
 
-      // No check follows, so the plane and radius outputs are read straight from whatever arc this
-      // constructor yields for the three points.
+      // The plane and radius outputs are read from the arc this constructor yields for the three
+      // points, once that arc is known to be valid.
       OnArc arc = new OnArc(eA.Point, eB.Point, eC.Point);
+      if (!arc.IsValid()) return;
       iData.SetData(0, arc);
       iData.SetData(1, arc.plane);
       iData.SetData(2, arc.radius);
