@@ -59,7 +59,7 @@ namespace CurveComponents
                 return;
             }
 
-            double lesser = Math.Min(x, y);
+            double lesser = Math.Min(Math.Abs(x), Math.Abs(y));
             // The radius is capped at half the shorter side so the corner arcs never overlap. For
             // example, x = 3 and y = 0.5 give a cap of 0.25.
             r = Math.Min(r, 0.5 * lesser);
@@ -122,8 +122,9 @@ namespace CurveComponents
         {
             // Half sizes are used from here on. For x = 3, y = 1 and r = 0.25, the straight edges
             // run from -1.25 to 1.25 in x and from -0.25 to 0.25 in y.
+            double sx = Math.Sign(x), sy = Math.Sign(y);
             x = .5 * x; y = .5 * y;
-            double lx = -x + r, ly = -y + r, ux = x - r, uy = y - r;
+            double lx = -x + sx * r, ly = -y + sy * r, ux = x - sx * r, uy = y - sy * r;
             On3dPoint pt0 = new On3dPoint(lx, -y, 0.0);
             On3dPoint pt1 = new On3dPoint(ux, -y, 0.0);
             On3dPoint pt2 = new On3dPoint(x, ly, 0.0);
@@ -138,14 +139,14 @@ namespace CurveComponents
             // half size. Otherwise AppendAndMatch would receive a degenerate line.
             if (lx != ux) pc.AppendAndMatch(new OnLineCurve(pt0, pt1));
             // Each corner arc starts tangent to the direction of the preceding edge. The edges go
-            // counter-clockwise: bottom, right, top, left.
-            OnArc arc10 = new OnArc(); arc10.Create(pt1, new On3dVector(1.0, 0.0, 0.0), pt2); pc.AppendAndMatch(new OnArcCurve(arc10));
+            // counter-clockwise unless mirrored: bottom, right, top, left.
+            OnArc arc10 = new OnArc(); arc10.Create(pt1, new On3dVector(sx, 0.0, 0.0), pt2); pc.AppendAndMatch(new OnArcCurve(arc10));
             if (ly != uy) pc.AppendAndMatch(new OnLineCurve(pt2, pt3));
-            OnArc arc21 = new OnArc(); arc21.Create(pt3, new On3dVector(0.0, 1.0, 0.0), pt4); pc.AppendAndMatch(new OnArcCurve(arc21));
+            OnArc arc21 = new OnArc(); arc21.Create(pt3, new On3dVector(0.0, sy, 0.0), pt4); pc.AppendAndMatch(new OnArcCurve(arc21));
             if (lx != ux) pc.AppendAndMatch(new OnLineCurve(pt4, pt5));
-            OnArc arc32 = new OnArc(); arc32.Create(pt5, new On3dVector(-1.0, 0.0, 0.0), pt6); pc.AppendAndMatch(new OnArcCurve(arc32));
+            OnArc arc32 = new OnArc(); arc32.Create(pt5, new On3dVector(-sx, 0.0, 0.0), pt6); pc.AppendAndMatch(new OnArcCurve(arc32));
             if (ly != uy) pc.AppendAndMatch(new OnLineCurve(pt6, pt7));
-            OnArc arc43 = new OnArc(); arc43.Create(pt7, new On3dVector(0.0, -1.0, 0.0), pt0); pc.AppendAndMatch(new OnArcCurve(arc43));
+            OnArc arc43 = new OnArc(); arc43.Create(pt7, new On3dVector(0.0, -sy, 0.0), pt0); pc.AppendAndMatch(new OnArcCurve(arc43));
 
             return pc;
         }
