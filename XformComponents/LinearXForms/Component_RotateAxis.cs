@@ -72,9 +72,12 @@ namespace LinearXForms
             xform.Rotation(rads, (end - start), start);
 
             IEH_GeometricGoo workingCopy = geometry.DuplicateGeometry();
-            // The return value of Transform is discarded here, so the output is whatever state the
-            // duplicate is left in.
-            workingCopy.Transform(xform);
+            // Transform may return a replacement object; it is used when non-null and otherwise
+            // the duplicate is output.
+            IEH_GeometricGoo touch = workingCopy.Transform(xform);
+
+            if (touch != null)
+                workingCopy = touch;
 
             iData.SetData(0, workingCopy);
         }
