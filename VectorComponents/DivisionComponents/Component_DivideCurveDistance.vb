@@ -73,6 +73,7 @@ Namespace DivisionComponents
                 s.plane.origin = crv.PointAt(t0)
                 srf = s.RevSurfaceForm()
             End While
+            srf.Dispose()
         End Sub
 
         #Region " Additional properties "
