@@ -110,12 +110,13 @@ Namespace EquationComponents
 
             '--> Cleanup Expression For Fast Operations
             If Not eh_Expression.Value.Equals(m_CachedExpression) Then
-                m_CachedExpression = eh_Expression.Value
+                Dim sRawExpression As String = eh_Expression.Value
                 eh_Expression = New EH_String(EH_ExpressionSyntaxWriter.RewriteAll(eh_Expression.Value))
                 ' The Parser is new on every solve, but symbols are cached only on a change. On a
                 ' cache hit, Evaluate runs on a queue built by an earlier parser.
                 Parser.CacheSymbols(eh_Expression.Value)
                 m_CachedQueue = Parser.CachedSymbols()
+                m_CachedExpression = sRawExpression
             End If
 
             '--> Parse Expression
