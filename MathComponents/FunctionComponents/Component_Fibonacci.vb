@@ -49,9 +49,9 @@ Public Class Component_Fibonacci
 
         ' The seeds have no predecessors, so they are emitted as given before any sums are formed.
         iData.SetData(0, fCurrent)
-        iData.SetData(0, fNext)
+        If Count.Value > 1 Then iData.SetData(0, fNext)
 
-        For i As Integer = 1 To Count.Value
+        For i As Integer = 3 To Count.Value
             ' These two lines advance the pair without a temporary: next becomes current plus
             ' next, then current becomes the old next. With seeds 0 and 1 the pair goes (1, 1),
             ' then (1, 2), then (2, 3).

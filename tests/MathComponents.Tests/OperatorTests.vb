@@ -42,7 +42,7 @@ Public Class ScalarTests
   End Sub
 
   <Fact> Public Sub FibonacciAndFactorial()
-    Near({0, 1, 1, 2, 3, 5}, Nums(Run("Fibonacci", 0.0, 1.0, 4), 0))
+    Near({0, 1, 1, 2}, Nums(Run("Fibonacci", 0.0, 1.0, 4), 0))
     Near({120}, Nums(Run("Factorial", 5), 0))
     Near({1}, Nums(Run("Factorial", 0), 0))
     Near({-6}, Nums(Run("Factorial", -3), 0))
