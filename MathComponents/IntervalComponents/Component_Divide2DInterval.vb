@@ -38,12 +38,14 @@ Public Class Component_Divide2DInterval
         Dim dSpacingU As Double = (sInterval.U1 - sInterval.U0) / CountU.Value
         Dim dSpacingV As Double = (sInterval.V1 - sInterval.V0) / CountV.Value
 
-        ' Each limit is pulled back by half a spacing so that rounding cannot add a cell starting
+        ' Cells are counted by index so that rounding cannot add a cell starting
         ' at the far edge. U is the outer loop, so all V cells of the first U column come first.
         ' For example, counts 2 and 3 give 6 cells in the order (u0,v0), (u0,v1), (u0,v2), (u1,v0)
         ' and so on.
-        For u As Double = sInterval.U0 To sInterval.U1 - (0.5 * dSpacingU) Step dSpacingU
-            For v As Double = sInterval.V0 To sInterval.V1 - (0.5 * dSpacingV) Step dSpacingV
+        For i As Integer = 0 To CountU.Value - 1
+            Dim u As Double = sInterval.U0 + i * dSpacingU
+            For j As Integer = 0 To CountV.Value - 1
+                Dim v As Double = sInterval.V0 + j * dSpacingV
                 Dim sInt As New EH_Interval2D(New OnInterval(u, u + dSpacingU), New OnInterval(v, v + dSpacingV))
                 iData.SetData(0, sInt)
             Next

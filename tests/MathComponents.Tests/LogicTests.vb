@@ -23,6 +23,10 @@ Public Class IntervalColourLogicTests
     Near({0, 4, 1, 3}, Enumerable.Range(0, 4).Select(Function(k) Nums(n, k).Single()).ToArray())
     Dim cells = Goos(Run("Divide Interval²", a, 2, 1), 0).Cast(Of EH_Interval2D)()
     Near({0, 2, 1, 3, 2, 4, 1, 3}, cells.SelectMany(Function(s) {s.U0, s.U1, s.V0, s.V1}).ToArray())
+    ' A direction with equal ends gives zero-width cells, with a time limit.
+    Dim thin As IEH_Component = Nothing
+    Assert.True(Threading.Tasks.Task.Run(Sub() thin = Run("Divide Interval²", New EH_Interval2D(New OnInterval(0, 4), New OnInterval(1, 1)), 2, 1)).Wait(TimeSpan.FromMinutes(1)), "no end")
+    Near({0, 2, 1, 1, 2, 4, 1, 1}, Goos(thin, 0).Cast(Of EH_Interval2D)().SelectMany(Function(s) {s.U0, s.U1, s.V0, s.V1}).ToArray())
   End Sub
 
   Private Shared Function Argb(ByVal c As IEH_Component) As Integer()
