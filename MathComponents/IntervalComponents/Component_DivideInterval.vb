@@ -36,6 +36,13 @@ Public Class Component_DivideInterval
         ' The spacing keeps the interval's sign. For example, 0 to 10 with Count 4 gives 2.5 and
         ' segments [0,2.5], [2.5,5], [5,7.5] and [7.5,10].
         Dim dSpacing As Double = (sInterval.Value.m_t(1) - sInterval.Value.m_t(0)) / Count.Value
+        ' An interval whose start equals its end gives Count segments of zero length.
+        If dSpacing = 0 Then
+            For i As Int32 = 1 To Count.Value
+                iData.SetData(0, New EH_Interval(sInterval.Value.m_t(0), sInterval.Value.m_t(0)))
+            Next
+            Return
+        End If
         ' Pulling the limit back by a tenth of a spacing stops rounding from adding a segment that
         ' starts at the end. A negative spacing makes the loop count down.
         For fnumber As Double = sInterval.Value.m_t(0) To sInterval.Value.m_t(1) - (0.1 * dSpacing) Step dSpacing

@@ -12,6 +12,10 @@ Public Class IntervalColourLogicTests
     Near({2, 5}, {Nums(d, 0).Single(), Nums(d, 1).Single()})
     Dim segs = Out(Run("Divide Interval", New EH_Interval(0, 6), 3), 0).Cast(Of OnInterval)()
     Near({0, 2, 2, 4, 4, 6}, segs.SelectMany(Function(s) {s.m_t(0), s.m_t(1)}).ToArray())
+    ' An interval with equal ends gives zero-length segments, with a time limit.
+    Dim flat As IEH_Component = Nothing
+    Assert.True(Threading.Tasks.Task.Run(Sub() flat = Run("Divide Interval", New EH_Interval(2, 2), 3)).Wait(TimeSpan.FromMinutes(1)), "no end")
+    Near({2, 2, 2, 2, 2, 2}, Out(flat, 0).Cast(Of OnInterval)().SelectMany(Function(s) {s.m_t(0), s.m_t(1)}).ToArray())
     ' 2D: from two intervals and from four numbers, split back, divided into 2 x 1 cells.
     Dim a As EH_Interval2D = Goos(Run("{8555A743-36C1-42b8-ABCC-06D9CB94519F}", New EH_Interval(0, 4), New EH_Interval(1, 3)), 0).Single()
     Near({0, 4, 1, 3}, {a.U0, a.U1, a.V0, a.V1})
