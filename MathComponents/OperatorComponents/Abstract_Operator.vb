@@ -373,6 +373,10 @@ Namespace OperatorComponents
             ' Both inputs are rounded to Int32 with halves going to the even neighbour, so 2.5
             ' becomes 2 and 3.5 becomes 4. VB Mod takes the sign of the dividend, so -7 Mod 3 is
             ' -1.
+            If Convert.ToInt32(B) = 0 Then
+                AddRuntimeMessage(EH_RuntimeMessageLevel.Warning, "Modulus cannot be solved for a modulus that rounds to zero.")
+                Return Double.NaN
+            End If
             Return Convert.ToInt32(A) Mod Convert.ToInt32(B)
 
         End Function
