@@ -660,9 +660,9 @@ Namespace ScriptComponents
 
         ' Inputs are offset by one. in_data holds only the variable inputs, while m_InputParams(0)
         ' is Code, so parameter i reads in_data[i - 1]. With NickName "x" and no hint, this emits
-        ' "System.Object x = null;" and then "if (in_data[0] != null) { x =
+        ' "System.Object x = default(System.Object);" and then "if (in_data[0] != null) { x =
         ' (System.Object)(in_data[0]); }".
-        c.Add(String.Format("    {1} {0} = null;", id, tp))
+        c.Add(String.Format("    {1} {0} = default({1});", id, tp))
         c.Add(String.Format("    if (in_data[{0}] != null) {{ {1} = ({2})(in_data[{0}]); }}", i - 1, id, tp))
         c.Add("")
       Next
@@ -691,6 +691,7 @@ Namespace ScriptComponents
       c.Add("      Type enum_type = typeof(IEnumerable);")
       For i As Int32 = 2 To OutputParams.Count - 1
         Dim id As String = m_OutputParams.Item(i).NickName
+        c.Add(String.Format("      if ({0} != null)", id))
         c.Add(String.Format("      if (enum_type.IsAssignableFrom({0}.GetType()))", id))
         c.Add(String.Format("      {{"))
         c.Add(String.Format("        //iterate over collection and assign items individually"))
@@ -974,9 +975,9 @@ Namespace ScriptComponents
       Select Case diag.ShowDialog
         Case System.Windows.Forms.DialogResult.OK
           Try
-            Dim writer As New System.IO.StreamWriter(diag.FileName)
-            writer.Write(src)
-            writer.Close()
+            Using writer As New System.IO.StreamWriter(diag.FileName)
+              writer.Write(src)
+            End Using
 
             Call RhUtil.RhinoApp().Print("CSharp code written to: " & diag.FileName & vbCrLf)
           Catch ex As Exception
