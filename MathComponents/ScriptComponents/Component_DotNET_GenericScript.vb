@@ -566,15 +566,16 @@ Namespace ScriptComponents
             saver.Filter = Me.SourceCodeFileFilter
             If saver.ShowDialog() = DialogResult.OK Then
                 Try
-                    Dim stream As StreamWriter = New StreamWriter(saver.FileName)
-                    stream.Write(code)
-                    stream.Close()
+                    Using stream As StreamWriter = New StreamWriter(saver.FileName)
+                        stream.Write(code)
+                    End Using
 
                     RMA.Rhino.RhUtil.RhinoApp.Print(Me.SourceCodeProductName & " code written to: " & saver.FileName & vbNewLine)
                 Catch ex As System.Exception
                     RMA.Rhino.RhUtil.RhinoApp.Print(Me.SourceCodeProductName & " code could not be written..." & vbNewLine)
                 End Try
             End If
+            saver.Dispose()
         End Sub
 
         Private Sub Menu_EditClicked(ByVal sender As Object, ByVal e As EventArgs)
@@ -691,6 +692,7 @@ Namespace ScriptComponents
             If result = Windows.Forms.DialogResult.OK Then
                 Dim new_script As String = editor.GetScriptCode
                 Dim new_add As String = editor.GetAdditionalCode
+                editor.Dispose()
 
                 ' An unchanged edit returns None and neither expires the assembly nor triggers a
                 ' new solution.
@@ -707,6 +709,7 @@ Namespace ScriptComponents
                 Return DialogResult.OK
             End If
 
+            editor.Dispose()
             Return DialogResult.Cancel
         End Function
 #End Region
