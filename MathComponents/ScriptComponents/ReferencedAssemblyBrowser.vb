@@ -106,14 +106,14 @@ Public Class ReferencedAssemblyBrowser
     End Property
 
     Private Sub btnAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAdd.Click
-        Dim dlg As New OpenFileDialog
+        Using dlg As New OpenFileDialog
         dlg.Title = "Assembly reference"
         dlg.Filter = "DotNET assemblies (*.dll)|*.dll|DotNET executables (*.exe)|*.exe|All Files (*.*)|*.*"
         Dim rc As DialogResult = dlg.ShowDialog
         If rc = Windows.Forms.DialogResult.OK Then
-            AddAssemblyToList(dlg.FileName)
-            m_changed = True
+            If AddAssemblyToList(dlg.FileName) Then m_changed = True
         End If
+        End Using
     End Sub
 
     Private Sub btnRemove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRemove.Click
