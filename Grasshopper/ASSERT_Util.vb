@@ -60,6 +60,7 @@ Public Module ASSERT_Util
 
     GUI.EH_FormPlacementUtil.CenterFormOnScreen(form, True)
     form.ShowDialog()
+    form.Dispose()
   End Sub
 #End Region
 
