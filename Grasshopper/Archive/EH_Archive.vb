@@ -203,11 +203,12 @@ Namespace Archive
                 If bArray Is Nothing Then Return EH_ArchiveFileIOResult.StreamFailure
 
                 ' FileMode.Create overwrites an existing file.
-                Dim stream As New FileStream(iPath, FileMode.Create, FileAccess.Write)
-                Dim writer As New BinaryWriter(stream)
-                writer.Write(bArray, 0, bArray.Length)
-                writer.Flush()
-                writer.Close()
+                Using stream As New FileStream(iPath, FileMode.Create, FileAccess.Write)
+                    Dim writer As New BinaryWriter(stream)
+                    writer.Write(bArray, 0, bArray.Length)
+                    writer.Flush()
+                    writer.Close()
+                End Using
 
                 Return EH_ArchiveFileIOResult.Success
 
@@ -234,7 +235,7 @@ Namespace Archive
             If Not File.Exists(iPath) Then Return EH_ArchiveFileIOResult.FileNotFound
 
             Try
-                Dim stream As New FileStream(iPath, FileMode.Open, FileAccess.Read)
+                Using stream As New FileStream(iPath, FileMode.Open, FileAccess.Read)
                 ' The upper bound is Length - 1, so the array matches the file size. An empty file
                 ' gives a zero-length array, which FromArray rejects, so the result is
                 ' StreamFailure. A file larger than Int32.MaxValue bytes makes Convert.ToInt32
@@ -247,6 +248,7 @@ Namespace Archive
                 Else
                     Return EH_ArchiveFileIOResult.StreamFailure
                 End If
+                End Using
 
 
             Catch e As ArgumentException
