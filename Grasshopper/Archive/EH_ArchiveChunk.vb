@@ -50,7 +50,7 @@ Public Class EH_ArchiveChunk
   End Function
   ''' <summary>
   ''' Releases this chunk and then every descendant. The chunk cannot be written or read afterwards,
-  ''' and WriteToStream would fail because the stream is gone.
+  ''' and WriteToStream would write an empty payload because the stream is gone.
   ''' </summary>
   Public Sub Destroy() Implements IEH_ArchiveWriter.Destroy
     If Not m_Writer Is Nothing Then
@@ -88,6 +88,7 @@ Public Class EH_ArchiveChunk
       If m_SubChunks.Contains(nChunk) Then
         m_SubChunks.Remove(nChunk)
         Call nChunk.Destroy()
+        Return True
 
       End If
     End If
@@ -198,7 +199,8 @@ Public Class EH_ArchiveChunk
   Public Sub WriteToStream(ByVal iWriter As System.IO.BinaryWriter, ByVal iLog As Generic.List(Of EH_ArchiveMessage))
     iWriter.Write(String.Format("{{{0}}}", m_Name))
 
-    Dim x As Byte() = m_Stream.ToArray
+    Dim x As Byte() = New Byte() {}
+    If m_Stream IsNot Nothing Then x = m_Stream.ToArray
     ASSERT_Util.ASSERT(Not x Is Nothing, String.Format("Internal binary buffer of EH_Archive object {0} is null", m_Name))
 
     If x Is Nothing Then
