@@ -35,6 +35,18 @@ Public Class EditorJobTests
     End Try
   End Sub
 
+  <Fact>
+  Public Sub RestoringANamedViewAnchoredOnTheTargetPutsTheTargetThere()
+    ' A named view whose anchor is the viewport target, the constructor's default, as the editor's view menu restores it.
+    Dim view As New Grasshopper.GUI.Canvas.EH_NamedView("target", New Drawing.PointF(-120, 45), 0.5F)
+    Using canvas As New Grasshopper.GUI.Canvas.EH_Canvas With {.Size = New Drawing.Size(200, 400)}
+      view.SetToViewportSmooth(canvas)
+      Assert.Equal(New Drawing.Point(-120, 45), canvas.Viewport.Target)
+      Assert.Equal(0.5F, canvas.Viewport.Zoom)
+      Assert.Equal(New Drawing.PointF(-120, 45), view.Anchor)
+    End Using
+  End Sub
+
   <Theory, InlineData(0.16F), InlineData(1.0F)>
   Public Sub CanvasPaintsEveryObjectInItsStateColourFarFromTheOrigin(ByVal zoom As Single)
     ' Rows of a number (normal: dark) and an Addition without inputs (warning: orange) from (3000, 3050)

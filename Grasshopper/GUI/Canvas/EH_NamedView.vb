@@ -110,7 +110,6 @@ Public Class EH_NamedView
         vp.Zoom = Me.Zoom
 
         If Me.IsTargetAnchor Then
-            Me.Anchor = vp.Target
             vp.Tx = Me.AnchorPoint.X
             vp.Ty = Me.AnchorPoint.Y
         Else
@@ -130,6 +129,7 @@ Public Class EH_NamedView
 
         Dim Z1 As Single = VP.Zoom
         Dim P1 As PointF = VP.CanvasMidPoint
+        If Me.IsTargetAnchor Then P1 = VP.Target
         Dim x1, y1 As Integer
         Dim x2, y2 As Integer
         ' The loop runs at most 300 frames. It stops early once zoom is within 0.01 of the target
@@ -146,7 +146,12 @@ Public Class EH_NamedView
             P1.Y = Me.BlendSingle(P1.Y, Me.Anchor.Y, K)
 
             VP.Zoom = Z1
-            VP.CanvasMidPoint = P1
+            If Me.IsTargetAnchor Then
+                VP.Tx = Convert.ToInt32(P1.X)
+                VP.Ty = Convert.ToInt32(P1.Y)
+            Else
+                VP.CanvasMidPoint = P1
+            End If
             VP.ComputeProjection()
 
             x2 = cv.Viewport.Tx
@@ -163,9 +168,7 @@ Public Class EH_NamedView
 
         ' The exact stored zoom and anchor are applied after the loop, so the view lands precisely
         ' even when all 300 frames run out.
-        VP.Zoom = Me.Zoom
-        VP.CanvasMidPoint = Me.Anchor
-        VP.ComputeProjection()
+        Me.SetToViewport(VP)
 
         cv.Regen()
     End Sub
@@ -209,12 +212,14 @@ Public Class EH_NamedView
 
         iWriter.WritePointF(Me.Anchor)
         iWriter.WriteBoolean(Me.IsTargetAnchor)
+        Return True
     End Function
     Public Function Read_WRM(ByVal iReader As Archive.IEH_ArchiveReader) As Boolean Implements Archive.IEH_Serializable.Read_WRM
         Me.Name = iReader.ReadString()
         Me.Zoom = iReader.ReadSingle()
         Me.Anchor = iReader.ReadPointF()
         Me.IsTargetAnchor = iReader.ReadBoolean()
+        Return True
     End Function
 
 #End Region
