@@ -27,7 +27,7 @@ Public Class EH_NamedViewEditor
     ' loaded values straight back into it.
     Me.m_View = nView
     Me.txtName.Text = nView.Name
-    Me.txtAnchor.Text = String.Format("{0:0.0}, {1:0.0}", nView.Anchor.X, nView.Anchor.Y)
+    Me.txtAnchor.Text = String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0:0.0}, {1:0.0}", nView.Anchor.X, nView.Anchor.Y)
     ' The view stores zoom as a factor, but the spinner shows a percentage. The value is clamped
     ' to the spinner's 5..1000 range because setting Value outside it throws. For example, a zoom
     ' of 0.02 shows as 5, and the view may then be stored back as 0.05.
@@ -87,17 +87,17 @@ Public Class EH_NamedViewEditor
     If (segs.Length = 2) Then
       Dim x As Single = 0.0F
       Dim y As Single = 0.0F
-      If (Not Single.TryParse(segs(0), x)) Then
+      If (Not Single.TryParse(segs(0), System.Globalization.NumberStyles.Float Or System.Globalization.NumberStyles.AllowThousands, System.Globalization.CultureInfo.InvariantCulture, x)) Then
         txtAnchor.BackColor = System.Drawing.Color.Red
         Return
       End If
-      If (Not Single.TryParse(segs(1), y)) Then
+      If (Not Single.TryParse(segs(1), System.Globalization.NumberStyles.Float Or System.Globalization.NumberStyles.AllowThousands, System.Globalization.CultureInfo.InvariantCulture, y)) Then
         txtAnchor.BackColor = System.Drawing.Color.Red
         Return
       End If
       m_View.Anchor = New System.Drawing.PointF(x, y)
       ' The text is redisplayed with one decimal, but the stored anchor keeps full precision.
-      txtAnchor.Text = String.Format("{0:0.0}, {1:0.0}", x, y)
+      txtAnchor.Text = String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0:0.0}, {1:0.0}", x, y)
     Else
       txtAnchor.BackColor = System.Drawing.Color.Red
       Return
