@@ -465,7 +465,9 @@ Namespace GUI.Canvas
                     ' with 3-unit gaps. The arrow is the start cap, which ConnectionPath places at
                     ' B.
                     Dim pen As New Pen(Palette.Foreground, 3.0F)
-                    pen.CustomStartCap = ArrowLineCap()
+                    Dim cap As CustomLineCap = ArrowLineCap()
+                    pen.CustomStartCap = cap
+                    cap.Dispose()
                     pen.DashPattern = New Single() {2.0F, 1.0F}
                     pen.LineJoin = LineJoin.Round
                     Return pen
