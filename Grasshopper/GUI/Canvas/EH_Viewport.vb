@@ -154,7 +154,7 @@ Namespace GUI.Canvas
 
           'Adjust Target so that the middle of the screen will be the invariant.
           Dim S As RectangleF = Me.VisibleRegion
-          Dim O As PointF = New PointF(0.5F * (S.Left + S.Right), 0.5F * (S.Top + S.Bottom))
+          Dim O As PointF = Me.ControlMidPoint
           Dim V As New On2fVector(Tx - O.X, Ty - O.Y)
           V = V * (value / m_Zoom)
           Target = New Point(CInt(O.X + V.x), CInt(O.Y + V.y))
