@@ -36,7 +36,23 @@ Public Class SpecialObjectTests
     Dim picker As New Grasshopper.GUI.Colours.EH_ColourPicker
     picker.SetColour(sw.SwatchColour, True)
     Assert.Equal(sw.SwatchColour.ToArgb(), picker.Colour.ToArgb())
+    ' A press on the original swatch brings that colour back, also when the mouse moves a little before it is released.
+    Dim mp As New MousePicker With {.FieldOffsetX = 10, .FieldOffsetY = 10, .FieldSize = 100}
+    mp.SetColour(sw.SwatchColour, True)
+    mp.SetColour(Drawing.Color.FromArgb(200, 100, 250), False)
+    mp.PressOnTheOriginalSwatchAndMove()
+    Assert.Equal(sw.SwatchColour.ToArgb(), mp.Colour.ToArgb())
   End Sub
+
+  Private Class MousePicker
+    Inherits Grasshopper.GUI.Colours.EH_ColourPicker
+    Public Sub PressOnTheOriginalSwatchAndMove()
+      Dim at As Drawing.Point = OriginalColourField.Location + New Drawing.Size(5, 5)
+      OnMouseDown(New MouseEventArgs(MouseButtons.Left, 1, at.X, at.Y, 0))
+      OnMouseMove(New MouseEventArgs(MouseButtons.Left, 0, at.X + 2, at.Y + 1, 0))
+      OnMouseUp(New MouseEventArgs(MouseButtons.Left, 1, at.X + 2, at.Y + 1, 0))
+    End Sub
+  End Class
 
   <Fact> Public Sub ShaderCollectionOfAnRdkShaderOpensItsManager()
     ' Without the RDK (no kernel32 under Mono) the linked shader keeps its values, and the manager opens.

@@ -800,6 +800,7 @@ Partial Public Class EH_ColourPicker
         pn.Dispose()
         pDashed.Dispose()
         BRUSH.Dispose()
+        pthBoundary.Dispose()
 
     End Sub
     Private Sub DrawColourField(ByVal e As System.Windows.Forms.PaintEventArgs)
@@ -905,6 +906,7 @@ Partial Public Class EH_ColourPicker
 
         HatchFill1.Dispose()
         gbAlpha.Dispose()
+        pth.Dispose()
     End Sub
 
     Private Sub DrawDefaultFields(ByVal e As System.Windows.Forms.PaintEventArgs)
@@ -1166,10 +1168,10 @@ Partial Public Class EH_ColourPicker
             ElseIf (Me.OriginalColourField.Contains(e.Location)) Then
                 ' Clicking the original swatch makes it the current colour again. The stored
                 ' original stays as it was.
-                Me.m_bDragGrip = True
                 Me.SetColour(m_Original, False)
                 Me.Refresh()
                 Me.OnColourChanged(EH_ColourPickerEventType.dynamic)
+                Me.OnColourChanged(EH_ColourPickerEventType.semipermanent)
 
             ElseIf (Me.ColourFieldGrip.Contains(e.Location)) Then
                 Me.m_bDragGrip = True
