@@ -499,7 +499,7 @@ Namespace GUI.DataStructure
             m_grips.Add(New EH_DataItemGrip(m_box, EH_DataItemGripType.CollapseNear, m_expanddirection))
             ' The far collapse grip sits on the last child, and only while the children are
             ' selected.
-            If m_children(0).Selected Then m_grips.Add(New EH_DataItemGrip(m_children(m_children.Count - 1).m_box, EH_DataItemGripType.CollapseFar, m_expanddirection))
+            If m_children.Count > 0 AndAlso m_children(0).Selected Then m_grips.Add(New EH_DataItemGrip(m_children(m_children.Count - 1).m_box, EH_DataItemGripType.CollapseFar, m_expanddirection))
           End If
         End If
 
@@ -637,8 +637,8 @@ Namespace GUI.DataStructure
         Next
         ' The anchors mirror the backbone drawing: parent to first child, then each child to its
         ' neighbours in both directions. Later children are never anchored to the parent.
-        root_node.AddAnchor(relatives(0))
-        relatives(0).AddAnchor(root_node)
+        If relatives.Count > 0 Then root_node.AddAnchor(relatives(0))
+        If relatives.Count > 0 Then relatives(0).AddAnchor(root_node)
         For i As Integer = 0 To relatives.Count - 1
 
           If i < relatives.Count - 1 Then relatives(i).AddAnchor(relatives(i + 1))
