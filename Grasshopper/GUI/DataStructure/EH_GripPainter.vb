@@ -133,7 +133,9 @@ Namespace GUI.DataStructure
       Dim T As Rectangle = grip.m_box
 
       If grip.m_type = EH_DataItemGripType.CollapseNear Then
-        G.DrawImage(My.Resources.Structure_CollapseNear_15x15, T.X, T.Y, 15, 15)
+        Using img As Bitmap = My.Resources.Structure_CollapseNear_15x15
+          G.DrawImage(img, T.X, T.Y, 15, 15)
+        End Using
         Return
       End If
 
@@ -183,6 +185,7 @@ Namespace GUI.DataStructure
 
       G.FillPath(Brushes.Black, P)
       G.DrawPath(Pens.Black, P)
+      P.Dispose()
      
     End Sub
     ''' <summary>
