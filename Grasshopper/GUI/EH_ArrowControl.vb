@@ -34,8 +34,9 @@ Public Class EH_ArrowControl
         Dim pn As New Pen(Me.ForeColor, 3)
         pn.StartCap = Drawing2D.LineCap.Custom
         pn.EndCap = Drawing2D.LineCap.Custom
-        pn.CustomEndCap = ArrowLineCap()
-        pn.CustomStartCap = ArrowLineCap()
+        Dim cap As Drawing2D.CustomLineCap = ArrowLineCap()
+        pn.CustomEndCap = cap
+        pn.CustomStartCap = cap
         e.Graphics.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
 
         Dim x0 As Int32 = 0
@@ -49,6 +50,7 @@ Public Class EH_ArrowControl
         e.Graphics.DrawLine(pn, mx, y0 + m_LineCapSize, mx, y1 - m_LineCapSize)
 
         pn.Dispose()
+        cap.Dispose()
 
     End Sub
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
