@@ -44,6 +44,7 @@ Namespace GUI
       DrawTitleText(G)
       DrawVersionText(G)
       DrawCopyrightText(G)
+      G.Dispose()
 
       Me.BackgroundImage = img_bg
 
