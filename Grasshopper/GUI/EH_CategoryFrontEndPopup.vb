@@ -37,12 +37,12 @@ Namespace GUI
 
             ' Pull the popup left and up so it ends inside the working area. E.g. an area 1920
             ' wide, popup 400 wide and anchor X 1700 gives X 1520. After that the position is kept
-            ' from going below 0, and the size is capped at the working area.
+            ' from going past the working area's left or top edge, and the size is capped at the working area.
             pS.X = Min(pS.X, rS.Right - width)
             pS.Y = Min(pS.Y, rS.Bottom - height)
 
-            pS.X = Max(pS.X, 0)
-            pS.Y = Max(pS.Y, 0)
+            pS.X = Max(pS.X, rS.Left)
+            pS.Y = Max(pS.Y, rS.Top)
             width = Min(width, rS.Width)
             height = Min(height, rS.Height)
 
