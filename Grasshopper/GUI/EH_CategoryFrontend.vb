@@ -167,6 +167,7 @@ Public Class EH_CategoryFrontend
         'Clear Canvas
         G.Clear(Me.BackColor)
         DrawControlFrame(G)
+        G.Dispose()
         ' Refresh paints at once, copying the new buffer to the screen.
         Me.Refresh()
 
@@ -212,8 +213,12 @@ Public Class EH_CategoryFrontend
             G.DrawImage(My.Resources.FoldOutIcon, FrameRect.Right - 15, FrameRect.Bottom - 15, 14, 14)
         End If
 
-        G.DrawLine(New Pen(Color.FromArgb(100, 0, 0, 0)), FrameRect.Left + 2, FrameSplitLine, FrameRect.Right - 2, FrameSplitLine)
-        G.DrawLine(New Pen(Color.FromArgb(200, 255, 255, 255)), FrameRect.Left + 2, FrameSplitLine + 1, FrameRect.Right - 2, FrameSplitLine + 1)
+        Using DarkPen As New Pen(Color.FromArgb(100, 0, 0, 0))
+            G.DrawLine(DarkPen, FrameRect.Left + 2, FrameSplitLine, FrameRect.Right - 2, FrameSplitLine)
+        End Using
+        Using LightPen As New Pen(Color.FromArgb(200, 255, 255, 255))
+            G.DrawLine(LightPen, FrameRect.Left + 2, FrameSplitLine + 1, FrameRect.Right - 2, FrameSplitLine + 1)
+        End Using
 
     End Sub
     Protected Sub DrawMRUItems(ByVal G As Graphics)
