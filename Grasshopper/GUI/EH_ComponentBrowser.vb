@@ -103,7 +103,9 @@ Public Class EH_ComponentBrowser
 	End Sub
 	Private Sub Label_MouseLeave(ByVal sender As Object, ByVal e As EventArgs)
 		Dim hitlabel As Label = CType(sender, Label)
+		Dim oldFont As Font = hitlabel.Font
 		hitlabel.Font = Me.Font
+		If oldFont IsNot Me.Font AndAlso oldFont.Italic Then oldFont.Dispose()
 		hitlabel.Refresh()
 	End Sub
 	Private Sub Label_MouseClick(ByVal sender As Object, ByVal e As MouseEventArgs)
@@ -220,6 +222,7 @@ Public Class EH_ComponentBrowser
 		Call RMA.Rhino.RhUtil.RhinoApp.Print( _
 			String.Format("Unknown component name: {0}", search_string) + Environment.NewLine)
 		Call FadeOut()
+		Call Me.Close()
 	End Sub
 
 	Private Sub txtSearch_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtSearch.KeyDown
