@@ -232,6 +232,7 @@ Partial Public Class EH_DefinitionEditor
         End If
 
         RemoveHandler nvEditor.NamedViewChanged, AddressOf NamedViewEditor_NamedViewChanged
+        nvEditor.Dispose()
     End Sub
     ''' <summary>
     ''' Records an undo step for the current viewport, then moves to the edited view.
