@@ -726,6 +726,12 @@ Partial Public Class EH_DefinitionEditor : Inherits Form
 
 #Region " Preview modes "
 
+  Private m_bold_toolbar_font As Drawing.Font
+  Private Function BoldToolbarFont() As Drawing.Font
+    If (m_bold_toolbar_font Is Nothing) Then m_bold_toolbar_font = New Drawing.Font(CanvasToolbar.Font, Drawing.FontStyle.Bold)
+    Return m_bold_toolbar_font
+  End Function
+
   ''' <summary>
   ''' Bolds the entry for the active definition's current preview mode and resets the other two to
   ''' the toolbar font.
@@ -737,17 +743,17 @@ Partial Public Class EH_DefinitionEditor : Inherits Form
 
     Select Case definition.PreviewMode
       Case EH_ConduitMode.disabled
-        Me.btnNoPreview.Font = New Drawing.Font(CanvasToolbar.Font, Drawing.FontStyle.Bold)
+        Me.btnNoPreview.Font = BoldToolbarFont()
         Me.btnWireframePreview.Font = CanvasToolbar.Font
         Me.btnShadedPreview.Font = CanvasToolbar.Font
       Case EH_ConduitMode.wireframe
         Me.btnNoPreview.Font = CanvasToolbar.Font
-        Me.btnWireframePreview.Font = New Drawing.Font(CanvasToolbar.Font, Drawing.FontStyle.Bold)
+        Me.btnWireframePreview.Font = BoldToolbarFont()
         Me.btnShadedPreview.Font = CanvasToolbar.Font
       Case EH_ConduitMode.shaded
         Me.btnNoPreview.Font = CanvasToolbar.Font
         Me.btnWireframePreview.Font = CanvasToolbar.Font
-        Me.btnShadedPreview.Font = New Drawing.Font(CanvasToolbar.Font, Drawing.FontStyle.Bold)
+        Me.btnShadedPreview.Font = BoldToolbarFont()
     End Select
 
   End Sub
