@@ -76,6 +76,7 @@ Public Class EH_DefinitionPropertiesEditor
                 Me.m_ActiveProperties.Revisions.Add(rv)
                 Me.ReloadRevisionList()
         End Select
+        dlg.Dispose()
     End Sub
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
