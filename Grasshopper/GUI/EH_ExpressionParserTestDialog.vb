@@ -112,9 +112,11 @@ Public Class EH_ExpressionParserTestDialog
 
         Finally
 
-            ' Moving the caret to the end clears the highlighted range, so later text does not
-            ' take its colour and font.
+            ' Moving the caret to the end clears the highlighted range, and the colour and font are
+            ' reset so later text does not take the error format.
             rtfResult.SelectionStart = rtfResult.TextLength
+            rtfResult.SelectionColor = rtfResult.ForeColor
+            rtfResult.SelectionFont = rtfResult.Font
 
         End Try
     End Sub
@@ -153,7 +155,7 @@ Public Class EH_ExpressionParserTestDialog
         rtfResult.SelectionFont = New Font(rtfResult.Font.FontFamily, 10, FontStyle.Bold Or FontStyle.Underline)
         rtfResult.SelectionColor = SystemColors.Highlight
         rtfResult.AppendText(vbCrLf & "Available functions:" & vbCrLf)
-        rtfResult.Font = fFont
+        rtfResult.SelectionFont = fFont
         ' Restores the form's text colour for the lines that follow the heading.
         rtfResult.SelectionColor = ForeColor
 
@@ -167,7 +169,7 @@ Public Class EH_ExpressionParserTestDialog
         rtfResult.SelectionFont = New Font(rtfResult.Font.FontFamily, 10, FontStyle.Bold Or FontStyle.Underline)
         rtfResult.SelectionColor = SystemColors.Highlight
         rtfResult.AppendText(vbCrLf & "Available Unary operators:" & vbCrLf)
-        rtfResult.Font = fFont
+        rtfResult.SelectionFont = fFont
         rtfResult.SelectionColor = ForeColor
         rtfResult.AppendText("-       Negates a number" & vbCrLf)
         rtfResult.AppendText("-       Inverts a vector" & vbCrLf)
@@ -185,7 +187,7 @@ Public Class EH_ExpressionParserTestDialog
         rtfResult.SelectionFont = New Font(rtfResult.Font.FontFamily, 10, FontStyle.Bold Or FontStyle.Underline)
         rtfResult.SelectionColor = SystemColors.Highlight
         rtfResult.AppendText(vbCrLf & "Available Binary operators:" & vbCrLf)
-        rtfResult.Font = fFont
+        rtfResult.SelectionFont = fFont
         rtfResult.SelectionColor = ForeColor
         rtfResult.AppendText("+       Vector and number addition" & vbCrLf)
         rtfResult.AppendText("-       Vector and number subtraction" & vbCrLf)
