@@ -45,7 +45,7 @@ Public Class EH_FolderPathBrowser
     End If
   End Sub
   Private Sub btnBrowse_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnBrowse.Click
-    Dim fBrowser As New FolderBrowserDialog
+    Using fBrowser As New FolderBrowserDialog
     fBrowser.Description = m_BrowseText
     fBrowser.ShowNewFolderButton = True
     ' The dialog opens at the current text, and cancelling leaves Path unchanged.
@@ -56,6 +56,7 @@ Public Class EH_FolderPathBrowser
     If RES = DialogResult.OK Then
       Me.Path = fBrowser.SelectedPath
     End If
+    End Using
   End Sub
 
   Private Sub EH_FolderPathBrowser_EnabledChanged(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.EnabledChanged
