@@ -29,6 +29,7 @@ Public Class EH_GradientEditor
             ' A gradient with grips but no selection gets its first grip selected, so the property
             ' panel opens on a stop rather than empty.
             If value.Grips.Count > 0 AndAlso value.SelectedGrip Is Nothing Then value.SelectedGrip = value.Grips(0)
+            DetachGradientHandlers()
             m_gradient = value
             ' Locked is always cleared on assignment, whatever the incoming gradient carried.
             m_gradient.Locked = False
@@ -42,6 +43,16 @@ Public Class EH_GradientEditor
             AddHandler m_gradient.SelectionChanged, AddressOf Gradient_SelectionChanged
         End Set
     End Property
+
+    Private Sub DetachGradientHandlers()
+        If m_gradient Is Nothing Then Return
+        RemoveHandler m_gradient.GradientChanged, AddressOf Gradient_Changed
+        RemoveHandler m_gradient.SelectionChanged, AddressOf Gradient_SelectionChanged
+    End Sub
+
+    Private Sub EH_GradientEditor_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        DetachGradientHandlers()
+    End Sub
 
     Private Sub Gradient_Changed(ByVal sender As EH_Gradient, ByVal bIntermediate As Boolean)
         pnlGradient.Refresh()
