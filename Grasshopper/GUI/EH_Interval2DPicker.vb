@@ -55,16 +55,20 @@ Partial Public Class EH_Interval2DPicker
         m_intervalexpired = True
     End Sub
     Private Sub NumBox_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles numUMin.KeyDown, numUMax.KeyDown, numVMin.KeyDown, numVMax.KeyDown
-        ' Enter or End reports only when a box has changed since the Interval setter last ran.
+        ' Enter or End reports only when a box has changed since the Interval setter last ran or the last report.
         If Not m_intervalexpired Then Exit Sub
         Select Case e.KeyCode
             Case Keys.End, Keys.Enter
+                m_intervalexpired = False
                 OnIntervalChanged()
         End Select
 
     End Sub
     Private Sub NumBox_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles numUMin.LostFocus, numUMax.LostFocus, numVMin.LostFocus, numVMax.LostFocus
-        If (m_intervalexpired) Then OnIntervalChanged()
+        If (m_intervalexpired) Then
+            m_intervalexpired = False
+            OnIntervalChanged()
+        End If
     End Sub
     Private Sub NumBox_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles numUMin.GotFocus, numUMax.GotFocus, numVMin.GotFocus, numVMax.GotFocus
         ' Forwards a child box's focus as GotFocus of the whole picker.
