@@ -99,6 +99,7 @@ Namespace GUI
           AddItem("Item IX")
           AddItem("Item X")
         End If
+        m_Index = Math.Min(0, m_Items.Count - 1)
       End Set
     End Property
 
