@@ -112,6 +112,7 @@ Public Class EH_MarkupAttributesDialog
         ' Integer division places the line at the vertical middle. Bounds.Y = 21 and Height = 15
         ' give y = 21 + 7 = 28.
         e.Graphics.DrawLine(pn, e.Bounds.X, e.Bounds.Y + e.Bounds.Height \ 2, e.Bounds.Right, e.Bounds.Y + e.Bounds.Height \ 2)
+        pn.Dispose()
 
 
         e.DrawFocusRectangle()
@@ -129,10 +130,10 @@ Public Class EH_MarkupAttributesDialog
             Case Windows.Forms.MouseButtons.Left
 
                 m_dragging = True
-                ' The cursor's offset from the panel's screen origin is taken once per press. A
-                ' cursor at x = 500 over a panel origin at x = 490 gives 10.
-                m_cursoroffset.X = Cursor.Position.X - pnlTitleBar.PointToScreen(New Point(0, 0)).X
-                m_cursoroffset.Y = Cursor.Position.Y - pnlTitleBar.PointToScreen(New Point(0, 0)).Y
+                ' The cursor's offset from the form's screen origin is taken once per press. A
+                ' cursor at x = 500 over a form origin at x = 490 gives 10.
+                m_cursoroffset.X = Cursor.Position.X - Me.Location.X
+                m_cursoroffset.Y = Cursor.Position.Y - Me.Location.Y
 
         End Select
 
@@ -239,7 +240,14 @@ Public Class EH_MarkupAttributesDialog
 
         Call EH_DefinitionObject.Menu_AppendGenericCustomItem(ColourWindow, ColourPicker, Nothing, True, 300, True)
 
+        AddHandler ColourWindow.Closed, AddressOf Me.ColourWindow_Closed
         ColourWindow.Show(Cursor.Position)
+
+    End Sub
+    Private Sub ColourWindow_Closed(ByVal sender As Object, ByVal e As ToolStripDropDownClosedEventArgs)
+
+        Dim dd As ToolStripDropDown = DirectCast(sender, ToolStripDropDown)
+        Me.BeginInvoke(New MethodInvoker(AddressOf dd.Dispose))
 
     End Sub
     ''' <summary>
