@@ -343,6 +343,7 @@ Public Class EH_NumericTextBox
     ' by FormatNumber reads back directly.
     Dim result As Double = Double.NaN
     If Double.TryParse(s, result) Then Return result
+    result = Double.NaN
     Try
       'Else try parsing it with the Parsing Interpreter
       'Will also carry out mathematical functions if provided
@@ -427,12 +428,14 @@ Public Class EH_NumericTextBox
         'Change translation
         Dim sbounds As Rectangle = pbounds
         sbounds.Inflate(-1, -1)
-        Dim pattern_brush As New TextureBrush(My.Resources.ScrollPattern, Drawing2D.WrapMode.Tile)
+        Dim pattern_image As Image = My.Resources.ScrollPattern
+        Dim pattern_brush As New TextureBrush(pattern_image, Drawing2D.WrapMode.Tile)
         ' The pattern moves a quarter of the cursor travel since the press, so the texture follows
         ' the drag.
         pattern_brush.TranslateTransform(0, 0.25F * (Cursor.Position.Y - Me.m_prescroll_pixel))
         e.Graphics.FillRectangle(pattern_brush, sbounds)
         pattern_brush.Dispose()
+        pattern_image.Dispose()
       Else
         'No scroll has begun yet. We just need icons with arrows / numbers...
         Me.imgScrollIcons.Draw(e.Graphics, mid_x - 3, mid_t - 1, 6, 3, 1)
@@ -525,7 +528,7 @@ Public Class EH_NumericTextBox
 
       'Scroll is active and the value was changed
       Dim current_screen As Screen, screen_bounds As Rectangle
-      current_screen = Screen.FromPoint(e.Location)
+      current_screen = Screen.FromPoint(Cursor.Position)
       screen_bounds = current_screen.Bounds
 
       ' Near the top edge, the cursor jumps to near the bottom. The anchor moves by the same
@@ -540,7 +543,7 @@ Public Class EH_NumericTextBox
         Dim sub_bounce As Integer = 5 - Math.Abs(Cursor.Position.Y - screen_bounds.Bottom)
         'Move down: point has left screen on bottom.
         Me.m_prescroll_pixel -= (screen_bounds.Height - 15)
-        Cursor.Position = New System.Drawing.Point(Cursor.Position.X, screen_bounds.Top + (10 - sub_bounce))
+        Cursor.Position = New System.Drawing.Point(Cursor.Position.X, screen_bounds.Top + (10 + sub_bounce))
       End If
 
     Else

@@ -24,4 +24,21 @@ Public Class ExpressionTests
     Assert.ThrowsAny(Of Exception)(Function() parser.Evaluate("nosuchfunction(1)"))
   End Sub
 
+  ''' <summary>A numeric box whose typed text is committed as Enter or leaving the box commits it.</summary>
+  Private Class TypedNumberBox : Inherits Grasshopper.GUI.EH_NumericTextBox
+    Public Sub Commit(ByVal text As String)
+      Controls.OfType(Of Windows.Forms.TextBox)().Single().Text = text
+      ParseTextBox()
+    End Sub
+  End Class
+
+  <Fact> Public Sub NumericBoxKeepsItsValueForAnExpressionThatIsNoNumber()
+    Using box As New TypedNumberBox()
+      box.Commit("2*3")
+      Assert.Equal(6.0, box.Value)
+      box.Commit("unitx")
+      Assert.Equal(6.0, box.Value)
+    End Using
+  End Sub
+
 End Class
