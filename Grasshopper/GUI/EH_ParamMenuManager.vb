@@ -9,6 +9,9 @@ Public Class EH_ParamMenuManager
 
 
     Public Sub SetParams(ByVal list As List(Of IEH_Param))
+        For i As Integer = pnlContent.Controls.Count - 1 To 0 Step -1
+            pnlContent.Controls(i).Dispose()
+        Next
         pnlContent.Controls.Clear()
         ' With no rows AdjustHeight returns without resizing, so the height stays as it was.
         If (list.Count = 0) Then
@@ -84,6 +87,7 @@ Public Class EH_ParamMenuManager
         RaiseEvent ParamDeleted(Me, objArgs)
 
         pnlContent.Controls.Remove(sender)
+        sender.Dispose()
     End Sub
 
 #Region "Name manipulations"
