@@ -36,7 +36,7 @@ Public Class EH_PointCurveParamEditor
         ASSERT(False, "EH_PointCurveParamEditor::SetPoint can only be called for points that reference curves or edges")
     End Select
 
-    LoadPointReferenceSettings()
+    LoadPointReferenceSettings(pt.ReferenceType())
 
   End Sub
 
@@ -59,14 +59,14 @@ Public Class EH_PointCurveParamEditor
 
   End Sub
 
-  Private Sub LoadPointReferenceSettings()
+  Private Sub LoadPointReferenceSettings(ByVal refType As EH_PointRefType)
 
     ' NumericUpDown throws when Value falls outside Minimum..Maximum, so the limits are widened
     ' before the value is assigned and narrowed afterwards.
     numValue.Minimum = Decimal.MinValue
     numValue.Maximum = Decimal.MaxValue
 
-    Select Case m_pt.ReferenceType()
+    Select Case refType
 
       Case EH_PointRefType.curve_ratio
         lstType.SelectedIndex = 0
@@ -166,7 +166,15 @@ Public Class EH_PointCurveParamEditor
 
   Private Sub lstType_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstType.SelectedIndexChanged
 
-    LoadPointReferenceSettings()
+    ' The settings follow the chosen type; the point itself changes only in SetDataToPoint.
+    Select Case lstType.SelectedIndex
+      Case 0 'Curve Ratio
+        LoadPointReferenceSettings(EH_PointRefType.curve_ratio)
+      Case 1 'Dist From Start
+        LoadPointReferenceSettings(EH_PointRefType.curve_dist_start)
+      Case 2 'Dist From End
+        LoadPointReferenceSettings(EH_PointRefType.curve_dist_end)
+    End Select
 
   End Sub
 
