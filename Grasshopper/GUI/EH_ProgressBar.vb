@@ -134,6 +134,11 @@ Public Partial Class EH_ProgressBar
             e.Graphics.DrawString(String.Format("{0} of {1}", m_step, m_steps), Font, hlBr, textBounds, sfRight)
         End If
         e.Graphics.ResetClip()
+        sfLeft.Dispose()
+        sfRight.Dispose()
+        fgBr.Dispose()
+        hlBr.Dispose()
+        hBr.Dispose()
 
     End Sub
 
