@@ -314,7 +314,18 @@ Public Class EH_RemoteCanvasDockBar
     ' Layout is suspended so adding many docked controls causes a single relayout, and every exit
     ' path resumes it so the suspend count stays balanced.
     pnlControls.SuspendLayout()
+    Dim oldCtrls(pnlControls.Controls.Count - 1) As Control
+    pnlControls.Controls.CopyTo(oldCtrls, 0)
     pnlControls.Controls.Clear()
+    For Each oCtrl As Control In oldCtrls
+      If TypeOf oCtrl Is EH_RemoteSliderControl Then
+        CType(oCtrl, EH_RemoteSliderControl).UnregisterTarget()
+        oCtrl.Dispose()
+      ElseIf TypeOf oCtrl Is EH_RemoteSwitchControl Then
+        CType(oCtrl, EH_RemoteSwitchControl).UnregisterTarget()
+        oCtrl.Dispose()
+      End If
+    Next
 
     If source Is Nothing Then
       tlbDefAccess.Enabled = False
@@ -361,6 +372,7 @@ Public Class EH_RemoteCanvasDockBar
         If sCtrl.IsTarget(iSwitch) Then
           sCtrl.UnregisterTarget()
           pnlControls.Controls.Remove(oCtrl)
+          oCtrl.Dispose()
           Return True
         End If
       End If
@@ -386,6 +398,7 @@ Public Class EH_RemoteCanvasDockBar
         If sCtrl.IsTarget(iSlider) Then
           sCtrl.UnregisterTarget()
           pnlControls.Controls.Remove(oCtrl)
+          oCtrl.Dispose()
           Return True
         End If
       End If
