@@ -342,9 +342,13 @@ Namespace GUI
       Select Case e.Button
         Case System.Windows.Forms.MouseButtons.Left
           If m_bDrag Then
-            ' The value follows the pointer's absolute position. Each move reports IsIntermediate
-            ' as True.
-            Value = ComputeValueAt(e.Location)
+            ' The value moves from the value at the press by the pointer's travel since the press.
+            ' Each move reports IsIntermediate as True.
+            Dim rRail As Rectangle = ComputeRail()
+            Dim t As Double = m_bDragValue + (e.X - m_bDragStart.X) / rRail.Width * (Max - Min)
+            t = Math.Max(t, Min)
+            t = Math.Min(t, Max)
+            Value = t
             Refresh()
             OnValueChanged()
           End If
