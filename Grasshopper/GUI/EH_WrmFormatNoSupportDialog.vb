@@ -18,11 +18,12 @@ Public Class EH_WrmFormatNoSupportDialog
   ''' shown.
   ''' </summary>
   Public Shared Function ShowWarningDialog(ByVal new_file_path As String) As System.Windows.Forms.DialogResult
-    Dim dlg = New EH_WrmFormatNoSupportDialog
+    Using dlg = New EH_WrmFormatNoSupportDialog
     dlg.lblMessage.Text = String.Format("Your file will be saved as ""{0}"" ", Path.GetFileName(new_file_path)) & _
                            "as the *.wrm format is no longer supported." & vbNewLine & vbNewLine & _
                            "You will not lose any data."
     Return dlg.ShowDialog
+    End Using
   End Function
 
 End Class
