@@ -233,34 +233,48 @@ Namespace GUI
 
 #Region "Public Methods"
     Public Sub [Stop]()
-      If m_timer IsNot Nothing Then
-        ' A due time of -1 cancels a pending callback.
-        m_timer.Change(-1, -1)
-        m_timer = Nothing
-      End If
+      SyncLock Me
+        If m_timer IsNot Nothing Then
+          ' A due time of -1 cancels a pending callback.
+          m_timer.Change(-1, -1)
+          m_timer.Dispose()
+          m_timer = Nothing
+        End If
+      End SyncLock
     End Sub
     Public Sub Start()
-      ' Restarting cancels any pending expiry, so only the latest Start fires.
-      [Stop]()
-      ' Captured so handlers can compare it with the current cursor position to see whether the
-      ' mouse moved.
-      m_track_start = Cursor.Position
-      ' A period of -1 makes the timer fire once.
-      m_timer = New Threading.Timer(AddressOf TimerExpire, Nothing, m_delay, -1)
+      SyncLock Me
+        ' Restarting cancels any pending expiry, so only the latest Start fires.
+        [Stop]()
+        ' Captured so handlers can compare it with the current cursor position to see whether the
+        ' mouse moved.
+        m_track_start = Cursor.Position
+        ' The timer passes itself as the callback state. A period of -1 makes the timer fire once.
+        m_timer = New Threading.Timer(AddressOf TimerExpire)
+        m_timer.Change(m_delay, -1)
+      End SyncLock
     End Sub
     Public Sub Start(ByVal nDelay As Integer)
-      [Stop]()
-      Me.Delay = nDelay
-      m_track_start = Cursor.Position
-      m_timer = New Threading.Timer(AddressOf TimerExpire, Nothing, m_delay, -1)
+      SyncLock Me
+        [Stop]()
+        Me.Delay = nDelay
+        m_track_start = Cursor.Position
+        m_timer = New Threading.Timer(AddressOf TimerExpire)
+        m_timer.Change(m_delay, -1)
+      End SyncLock
     End Sub
 #End Region
 
 #Region "Private Methods"
     Protected Sub TimerExpire(ByVal stateInfo As Object)
-      ' Stopping before raising leaves the tracker idle, so handlers may call Start again.
-      [Stop]()
-      Dim e As New EH_TooltipDelayTrackerEventArgs(m_delay, m_track_start)
+      Dim e As EH_TooltipDelayTrackerEventArgs
+      SyncLock Me
+        ' Callbacks from a timer that was since stopped or replaced are ignored.
+        If stateInfo IsNot m_timer Then Return
+        ' Stopping before raising leaves the tracker idle, so handlers may call Start again.
+        [Stop]()
+        e = New EH_TooltipDelayTrackerEventArgs(m_delay, m_track_start)
+      End SyncLock
       RaiseEvent DelayExpired(Me, e)
     End Sub
 #End Region
