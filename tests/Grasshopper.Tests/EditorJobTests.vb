@@ -89,4 +89,11 @@ Public Class EditorJobTests
     End Try
   End Sub
 
+  <Fact> Public Sub HelpPageShowsItsBodyOutsideAnyComment()
+    ' A comment opened before the body and never closed would hide the whole help page.
+    Dim html As String = New Grasshopper.GUI.HTML.EH_HtmlFormatter(New Parameters.Param_Number, "Number", "about").HtmlFormat()
+    Dim opened As Integer = html.IndexOf("<!--")
+    Assert.True(opened < 0 OrElse html.IndexOf("-->", opened) > 0, html.Substring(0, 40))
+  End Sub
+
 End Class

@@ -103,7 +103,7 @@ Public Class EH_HtmlFormatter
     ''' </summary>
     Public Function HtmlFormat() As String
         Dim html As New List(Of String)
-        html.Add("<!-- <!DOCTYPE HTML PUBLIC ""-//W3C//DTD HTML 4.0 Transitional//EN"">")
+        html.Add("<!DOCTYPE HTML PUBLIC ""-//W3C//DTD HTML 4.0 Transitional//EN"">")
         html.Add("<HTML>")
         html.Add("<HEAD>")
         html.Add("  <META HTTP-EQUIV=""CONTENT-TYPE"" CONTENT=""text/html; charset=windows-1252"">")
