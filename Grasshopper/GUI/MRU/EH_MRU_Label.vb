@@ -136,7 +136,9 @@ Namespace GUI.MRU
         If m_exists Then
           e.Graphics.DrawString(String.Format("{0}{1}", m_filename, m_fileextension), Me.Font, Brushes.Black, _text_rectangle, _text_format)
         Else
-          e.Graphics.DrawString(String.Format("{0}{1}", m_filename, m_fileextension), Me.Font, New SolidBrush(Color.FromArgb(100, 0, 0, 0)), _text_rectangle, _text_format)
+          Using _grey_brush As New SolidBrush(Color.FromArgb(100, 0, 0, 0))
+            e.Graphics.DrawString(String.Format("{0}{1}", m_filename, m_fileextension), Me.Font, _grey_brush, _text_rectangle, _text_format)
+          End Using
         End If
 
       End If
