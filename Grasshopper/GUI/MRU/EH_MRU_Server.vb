@@ -28,13 +28,13 @@ Namespace GUI.MRU
 
       Try
 
-        Dim _root_key As RegistryKey = Registry.CurrentUser.OpenSubKey(EH_SettingsServer.RegistryBasePath, True)
+        Using _root_key As RegistryKey = Registry.CurrentUser.OpenSubKey(EH_SettingsServer.RegistryBasePath, True)
         If _root_key Is Nothing Then Return
 
         ' The whole MRU key is rebuilt on each write, so removed entries do not remain in the
         ' registry.
         _root_key.DeleteSubKeyTree("MRU", False)
-        Dim _sub_key As RegistryKey = _root_key.CreateSubKey("MRU")
+        Using _sub_key As RegistryKey = _root_key.CreateSubKey("MRU")
         If _sub_key Is Nothing Then Return
 
         Dim _value As Integer = 0
@@ -49,6 +49,8 @@ Namespace GUI.MRU
         ' Mono writes a changed key to disk when it is closed, else only seconds later.
         _sub_key.Close()
         _root_key.Close()
+        End Using
+        End Using
 
       Catch ex As Exception
       End Try
@@ -104,10 +106,10 @@ Namespace GUI.MRU
 
         Dim _records As New SortedList(Of Date, String)
 
-        Dim _root_key As RegistryKey = Registry.CurrentUser.OpenSubKey(EH_SettingsServer.RegistryBasePath)
+        Using _root_key As RegistryKey = Registry.CurrentUser.OpenSubKey(EH_SettingsServer.RegistryBasePath)
         If _root_key Is Nothing Then Return _records
 
-        Dim _sub_key As RegistryKey = _root_key.OpenSubKey("MRU")
+        Using _sub_key As RegistryKey = _root_key.OpenSubKey("MRU")
         If _sub_key Is Nothing Then Return _records
 
         Dim _sub_value_names() As String = _sub_key.GetValueNames()
@@ -133,6 +135,8 @@ Namespace GUI.MRU
         Next
 
         Return _records
+        End Using
+        End Using
 
       Catch ex As Exception
         Return New SortedList(Of Date, String)
