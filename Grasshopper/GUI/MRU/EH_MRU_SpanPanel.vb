@@ -120,7 +120,10 @@ Public Class EH_MRU_SpanPanel
   'Resizes this control to be as large as it needs to be.
   Sub ContentResize()
     Dim target_with As Integer = 10
-    Dim textSize As System.Drawing.SizeF = Me.CreateGraphics.MeasureString(m_span_tag, Me.Font)
+    Dim textSize As System.Drawing.SizeF
+    Using measureGraphics As System.Drawing.Graphics = Me.CreateGraphics()
+      textSize = measureGraphics.MeasureString(m_span_tag, Me.Font)
+    End Using
     Dim total_height As Integer = 0
 
     target_with = Math.Max(target_with, textSize.Width + 10)
