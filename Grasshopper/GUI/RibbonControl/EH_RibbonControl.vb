@@ -316,8 +316,8 @@ Namespace GUI.RibbonControl
     Protected Sub StackPanelsLeftToRight()
       If (m_panels.Count = 0) Then Return
 
-      Dim cdx As Integer = 0
       Dim content As Rectangle = Me.ClientRegion
+      Dim cdx As Integer = content.X
       For i As Integer = 0 To m_panels.Count - 1
         m_panels(i).Region.Y = content.Y
         m_panels(i).Region.X = cdx
