@@ -203,6 +203,7 @@ Public Class EH_CompassWidget
         WhitePen.Dispose()
         RedPen.Dispose()
         Translation.Dispose()
+        Original.Dispose()
 
         WhitePath.Dispose()
         RedPath.Dispose()
