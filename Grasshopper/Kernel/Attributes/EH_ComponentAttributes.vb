@@ -270,11 +270,11 @@ Namespace Kernel.Attributes
       render_inputparam_tags.Clear()
       render_outputparam_tags.Clear()
       For Each iPar As IEH_Param In m_Owner.InputParams
-        Dim Size As SizeF = EH_FontServer.MeasureString(iPar.NickName, EH_FontServer.StandardBold)
+        Dim Size As SizeF = EH_FontServer.MeasureString(iPar.NickName, EH_FontServer.Standard)
         render_inputparam_tags.Add(New PointF(iPar.Attributes.Pivot.X + 0.5F * (iPar.Attributes.ObjectBox.Width - Size.Width), iPar.Attributes.Pivot.Y + 0.5F * (iPar.Attributes.ObjectBox.Height - Size.Height)))
       Next
       For Each iPar As IEH_Param In m_Owner.OutputParams
-        Dim Size As SizeF = EH_FontServer.MeasureString(iPar.NickName, EH_FontServer.StandardBold)
+        Dim Size As SizeF = EH_FontServer.MeasureString(iPar.NickName, EH_FontServer.Standard)
         render_outputparam_tags.Add(New PointF(iPar.Attributes.Pivot.X + 0.5F * (iPar.Attributes.ObjectBox.Width - Size.Width), iPar.Attributes.Pivot.Y + 0.5F * (iPar.Attributes.ObjectBox.Height - Size.Height)))
       Next
     End Sub
@@ -338,7 +338,10 @@ Namespace Kernel.Attributes
           If iCanvas.Viewport.Zoom > 0.4 Then
             ' Element 0 is the horizontal scale of the transform. ClearType grid fitting is used
             ' only when it is exactly 1.
-            If g.Transform.Elements(0) = 1.0F Then
+            Dim xform As Matrix = g.Transform
+            Dim scaleX As Single = xform.Elements(0)
+            xform.Dispose()
+            If scaleX = 1.0F Then
               g.TextRenderingHint = Drawing.Text.TextRenderingHint.ClearTypeGridFit
             Else
               g.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAlias
