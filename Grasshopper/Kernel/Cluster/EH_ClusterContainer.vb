@@ -60,6 +60,7 @@ Namespace Kernel.Cluster
                 ' reaching this container.
                 If Not (m_cluster Is Nothing) Then RemoveHandler m_cluster.ModifiedChanged, AddressOf ClusterModifiedChanged
                 m_cluster = value
+                If Not (m_cluster Is Nothing) Then AddHandler m_cluster.ModifiedChanged, AddressOf ClusterModifiedChanged
             End Set
         End Property
 
