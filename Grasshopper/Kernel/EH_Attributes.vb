@@ -390,6 +390,7 @@ Namespace Kernel
                     .DrawLine(pn, m_Extents.Left, m_Extents.Top, m_Extents.Right, m_Extents.Bottom)
                     .DrawLine(pn, m_Extents.Left, m_Extents.Bottom, m_Extents.Right, m_Extents.Top)
                 End With
+                pn.Dispose()
             End If
         End Sub
         ''' <summary>
