@@ -33,13 +33,13 @@ Namespace Kernel
 
         Public Sub New(ByVal obj As IEH_DefinitionObject, ByVal asm_location As String)
             Me.New(obj)
-            m_AssemblyLocation = asm_location
 
             If asm_location Is Nothing Then asm_location = String.Empty
             If asm_location.Length > 0 Then
-                asm_location = asm_location.Replace("fileL///", "")
+                asm_location = asm_location.Replace("file:///", "")
                 asm_location = asm_location.Replace("/", System.IO.Path.DirectorySeparatorChar)
             End If
+            m_AssemblyLocation = asm_location
         End Sub
 #End Region
 
@@ -273,6 +273,7 @@ Namespace Kernel
             If rhino_grasshopper_asm Is Nothing Then Return Nothing
             remote_asm_name = rhino_grasshopper_asm.GetName()
             If L_ASM_NAME.Name.Equals(remote_asm_name.Name, StringComparison.OrdinalIgnoreCase) AndAlso _
+            L_ASM_NAME.Version IsNot Nothing AndAlso _
             L_ASM_NAME.Version.Major = remote_asm_name.Version.Major AndAlso _
             L_ASM_NAME.Version.Minor = remote_asm_name.Version.Minor AndAlso _
             L_ASM_NAME.Version.Build = remote_asm_name.Version.Build Then
@@ -287,7 +288,11 @@ Namespace Kernel
                 Dim all_dlls() As String = Directory.GetFiles(assm_location, "*.dll", SearchOption.AllDirectories)
                 If (all_dlls Is Nothing) Then Continue For
                 For Each DLL_fileName As String In all_dlls
-                    remote_asm_name = AssemblyName.GetAssemblyName(DLL_fileName)
+                    Try
+                        remote_asm_name = AssemblyName.GetAssemblyName(DLL_fileName)
+                    Catch ex As BadImageFormatException
+                        Continue For
+                    End Try
 
                     If remote_asm_name.Name.Equals(L_ASM_NAME.Name, StringComparison.OrdinalIgnoreCase) = True Then
                         rem_asm = Assembly.LoadFrom(DLL_fileName)
@@ -336,6 +341,7 @@ Namespace Kernel
             Call ParseAssembly(A)
 
             AddHandler AppDomain.CurrentDomain.AssemblyResolve, AddressOf Resolve_GHA_Assembly
+            Try
 
             For Each iAsm In Assemblies
 
@@ -359,10 +365,12 @@ Namespace Kernel
                 End If
                 ParseAssembly(A, iAsm)
             Next
-            RemoveHandler AppDomain.CurrentDomain.AssemblyResolve, AddressOf Resolve_GHA_Assembly
+            Finally
+                RemoveHandler AppDomain.CurrentDomain.AssemblyResolve, AddressOf Resolve_GHA_Assembly
 
-            pDlg.Hide()
-            pDlg.Dispose()
+                pDlg.Hide()
+                pDlg.Dispose()
+            End Try
 
             If (DiscardedProxyCount > 0) Then
                 MsgBox(String.Format("{0} classes could not be loaded because of ID conflicts", DiscardedProxyCount) & vbCrLf & _
@@ -392,7 +400,7 @@ Namespace Kernel
                 Dim fs_ As FileStream
                 Dim fi_ As New FileInfo(iPath)
                 ReDim rtn_(Convert.ToInt32(fi_.Length))
-                fs_ = New FileStream(iPath, FileMode.Open)
+                fs_ = New FileStream(iPath, FileMode.Open, FileAccess.Read)
                 fs_.Read(rtn_, 0, rtn_.Length)
                 fs_.Close()
             Catch ex As Exception
@@ -521,6 +529,7 @@ Namespace Kernel
             EH_FormPlacementUtil.CenterFormOnScreen(mDialog, True)
             mDialog.ShowDialog(RhUtil.RhinoApp.MainWnd)
             solution = mDialog.Solution
+            mDialog.Dispose()
         End Sub
 
         ''' <summary>
@@ -692,7 +701,7 @@ Namespace Kernel
             If m_ObjectCache.ContainsKey(id) = True Then
                 Dim T As System.Type = m_ObjectCache(id).Type
                 Dim temp As Object = Activator.CreateInstance(T)
-                Return DirectCast(temp, EH_DefinitionObject)
+                Return DirectCast(temp, IEH_DefinitionObject)
             Else
                 Return Nothing
             End If
