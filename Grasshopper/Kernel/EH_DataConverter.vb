@@ -119,7 +119,7 @@ Namespace Kernel
       ' 1E-10, so the next test catches only zero, including negative zero, which prints with the
       ' "0.0" pattern.
       Data = Round(Data, 10, MidpointRounding.AwayFromZero)
-      If (Abs(Data) < 4.94E-322) Then Return Data.ToString("0.0")
+      If (Abs(Data) < 4.94E-322) Then Return Data.ToString("0.0", DefaultCulture())
       ' Very small and very large magnitudes switch to exponent notation with six decimals. For
       ' example, 123456 gives "1.234560E+005" and 0.000003 gives "3.000000E-006".
       If (Abs(Data) < 0.00001) Then Return Data.ToString("E", DefaultCulture())
@@ -568,8 +568,13 @@ Namespace Kernel
         Dim eP As New EH_ExpressionParser
 
         'Rewrite syntax.
-        sStr = EH_ExpressionSyntaxWriter.RewriteAll(sStr)
-        Dim vRes As Expressions.IEH_ParserVariant = eP.Evaluate(sStr)
+        Dim vRes As Expressions.IEH_ParserVariant = Nothing
+        Try
+          sStr = EH_ExpressionSyntaxWriter.RewriteAll(sStr)
+          vRes = eP.Evaluate(sStr)
+        Catch eX As Exception
+          Return False
+        End Try
         If (vRes Is Nothing) Then Return False
         If (vRes.IsNumeric) Then
           Value = vRes.VariantToDouble()
@@ -654,6 +659,7 @@ Namespace Kernel
       ' Values outside the Integer range saturate at MinValue or MaxValue. Inside the range,
       ' Convert.ToInt32 rounds halves to even, so 2.5 gives 2 and 3.5 gives 4.
       If (ToDouble(iObj, d)) Then
+        If (Double.IsNaN(d)) Then Return False
         If (d > Integer.MaxValue) Then
           Value = Integer.MaxValue : Return True
         ElseIf (d < Integer.MinValue) Then
@@ -723,7 +729,7 @@ Namespace Kernel
         'If conversion from integers did not work try to convert form names.
         sStr = DirectCast(iObj, EH_String).Value
         Dim clC As System.Drawing.Color = System.Drawing.Color.FromName(sStr)
-        If (clC.IsNamedColor OrElse clC.IsKnownColor OrElse clC.IsSystemColor) Then
+        If (clC.IsKnownColor OrElse clC.IsSystemColor) Then
           Col = clC
           Return True
         Else
