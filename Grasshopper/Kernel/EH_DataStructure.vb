@@ -377,7 +377,7 @@ Namespace Kernel
 
       If (m_C IsNot Nothing) Then
         For Each B As EH_DataStructure(Of T) In m_C
-          B.Clear()
+          If (B IsNot Nothing) Then B.Clear()
         Next
       End If
     End Sub
@@ -392,14 +392,14 @@ Namespace Kernel
       If (m_C Is Nothing) Then Return
       If (m_D Is Nothing) Then m_D = New List(Of T)
       For Each B As EH_DataStructure(Of T) In m_C
-        B.Flatten_Recursive(m_D)
+        If (B IsNot Nothing) Then B.Flatten_Recursive(m_D)
       Next
     End Sub
     Private Sub Flatten_Recursive(ByVal list As List(Of T))
       If (m_D IsNot Nothing) Then list.AddRange(m_D)
       If (m_C Is Nothing) Then Return
       For Each B As EH_DataStructure(Of T) In m_C
-        B.Flatten_Recursive(list)
+        If (B IsNot Nothing) Then B.Flatten_Recursive(list)
       Next
     End Sub
     ''' <summary>
@@ -478,7 +478,7 @@ Namespace Kernel
       Dim idx As Integer = index.Index
       Dim off As Integer = index.Offset
 
-      If (m_C IsNot Nothing) Then
+      If (m_C IsNot Nothing OrElse Not index.IsLast) Then
         Me.EnsureBranch(idx)
         If (index.IsLast) Then
           m_C(idx).AppendData(data, m_C(idx).DataCount)
