@@ -1280,7 +1280,7 @@ Namespace Kernel
                         If d_list.Contains(Recipient) = True Then Continue For
                         If filter(Recipient) = True Then
                             d_list.Add(Recipient)
-                            Me.RecurseDownStreamObjects(Recipient, d_list)
+                            Me.RecurseDownStreamObjects(Recipient, d_list, filter)
                         End If
 
                     ' An input leads to the top-level owner of its attributes. Owners that are not
@@ -1301,7 +1301,7 @@ Namespace Kernel
                                 d_list.Add(pParent)
                                 'Then process each of its output parmeters
                                 For Each pOutput As IEH_Param In pParent.OutputParams
-                                    Me.RecurseDownStreamObjects(pOutput, d_list)
+                                    Me.RecurseDownStreamObjects(pOutput, d_list, filter)
                                 Next
                             End If
                         End If
@@ -1770,9 +1770,9 @@ Namespace Kernel
                     Dim shadePreview As Boolean = iChunk.ReadBoolean
                     If preview Then
                         If shadePreview Then
-                            Me.PreviewMode = EH_ConduitMode.wireframe
-                        Else
                             Me.PreviewMode = EH_ConduitMode.shaded
+                        Else
+                            Me.PreviewMode = EH_ConduitMode.wireframe
                         End If
                     Else
                         Me.PreviewMode = EH_ConduitMode.disabled
