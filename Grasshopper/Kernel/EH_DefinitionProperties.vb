@@ -58,10 +58,12 @@ Public Class EH_DefinitionRevision
     Function Write_WRM(ByVal iWriter As IEH_ArchiveWriter) As Boolean Implements IEH_Serializable.Write_WRM
         iWriter.WriteDate(Me.Date)
         iWriter.WriteString(Me.Description)
+        Return True
     End Function
     Function Read_WRM(ByVal iReader As Archive.IEH_ArchiveReader) As Boolean Implements IEH_Serializable.Read_WRM
         Me.DateTag = iReader.ReadDate
         Me.Description = iReader.ReadString
+        Return True
     End Function
 
     Public Function Write(ByVal writer As GH_IO.Serialization.GH_IWriter) As Boolean Implements GH_IO.GH_ISerializable.Write
