@@ -127,10 +127,11 @@ Namespace Kernel
     End Function
     Public Shared Function MeasureString(ByVal iString As String, ByVal iFont As Font, ByVal iLayout As SizeF) As SizeF
       ' Near alignment on both axes measures from the top-left of the layout box.
-      Dim SF As StringFormat = New StringFormat
-      SF.Alignment = StringAlignment.Near
-      SF.LineAlignment = StringAlignment.Near
-      Return m_Graphics.MeasureString(iString, iFont, iLayout, SF)
+      Using SF As StringFormat = New StringFormat
+        SF.Alignment = StringAlignment.Near
+        SF.LineAlignment = StringAlignment.Near
+        Return m_Graphics.MeasureString(iString, iFont, iLayout, SF)
+      End Using
     End Function
 #End Region
 
