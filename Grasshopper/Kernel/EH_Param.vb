@@ -785,6 +785,7 @@ Partial Public MustInherit Class EH_Param(Of T As Types.IEH_Goo)
         Dim GoodRead As Boolean = MyBase.Read(reader)
 
         Me.IsListParameter = reader.GetBoolean("List")
+        Me.RemoveAllSources()
         Dim SourceCount As Integer = reader.GetInt32("SourceCount")
         For i As Integer = 0 To SourceCount - 1
             Dim sourceguid As Guid = reader.GetGuid("Source", i)
