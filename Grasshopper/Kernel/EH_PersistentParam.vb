@@ -117,6 +117,7 @@ Namespace Kernel
       EH_FormPlacementUtil.CenterFormOnCursor(dlg, True)
 
       Dim rc As System.Windows.Forms.DialogResult = dlg.ShowDialog(EH_InstanceServer.ActiveWindow)
+      dlg.Dispose()
       If rc <> Windows.Forms.DialogResult.OK Then Return IRhinoCommand.result.cancel
 
       ' On OK the list is rebuilt from the proxies that are still valid, so invalid entries are
