@@ -51,8 +51,8 @@ Namespace Kernel.Expressions
         'Remove segment marking from regular strings
         Dim valueString As String = m_String
         If valueString Is Nothing Then Return String.Empty
-        ' Values shorter than three characters are returned as stored, quotes included.
-        If valueString.Length < 3 Then Return valueString
+        ' Values shorter than two characters are returned as stored, quotes included.
+        If valueString.Length < 2 Then Return valueString
 
         If valueString.StartsWith("""") Then _
           valueString = valueString.Substring(1)
@@ -86,7 +86,7 @@ Namespace Kernel.Expressions
         pos = index + 1
         m_String = m_String.Substring(0, index) & replace & m_String.Substring(index + search.Length)
         ' Continue searching after the inserted text
-        If Not String.IsNullOrEmpty(replace) Then pos = index + replace.Length
+        pos = index + If(replace, String.Empty).Length
       Loop While True
     End Sub
 
@@ -120,7 +120,7 @@ Namespace Kernel.Expressions
 
         m_String = m_String.Substring(0, index) & replace & m_String.Substring(index + token.Length)
         ' Continue searching after the inserted text
-        If Not String.IsNullOrEmpty(replace) Then pos = index + replace.Length
+        pos = index + If(replace, String.Empty).Length
       Loop While True
     End Sub
 
