@@ -15,6 +15,17 @@ Public Class ExpressionTests
     Assert.Equal(13.0, Eval("sqrt(x^2 + y^2) + 2*max(x, y)", 3, 4).VariantToDouble, 9)
     Assert.Equal(-4.0, Eval("-(x + y) * 2 / 2 + min(x, y, 1) - 1 + 2 % 2", 3, 1).VariantToDouble, 9)
     Assert.Equal(1.0, Eval("sin(x)^2 + cos(x)^2", 0.7, 0).VariantToDouble, 9)
+    Assert.Equal(7.0, Eval("x! + y!", 0, 3).VariantToDouble, 9)
+  End Sub
+
+  <Fact> Public Sub NumbersReadWithADotInAnyCulture()
+    Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+    Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+    Try
+      Assert.Equal(3.5, Eval("x + 2.5", 1, 0).VariantToDouble, 9)
+    Finally
+      Threading.Thread.CurrentThread.CurrentCulture = culture
+    End Try
   End Sub
 
   <Fact> Public Sub ReportsSyntaxErrors()

@@ -282,6 +282,7 @@ Namespace Kernel.Expressions
             Next
             EH_FormPlacementUtil.CenterFormOnScreen(FW, True)
             FW.ShowDialog(wnd)
+            FW.Dispose()
 
         End Sub
 
@@ -1219,10 +1220,10 @@ DeclareTokenStart:
 
                 Case EH_ParserTokenClass.Numeric
                     tokens.Dequeue()
-                    ' Numeric text is only converted here, by CType. Every numeric literal becomes
+                    ' Numeric text is only converted here, with the invariant culture. Every numeric literal becomes
                     ' a VAR_Double; VAR_Integer values come only from variables and functions such
                     ' as !.
-                    Return New VAR_Double(CType(v.m_Token, Double))
+                    Return New VAR_Double(Double.Parse(v.m_Token, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture))
 
                 Case EH_ParserTokenClass.Literal
                     tokens.Dequeue()
@@ -1355,7 +1356,7 @@ DeclareTokenStart:
                 Throw New EH_SyntaxException(String.Format("Invalid expression: Premature end of expression"))
             End If
 
-            If (IsOperator(v.m_Token(0), EH_ParserPrecedence.Level4, op)) Then
+            If (v.m_Class = EH_ParserTokenClass.Operator AndAlso IsOperator(v.m_Token(0), EH_ParserPrecedence.Level4, op)) Then
                 tokens.Dequeue()
                 Return Eval_Operator(op, Level5(tokens))
             End If
@@ -1501,7 +1502,7 @@ DeclareTokenStart:
 
         ''' <summary>
         ''' Factorial. Doubles are rounded to the nearest integer by Convert.ToInt64, with halves
-        ''' going to the even neighbour, so 4.5! is 4! = 24. Zero and negatives throw.
+        ''' going to the even neighbour, so 4.5! is 4! = 24. Negatives throw.
         ''' </summary>
         Protected Function Op_UnaryBang(ByVal V As IEH_ParserVariant) As IEH_ParserVariant
             Dim A As Int64 = 0
@@ -1519,8 +1520,8 @@ DeclareTokenStart:
                     Throw New EH_SyntaxException(String.Format("Operator ! not defined for {0}", V.VariantType))
             End Select
 
-            If (A <= 0) Then
-                Throw New EH_SolverException("Operator ! only defined for positive numbers")
+            If (A < 0) Then
+                Throw New EH_SolverException("Operator ! only defined for non-negative numbers")
             End If
 
             Dim B As Double = 1
