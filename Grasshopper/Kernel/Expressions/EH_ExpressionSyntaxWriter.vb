@@ -77,12 +77,6 @@ Namespace Kernel.Expressions
       sCode.Replace("!=", "≠", True, True)
       sCode.Replace("<>", "≠", True, True)
 
-      sCode.Replace("<=", "≤", True, True)
-      sCode.Replace("=<", "≤", True, True)
-
-      sCode.Replace(">=", "≥", True, True)
-      sCode.Replace("=>", "≥", True, True)
-
       sCode.Replace("<almost>", "≈", True, True)
       sCode.Replace("<almostequal>", "≈", True, True)
       sCode.Replace("<approx>", "≈", True, True)
@@ -132,6 +126,12 @@ Namespace Kernel.Expressions
 
       sCode.Replace("<2/3>", "⅔", True, True)
       sCode.Replace("<twothirds>", "⅔", True, True)
+
+      sCode.Replace("<=", "≤", True, True)
+      sCode.Replace("=<", "≤", True, True)
+
+      sCode.Replace(">=", "≥", True, True)
+      sCode.Replace("=>", "≥", True, True)
     End Sub
 
     ''' <summary>
