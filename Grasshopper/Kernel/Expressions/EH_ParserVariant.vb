@@ -159,19 +159,19 @@ Namespace Kernel.Expressions
       m_X = iReader.ReadDouble()
       m_Y = iReader.ReadDouble()
       m_Z = iReader.ReadDouble()
-      Return Nothing
+      Return True
     End Function
     Public Function Write_WRM(ByVal iWriter As Archive.IEH_ArchiveWriter) As Boolean Implements IEH_Goo.Write_WRM
       iWriter.WriteDouble(m_X)
       iWriter.WriteDouble(m_Y)
       iWriter.WriteDouble(m_Z)
-      Return Nothing
+      Return True
     End Function
     Public Function Write(ByVal writer As GH_IO.Serialization.GH_IWriter) As Boolean Implements GH_IO.Serialization.GH_ISerializable.Write
       writer.SetDouble("X", m_X)
       writer.SetDouble("Y", m_Y)
       writer.SetDouble("Z", m_Z)
-      Return Nothing
+      Return True
     End Function
     ''' <summary>
     ''' The keys X, Y and Z must match the ones used in Write.
@@ -180,7 +180,7 @@ Namespace Kernel.Expressions
       m_X = reader.GetDouble("X")
       m_Y = reader.GetDouble("Y")
       m_Z = reader.GetDouble("Z")
-      Return Nothing
+      Return True
     End Function
 #End Region
 
