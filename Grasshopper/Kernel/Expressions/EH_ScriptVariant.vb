@@ -645,16 +645,16 @@ Public Class EH_ScriptVariant
     Return False
   End Operator
   Public Shared Operator <=(ByVal A As EH_ScriptVariant, ByVal B As EH_ScriptVariant) As Boolean
-    ' Two Nothing references give False here even though = calls them equal, so <= is not the same
+    ' Two Nothing references give True here because = calls them equal, so <= is the same
     ' as < Or =.
-    If A Is Nothing AndAlso B Is Nothing Then Return False
+    If A Is Nothing AndAlso B Is Nothing Then Return True
     If A Is Nothing Then Return True
     If B Is Nothing Then Return False
     If A.m_type <> B.m_type Then
       ThrowOperatorException("<= (less than or equal to)", A.m_type, B.m_type)
       Return False
     End If
-    If A.m_type = EH_ScriptVariantType.nothing Then Return False
+    If A.m_type = EH_ScriptVariantType.nothing Then Return True
     If A.m_type = EH_ScriptVariantType.boolean Then Return a.boolean <= B.boolean
     If A.m_type = EH_ScriptVariantType.double Then Return A.double <= B.double
     If A.m_type = EH_ScriptVariantType.integer Then Return A.integer <= B.integer
@@ -666,14 +666,14 @@ Public Class EH_ScriptVariant
     Return False
   End Operator
   Public Shared Operator >=(ByVal A As EH_ScriptVariant, ByVal B As EH_ScriptVariant) As Boolean
-    If A Is Nothing AndAlso B Is Nothing Then Return False
+    If A Is Nothing AndAlso B Is Nothing Then Return True
     If A Is Nothing Then Return False
     If B Is Nothing Then Return True
     If A.m_type <> B.m_type Then
       ThrowOperatorException(">= (more than or equal to)", A.m_type, B.m_type)
       Return False
     End If
-    If A.m_type = EH_ScriptVariantType.nothing Then Return False
+    If A.m_type = EH_ScriptVariantType.nothing Then Return True
     If A.m_type = EH_ScriptVariantType.boolean Then Return a.boolean >= B.boolean
     If A.m_type = EH_ScriptVariantType.double Then Return A.double >= B.double
     If A.m_type = EH_ScriptVariantType.integer Then Return A.integer >= B.integer
