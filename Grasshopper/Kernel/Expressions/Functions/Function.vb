@@ -536,7 +536,7 @@ Namespace Kernel.Expressions.Functions
         End If
         ' Clamping keeps the start index inside the string, so a start past the end searches only
         ' the last character instead of failing.
-        n = Math.Min(n, args(0).VariantToString().Length - 1)
+        n = Math.Max(0, Math.Min(n, args(0).VariantToString().Length - 1))
       End If
 
       ' String.IndexOf(String, Int32) compares using the current culture and returns -1 when [a]
