@@ -76,7 +76,7 @@ Namespace Kernel.Expressions.Functions
         Dim x As Double = args(0).VariantToDouble
         ' The digit count is itself rounded half to even, so 2.5 digits becomes 2.
         Dim d As Integer = Convert.ToInt32(args(1).VariantToDouble)
-        d = Math.Min(d, 16)
+        d = Math.Min(d, 15)
         ' A negative digit count is treated as 0. Round(123.4, -1) gives 123, not 120.
         d = Math.Max(d, 0)
         Return New VAR_Double(Math.Round(x, d))
