@@ -43,6 +43,7 @@ Namespace Kernel.Gradient
 
       m_sorted = other.m_sorted
       m_locked = other.m_locked
+      m_linear = other.m_linear
 
       ' Each copy goes through AddGrip, so its changes raise this gradient's event.
       For Each grip As EH_GradientGrip In other.m_grips
@@ -309,7 +310,7 @@ Namespace Kernel.Gradient
       If Not block.Contains(pt) Then
         'Mouse is too far away -- delete grip if it is ours.
         If (m_grips.Contains(m_active_grip)) Then
-          m_grips.Remove(m_active_grip)
+          RemoveGrip(m_active_grip)
           OnGradientChanged(True)
           OnSelectionChanged(Nothing)
           Return True
@@ -321,7 +322,7 @@ Namespace Kernel.Gradient
       ' A new grip from MouseDown joins the list here, only after the drag threshold is passed.
       ' Clicking the + without dragging therefore adds nothing.
       If Not (m_grips.Contains(m_active_grip)) Then
-        m_grips.Add(m_active_grip)
+        AddGrip(m_active_grip)
         OnSelectionChanged(m_active_grip)
         changed = True
       End If
@@ -448,6 +449,7 @@ Namespace Kernel.Gradient
         m_grips.Clear()
         m_sorted = False
         m_locked = form.Gradient.m_locked
+        m_linear = form.Gradient.m_linear
 
         ' Fresh grips are built and hooked to this gradient, so no grip objects are shared with
         ' the editor's copy.
@@ -678,7 +680,9 @@ Namespace Kernel.Gradient
       ' Solid fills outside the first and last grips match the outer colours that ColorAt returns.
       If (m_grips(0).Factor > 0.0) Then
         block = GradientBlock(dest, 0.0, m_grips(0).Factor)
-        g.FillRectangle(New SolidBrush(m_grips(0)(0)), block)
+        Using fill As New SolidBrush(m_grips(0)(0))
+          g.FillRectangle(fill, block)
+        End Using
       End If
 
       For i As Int32 = 0 To iLast - 1
@@ -714,7 +718,9 @@ Namespace Kernel.Gradient
 
       If (m_grips(iLast).Factor < 1.0) Then
         block = GradientBlock(dest, m_grips(iLast).Factor, 1.0)
-        g.FillRectangle(New SolidBrush(m_grips(iLast)(1)), block)
+        Using fill As New SolidBrush(m_grips(iLast)(1))
+          g.FillRectangle(fill, block)
+        End Using
       End If
 
       g.SmoothingMode = smth
@@ -733,9 +739,11 @@ Namespace Kernel.Gradient
         Dim tx, iy, tw, th As Int32
         tx = Convert.ToInt32(dest.X)
         iy = Convert.ToInt32(dest.Y)
-        tw = My.Resources.Gradient_NewGrip.Width
-        th = My.Resources.Gradient_NewGrip.Height
-        g.DrawImage(My.Resources.Gradient_NewGrip, tx, iy, tw, th)
+        Using icon As Image = My.Resources.Gradient_NewGrip
+          tw = icon.Width
+          th = icon.Height
+          g.DrawImage(icon, tx, iy, tw, th)
+        End Using
       End If
 
       g.SmoothingMode = SmoothingMode.None
