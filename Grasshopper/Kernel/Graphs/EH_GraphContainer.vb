@@ -359,7 +359,7 @@ Namespace Kernel.Graphs
       g.DrawString(tag, EH_FontServer.Small, f_ft, tag_rect, field_format)
       g.DrawRectangle(p_ft, tag_rect)
 
-      f_bg.Dispose() : f_ft.Dispose() : p_ft.Dispose()
+      f_bg.Dispose() : f_ft.Dispose() : p_ft.Dispose() : field_format.Dispose()
     End Sub
     Protected Sub Internal_Render_TagGDIObjects(ByVal zoom As Single, ByRef bg_brush As SolidBrush, ByRef fg_brush As SolidBrush, ByRef fg_pen As Pen)
       Dim bg_color As Color = Color.White
@@ -399,6 +399,7 @@ Namespace Kernel.Graphs
     Protected Sub Internal_Render_InvalidIcon(ByVal g As Graphics)
       Dim icon As Drawing.Bitmap = My.Resources.Error_40x40
       g.DrawImage(icon, Convert.ToInt32(m_region.X + 0.5 * m_region.Width - 0.5 * icon.Width), Convert.ToInt32(m_region.Y + 0.5 * m_region.Height - 0.5 * icon.Height), icon.Width, icon.Height)
+      icon.Dispose()
     End Sub
     Protected Sub Internal_Render_LockedIcon(ByVal g As Graphics)
     End Sub
