@@ -122,7 +122,7 @@ Namespace Kernel.Graphs
       master.SetDouble("X1", Me.X1)
       master.SetDouble("Y1", Me.Y1)
 
-      Return False
+      Return True
     End Function
     Public Overrides Function Read(ByVal reader As GH_IReader) As Boolean
 
