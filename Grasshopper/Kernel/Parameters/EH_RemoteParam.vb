@@ -446,7 +446,7 @@ Namespace Kernel.Parameters
             End Get
         End Property
         Public Overrides Sub PerformSolution(iPhase As EH_SolutionPhase)
-            Target.PerformSolution(Phase)
+            Target.PerformSolution(iPhase)
         End Sub
         ''' <summary>
         ''' The solution steps cast Target to EH_ActiveObject. A target that only implements
