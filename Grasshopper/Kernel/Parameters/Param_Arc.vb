@@ -127,6 +127,7 @@ Public Class Param_Arc
     If obj_att Is Nothing Then obj_att = EH_ActiveObject.BakeGeometryDefaultAttributes
 
     For Each arc As Types.EH_Arc In Me.m_VolatileData
+      If arc Is Nothing Then Continue For
       If arc.radius = 0 Then Continue For
       If arc.radius < 0 Then arc.radius = Math.Abs(arc.radius)
       arc.AddToDocument(iDoc, obj_att)
