@@ -41,7 +41,7 @@ Namespace Kernel.Parameters
     End Function
     Protected Overrides Function Prompt_Plural(ByVal value As System.Collections.Generic.List(Of EH_Colour)) As IRhinoCommand.result
 
-      Dim gp As New EH_MultiColourPicker
+      Using gp As New EH_MultiColourPicker
       ' The dialog starts from the current persistent colours. On OK its full result is appended
       ' to value.
       gp.RegisterColours(Me.m_PersistentData)
@@ -51,6 +51,7 @@ Namespace Kernel.Parameters
         value.AddRange(gp.GetColours())
         Return IRhinoCommand.result.success
       End If
+      End Using
       Return IRhinoCommand.result.cancel
     End Function
 #End Region
