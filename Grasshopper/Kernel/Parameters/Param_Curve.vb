@@ -134,6 +134,7 @@ Namespace Kernel.Parameters
             If Not m_UnitDomain Then Return
             For i As Integer = 0 To m_VolatileData.Count - 1
                 Dim pCrv As EH_Curve = m_VolatileData(i)
+                If pCrv Is Nothing Then Continue For
                 ' Items whose LoadGeometry returns False are kept unchanged.
                 If pCrv.LoadGeometry Then
                     ' Curves whose domain is already exactly 0 to 1 are left in place, so a
