@@ -45,6 +45,7 @@ Namespace Kernel.Parameters
     Protected Function Prompt_SingleFile(ByRef value As EH_String) As IRhinoCommand.result
 
       Dim gsp_Custom As New Windows.Forms.OpenFileDialog
+      gsp_Custom.Dispose()
 
     End Function
     Protected Function Prompt_SingleFolder(ByRef value As EH_String) As IRhinoCommand.result
