@@ -96,4 +96,24 @@ Public Class EditorJobTests
     Assert.True(opened < 0 OrElse html.IndexOf("-->", opened) > 0, html.Substring(0, 40))
   End Sub
 
+  <Fact> Public Sub SortSelectionKeepsAnObjectWiredGripOnGripNearby()
+    ' Edit > Sort Selection runs 1000 network steps. B's input grip lies on its source's output grip.
+    Dim def = EH_Definition.EmitNewDefinition()
+    Dim a = Num(def, 1.0), b = Num(def, 2.0)
+    b.AddSource(a)
+    a.Attributes.Pivot = New Drawing.PointF(100.0F, 100.0F) : a.Attributes.PerformLayout()
+    b.Attributes.Pivot = a.Attributes.Pivot : b.Attributes.PerformLayout()
+    b.Attributes.Pivot += New Drawing.SizeF(a.Attributes.OutputGrip.X - b.Attributes.InputGrip.X, a.Attributes.OutputGrip.Y - b.Attributes.InputGrip.Y)
+    b.Attributes.PerformLayout()
+    Assert.Equal(a.Attributes.OutputGrip, b.Attributes.InputGrip)
+    Dim network As New Grasshopper.Kernel.Sorting.EH_Network()
+    network.CreateNodeList(New List(Of IEH_DefinitionObject) From {b})
+    network.CreateContext(New List(Of IEH_DefinitionObject) From {a, b})
+    For i As Integer = 1 To 1000
+      network.Sort(1.0F, 100.0F)
+    Next
+    Dim p = b.Attributes.Pivot
+    Assert.True(Math.Abs(p.X - 100.0F) < 1000.0F AndAlso Math.Abs(p.Y - 100.0F) < 1000.0F, p.ToString())
+  End Sub
+
 End Class

@@ -50,9 +50,10 @@ Namespace Kernel.Sorting
 
             'I ain't touching no famous equations, rather go with procedural code.
             Dim dx As Single, dy As Single, d2 As Single, d As Single, f As Single
-            dx = ipt.X - opt.X
-            dy = ipt.Y - opt.Y
+            dx = opt.X - ipt.X
+            dy = opt.Y - ipt.Y
             d2 = dx * dx + dy * dy
+            If (d2 = 0.0F) Then Continue For
             ' Each source adds a force of size 1000/d² along the grip-to-grip direction. Grips 10
             ' units apart add 10.
             d = Convert.ToSingle(Math.Sqrt(d2)) : f = 1000.0F / d2 : dx /= d : dy /= d : dx *= f : dy *= f
@@ -74,6 +75,7 @@ Namespace Kernel.Sorting
 
       'Memory
       Dim dx As Single, dy As Single, d2 As Single, d As Single, f As Single, pt As New PointF
+      Me.m_pivot = Me.m_target.Attributes.Pivot
 
       'Check all other attributes in the canvas
       For Each obj As IEH_DefinitionObject In objs
