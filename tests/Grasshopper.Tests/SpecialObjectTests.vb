@@ -121,6 +121,16 @@ Public Class SpecialObjectTests
     End Using
   End Sub
 
+  <Fact> Public Sub BarGraphOfOnlyNaNValuesHasNoBars()
+    Dim def = EH_Definition.EmitNewDefinition()
+    Dim bg = Add(Of EH_BarGraph)(def)
+    bg.AddSource(Harness.Num(def, Double.NaN, Double.NaN))
+    Harness.Solve(def)
+    Assert.Equal(2, bg.VolatileDataCount)
+    Assert.Null(bg.Bars)
+    Assert.Equal(-1, bg.MaxBarIndex)
+  End Sub
+
   <Fact> Public Sub GraphMapperMapsThroughItsGraphAndTheEditorOpens()
     Dim def = EH_Definition.EmitNewDefinition()
     Dim n = Harness.Num(def, 0.25, 0.5, 1.0)

@@ -148,6 +148,7 @@ Namespace Kernel.Specialized
         mind = Math.Min(mind, d)
         maxd = Math.Max(maxd, d)
       Next
+      If (mind > maxd) Then Return
 
       'Determine if we only have a single input domain
       If (Math.Abs(mind - maxd) < 0.0001) Then
