@@ -164,6 +164,7 @@ Namespace Kernel.Specialized
             End If
             iCanvas.Graphics.DrawString("Bar graph contains no data…", EH_FontServer.Script, bnsh, CType(RecBase, RectangleF), sfmt)
             bnsh.Dispose()
+            sfmt.Dispose()
             iCanvas.Graphics.TextRenderingHint = hnt
           End If
         End If
@@ -303,6 +304,7 @@ Namespace Kernel.Specialized
       bnsh = New SolidBrush(m_Owner.GraphColour)
       iCanvas.Graphics.FillPath(bnsh, pth) : iCanvas.Graphics.DrawPath(Pens.Black, pth)
       bnsh.Dispose()
+      pth.Dispose()
 
       tfmt = New StringFormat
       tfmt.Alignment = StringAlignment.Center
@@ -310,6 +312,7 @@ Namespace Kernel.Specialized
       For itt = 0 To tlst.Count - 1
         iCanvas.Graphics.DrawString(tlst(itt), EH_FontServer.Small, Brushes.Black, rlst(itt), tfmt)
       Next
+      tfmt.Dispose()
 
       ' A 3-pixel tick marks every bar edge that had a horizontal segment.
       For Each xi In vlst
