@@ -251,7 +251,7 @@ Namespace Kernel.Specialized
                     render_outputboxes = New List(Of EH_UI_Box)
                     For Each op As EH_RemoteParam In m_Owner.OutputParams
                         Dim box As New EH_UI_Box(op.Attributes.ObjectBox, EH_Box_Palette.Black, op.NickName, EH_FontServer.Standard, EH_Box_TextOrientation.Horizontal, 6, 3)
-                        box.AddInputGrip(op.Attributes.OutputGrip.Y)
+                        box.AddOutputGrip(op.Attributes.OutputGrip.Y)
                         render_outputboxes.Add(box)
                     Next
                 End If
