@@ -141,8 +141,8 @@ Namespace Kernel.Specialized
       End If
     End Sub
     ''' <summary>
-    ''' Grip overrides are released before the remote params are dropped. The list is only emptied,
-    ''' not set to Nothing.
+    ''' Grip overrides are released before the remote params are dropped. The list is emptied and
+    ''' set to Nothing.
     ''' </summary>
     Public Sub DestroyInputParamCache()
       If params_input Is Nothing Then Exit Sub
@@ -151,6 +151,7 @@ Namespace Kernel.Specialized
         PRM.ReleaseGripOverrides()
       Next
       params_input.Clear()
+      params_input = Nothing
     End Sub
     Public Sub DestroyOutputParamCache()
       If params_output Is Nothing Then Exit Sub
@@ -159,6 +160,7 @@ Namespace Kernel.Specialized
         PRM.ReleaseGripOverrides()
       Next
       params_output.Clear()
+      params_output = Nothing
     End Sub
 
 
@@ -684,6 +686,7 @@ Namespace Kernel.Specialized
         Me.Attributes.OnDisplayExpired()
         EH_InstanceServer.RegenCanvas()
       End If
+      iForm.Dispose()
     End Sub
     Private Sub Menu_ExpandClick(ByVal sender As Object, ByVal e As EventArgs)
       Dim iCA As EH_ClusterAttributes = DirectCast(Me.Attributes, EH_ClusterAttributes)
