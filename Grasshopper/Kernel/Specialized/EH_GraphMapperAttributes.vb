@@ -258,6 +258,7 @@ Namespace Kernel.Specialized
           ' if it does not fit.
           strformat.Trimming = StringTrimming.EllipsisWord
           iCanvas.Graphics.DrawString(msg, msgFont, Brushes.Black, m_ObjectBox, strformat)
+          strformat.Dispose()
         End If
       Else
         RenderConnections(iCanvas.Painter, m_Owner.Sources)
