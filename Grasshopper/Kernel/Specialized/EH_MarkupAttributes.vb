@@ -263,7 +263,9 @@ Namespace Kernel.Specialized
                     Dim pl As OnPolyline
                     For Each pl In m_Owner.Marks
                         For i As Integer = 0 To pl.Count - 1
-                            iCanvas.Graphics.FillEllipse(New SolidBrush(Color.FromArgb(100, 0, 0, 0)), New Rectangle(Convert.ToInt32(pl.Item(i).x), Convert.ToInt32(pl.Item(i).y), 10, 10))
+                            Using vertexBrush As New SolidBrush(Color.FromArgb(100, 0, 0, 0))
+                                iCanvas.Graphics.FillEllipse(vertexBrush, New Rectangle(Convert.ToInt32(pl.Item(i).x), Convert.ToInt32(pl.Item(i).y), 10, 10))
+                            End Using
                         Next
                     Next
                     iCanvas.Graphics.SmoothingMode = SmoothingMode.HighQuality
