@@ -216,4 +216,25 @@ Public Class SpecialObjectTests
     End Try
   End Sub
 
+  <Fact> Public Sub PanelWithoutStreamItemsReadsWithoutMessages()
+    ' Panels stored before streaming came in have no StreamContents and StreamDestination items.
+    Dim note = Add(Of EH_Panel)(EH_Definition.EmitNewDefinition())
+    note.UserText = "note"
+    Dim arch As New GH_IO.Serialization.GH_Archive
+    Assert.True(arch.AppendObject(note, "Panel"))
+    Dim xml As New Xml.XmlDocument
+    xml.LoadXml(arch.Serialize_Xml())
+    For Each item As Xml.XmlNode In xml.SelectNodes("//item[@name='StreamContents' or @name='StreamDestination']").Cast(Of Xml.XmlNode).ToList()
+      item.ParentNode.RemoveChild(item)
+    Next
+    Dim old As New GH_IO.Serialization.GH_Archive
+    Assert.True(old.Deserialize_Xml(xml.OuterXml))
+    Dim back As New EH_Panel
+    back.CreateStandAloneAttributes()
+    Assert.True(old.ExtractObject(back, "Panel"))
+    ' Opening a file offers warnings and errors to the user, not information.
+    Assert.Equal(0, old.MessageCount(False, True, True))
+    Assert.Equal("note", back.UserText)
+  End Sub
+
 End Class

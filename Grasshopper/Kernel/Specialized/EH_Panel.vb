@@ -239,7 +239,7 @@ Namespace Kernel.Specialized
     End Sub
     Private Sub Menu_Font_ScriptOnClick(ByVal sender As Object, ByVal e As System.EventArgs)
       Try
-        m_font = New Drawing.Font(New Drawing.FontFamily("Comic Sans MS"), 10, Drawing.FontStyle.Italic, Drawing.GraphicsUnit.Point)
+        Font = New Drawing.Font(New Drawing.FontFamily("Comic Sans MS"), 10, Drawing.FontStyle.Italic, Drawing.GraphicsUnit.Point)
       Catch ex As System.Exception
         ASSERT(False, "Font ""Comic Sans MS"" could not be found on the current system")
       End Try
@@ -248,7 +248,7 @@ Namespace Kernel.Specialized
     End Sub
     Private Sub Menu_Font_MonospaceOnClick(ByVal sender As Object, ByVal e As System.EventArgs)
       Try
-        m_font = New Drawing.Font(New Drawing.FontFamily("Courier New"), 8, Drawing.FontStyle.Regular, Drawing.GraphicsUnit.Point)
+        Font = New Drawing.Font(New Drawing.FontFamily("Courier New"), 8, Drawing.FontStyle.Regular, Drawing.GraphicsUnit.Point)
       Catch ex As System.Exception
         ASSERT(False, "Font ""Courier New"" could not be found on the current system")
       End Try
@@ -257,7 +257,7 @@ Namespace Kernel.Specialized
     End Sub
     Private Sub Menu_Font_SerifOnClick(ByVal sender As Object, ByVal e As System.EventArgs)
       Try
-        m_font = New Drawing.Font(New Drawing.FontFamily("Times New Roman"), 12, Drawing.FontStyle.Regular, Drawing.GraphicsUnit.Point)
+        Font = New Drawing.Font(New Drawing.FontFamily("Times New Roman"), 12, Drawing.FontStyle.Regular, Drawing.GraphicsUnit.Point)
       Catch ex As System.Exception
         ASSERT(False, "Font ""Times New Roman"" could not be found on the current system")
       End Try
@@ -266,7 +266,7 @@ Namespace Kernel.Specialized
     End Sub
     Private Sub Menu_Font_SansSerifOnClick(ByVal sender As Object, ByVal e As System.EventArgs)
       Try
-        m_font = New Drawing.Font(New Drawing.FontFamily("Microsoft Sans Serif"), 10, Drawing.FontStyle.Regular, Drawing.GraphicsUnit.Point)
+        Font = New Drawing.Font(New Drawing.FontFamily("Microsoft Sans Serif"), 10, Drawing.FontStyle.Regular, Drawing.GraphicsUnit.Point)
       Catch ex As System.Exception
         ASSERT(False, "Font ""Microsoft Sans Serif"" could not be found on the current system")
       End Try
@@ -275,7 +275,7 @@ Namespace Kernel.Specialized
     End Sub
     Private Sub Menu_Font_TrebuchetOnClick(ByVal sender As Object, ByVal e As System.EventArgs)
       Try
-        m_font = New Drawing.Font(New Drawing.FontFamily("Trebuchet MS"), 10, Drawing.FontStyle.Regular, Drawing.GraphicsUnit.Point)
+        Font = New Drawing.Font(New Drawing.FontFamily("Trebuchet MS"), 10, Drawing.FontStyle.Regular, Drawing.GraphicsUnit.Point)
       Catch ex As System.Exception
         ASSERT(False, "Font ""Trebuchet MS"" could not be found on the current system")
       End Try
@@ -297,7 +297,7 @@ Namespace Kernel.Specialized
       AddHandler fdialog.Apply, AddressOf Menu_FontDialogApply
       Dim Result As Windows.Forms.DialogResult = fdialog.ShowDialog()
       If Result = Windows.Forms.DialogResult.OK Then
-        m_font = fdialog.Font
+        Font = CType(fdialog.Font.Clone(), System.Drawing.Font)
         Attributes.OnDisplayExpired()
         EH_InstanceServer.RegenCanvas()
       End If
@@ -305,7 +305,7 @@ Namespace Kernel.Specialized
     End Sub
     Private Sub Menu_FontDialogApply(ByVal sender As Object, ByVal e As System.EventArgs)
 
-      m_font = CType(sender, System.Windows.Forms.FontDialog).Font
+      Font = CType(CType(sender, System.Windows.Forms.FontDialog).Font.Clone(), System.Drawing.Font)
       Attributes.OnDisplayExpired()
       EH_InstanceServer.RegenCanvas()
 
@@ -356,7 +356,7 @@ Namespace Kernel.Specialized
           Dim isTrimmed As Boolean = False
           If String.IsNullOrEmpty(text) Then Return String.Empty
 
-          Dim lines() As String = text.Split(vbCrLf.ToCharArray())
+          Dim lines() As String = text.Split(New String() {vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
           If Not lines Is Nothing Then
             If (lines.Length > 10) Then
               isTrimmed = True
@@ -619,10 +619,18 @@ Namespace Kernel.Specialized
         m_scrollratio = 0
       End If
 
-      m_stream_contents = reader.GetBoolean("StreamContents")
-      m_stream_path = reader.GetString("StreamDestination")
+      If reader.ItemExists("StreamContents") Then
+        m_stream_contents = reader.GetBoolean("StreamContents")
+      Else
+        m_stream_contents = False
+      End If
+      If reader.ItemExists("StreamDestination") Then
+        m_stream_path = reader.GetString("StreamDestination")
+      Else
+        m_stream_path = String.Empty
+      End If
 
-      m_font = Nothing
+      Font = Nothing
       Dim r2 As GH_IReader = reader.FindChunk("Font")
       If Not r2 Is Nothing Then
         Dim sFamily As String = r2.GetString("Family")
