@@ -539,7 +539,7 @@ Namespace Kernel.Types
 
           Dim S As String = String.Empty
 
-          Dim V As UInt32 = CType(Math.Abs(m_owner.Value), UInt32)
+          Dim V As UInt32 = CType(Math.Abs(CLng(m_owner.Value)), UInt32)
 
           ' 33 passes leave a leading zero that TrimStart removes along with the others.
           For i As Integer = 0 To 32
@@ -736,15 +736,15 @@ Namespace Kernel.Types
         End Get
       End Property
       ''' <summary>
-      ''' Nothing input is stored as empty. Returning Nothing from a Boolean function yields False,
-      ''' so this reports False after storing the text.
+      ''' Nothing input is stored as empty. Any text is accepted, so this reports True after
+      ''' storing the text.
       ''' </summary>
       Public Overrides Function FromString(ByVal [in] As String) As Boolean
 
         If [in] Is Nothing Then [in] = String.Empty
         m_owner.Value = [in]
 
-        Return Nothing
+        Return True
 
       End Function
 
