@@ -51,9 +51,9 @@ Namespace Kernel.Types
       If Double.IsNaN(y) Then y = 0
       If Double.IsNaN(z) Then z = 0
       ' Sizes are centered on the plane origin: x = 4 gives [-2, 2].
-      m_X.Set(-0.5 * x, 0.5 * x)
-      m_Y.Set(-0.5 * y, 0.5 * y)
-      m_Z.Set(-0.5 * z, 0.5 * z)
+      m_X = New OnInterval(-0.5 * x, 0.5 * x)
+      m_Y = New OnInterval(-0.5 * y, 0.5 * y)
+      m_Z = New OnInterval(-0.5 * z, 0.5 * z)
     End Sub
 
     Public Overloads Sub [Set](ByVal P As IOnPlane, ByVal x As Double, ByVal y As Double, ByVal z As Double)
@@ -65,9 +65,9 @@ Namespace Kernel.Types
       If Double.IsNaN(x) Then x = 0
       If Double.IsNaN(y) Then y = 0
       If Double.IsNaN(z) Then z = 0
-      m_X.Set(-0.5 * x, 0.5 * x)
-      m_Y.Set(-0.5 * y, 0.5 * y)
-      m_Z.Set(-0.5 * z, 0.5 * z)
+      m_X = New OnInterval(-0.5 * x, 0.5 * x)
+      m_Y = New OnInterval(-0.5 * y, 0.5 * y)
+      m_Z = New OnInterval(-0.5 * z, 0.5 * z)
     End Sub
 
     Public Overloads Sub [Set](ByVal iOther As IOnBoundingBox)
@@ -245,6 +245,7 @@ Namespace Kernel.Types
           m_X.Set(-0.5 * value, 0.5 * value)
         End If
         m_X.MakeIncreasing()
+        ClearProxyCaches()
       End Set
     End Property
 
@@ -263,6 +264,7 @@ Namespace Kernel.Types
           m_Y.Set(-0.5 * value, 0.5 * value)
         End If
         m_Y.MakeIncreasing()
+        ClearProxyCaches()
       End Set
     End Property
 
@@ -281,6 +283,7 @@ Namespace Kernel.Types
           m_Z.Set(-0.5 * value, 0.5 * value)
         End If
         m_Z.MakeIncreasing()
+        ClearProxyCaches()
       End Set
     End Property
 
@@ -513,6 +516,12 @@ Namespace Kernel.Types
       End If
     End Sub
 
+    Private Sub ClearProxyCaches()
+      Me.m_ProxyBox = Nothing
+      Me.x_Proxy_To_World = Nothing
+      Me.x_World_To_Proxy = Nothing
+    End Sub
+
 #End Region
 
     ''' <summary>
@@ -529,6 +538,7 @@ Namespace Kernel.Types
     ''' instead of the box being mapped to the world.
     ''' </summary>
     Public Function Contains(ByVal S As IOn3dPoint) As Boolean
+      If Not LoadGeometry() Then Return False
       Dim P As New On3dPoint(S)
       P.Transform(Me.XForm_World_To_Proxy)
       Return Me.ProxyBox.IsPointIn(P)
@@ -538,6 +548,7 @@ Namespace Kernel.Types
     ''' The point is clamped in plane coordinates and then mapped back to the world.
     ''' </summary>
     Public Function ClosestPoint(ByVal S As IOn3dPoint) As On3dPoint
+      If Not LoadGeometry() Then Return Nothing
       Dim P As New On3dPoint(S), rP As On3dPoint
       P.Transform(Me.XForm_World_To_Proxy)
       rP = Me.ProxyBox.ClosestPoint(P)
@@ -946,6 +957,7 @@ Namespace Kernel.Types
       Private Sub BasePlaneOriginChanged(ByVal sender As EH_WrapperBase)
         ' The origin is edited in place, so the plane equation has to be brought back in step.
         Me.m_owner.Plane.UpdateEquation()
+        Me.m_owner.ClearProxyCaches()
       End Sub
 
       <System.ComponentModel.Description("Box base-plane X-axis")> <System.ComponentModel.Category("Geometry")> <System.ComponentModel.RefreshProperties(System.ComponentModel.RefreshProperties.All)> _
@@ -961,6 +973,7 @@ Namespace Kernel.Types
       Protected Sub XAxisChanged(ByVal sender As EH_WrapperBase)
         Dim sndr As EH_On3dVector_Wrapper = DirectCast(sender, EH_On3dVector_Wrapper)
         EH_OnPlaneModifier.Set_X(Me.m_owner.Plane, sndr.InternalVector)
+        Me.m_owner.ClearProxyCaches()
       End Sub
 
       <System.ComponentModel.Description("Box base-plane Y-axis")> _
@@ -978,6 +991,7 @@ Namespace Kernel.Types
       Protected Sub YAxisChanged(ByVal sender As EH_WrapperBase)
         Dim sndr As EH_On3dVector_Wrapper = DirectCast(sender, EH_On3dVector_Wrapper)
         EH_OnPlaneModifier.Set_Y(Me.m_owner.Plane, sndr.InternalVector)
+        Me.m_owner.ClearProxyCaches()
       End Sub
 
       <System.ComponentModel.Description("Box base-plane Z-axis")> _
@@ -995,6 +1009,11 @@ Namespace Kernel.Types
       Protected Sub ZAxisChanged(ByVal sender As EH_WrapperBase)
         Dim sndr As EH_On3dVector_Wrapper = DirectCast(sender, EH_On3dVector_Wrapper)
         EH_OnPlaneModifier.Set_Z(Me.m_owner.Plane, sndr.InternalVector)
+        Me.m_owner.ClearProxyCaches()
+      End Sub
+
+      Private Sub SizeChanged(ByVal sender As EH_WrapperBase)
+        Me.m_owner.ClearProxyCaches()
       End Sub
 
       <System.ComponentModel.DisplayName("X Size")> _
@@ -1003,7 +1022,7 @@ Namespace Kernel.Types
       <System.ComponentModel.RefreshProperties(System.ComponentModel.RefreshProperties.All)> _
       Public ReadOnly Property XSize() As EH_OnInterval_Wrapper
         Get
-          Return New EH_OnInterval_Wrapper(Me.m_owner.X)
+          Return New EH_OnInterval_Wrapper(Me.m_owner.X, New EH_WrapperChanged(AddressOf Me.SizeChanged))
         End Get
       End Property
 
@@ -1013,7 +1032,7 @@ Namespace Kernel.Types
       <System.ComponentModel.RefreshProperties(System.ComponentModel.RefreshProperties.All)> _
       Public ReadOnly Property YSize() As EH_OnInterval_Wrapper
         Get
-          Return New EH_OnInterval_Wrapper(Me.m_owner.Y)
+          Return New EH_OnInterval_Wrapper(Me.m_owner.Y, New EH_WrapperChanged(AddressOf Me.SizeChanged))
         End Get
       End Property
 
@@ -1023,7 +1042,7 @@ Namespace Kernel.Types
       <System.ComponentModel.RefreshProperties(System.ComponentModel.RefreshProperties.All)> _
       Public ReadOnly Property ZSize() As EH_OnInterval_Wrapper
         Get
-          Return New EH_OnInterval_Wrapper(Me.m_owner.Z)
+          Return New EH_OnInterval_Wrapper(Me.m_owner.Z, New EH_WrapperChanged(AddressOf Me.SizeChanged))
         End Get
       End Property
 
