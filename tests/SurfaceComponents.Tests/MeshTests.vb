@@ -23,4 +23,12 @@ Public Class MeshTests
     Next
   End Sub
 
+  <Fact>
+  Public Sub BakeKeepsTheGivenAttributes()
+    Dim att As New RMA.Rhino.MRhinoObjectAttributes
+    att.m_layer_index = 3
+    Dim box As New EH_Box(New OnBoundingBox(P(0, 0, 0), P(2, 4, 6)))
+    Assert.Equal(3, New EH_Brep(box.BRep).AddToDocument(RMA.Rhino.RhUtil.RhinoApp().ActiveDoc(), att).Attributes().m_layer_index)
+  End Sub
+
 End Class

@@ -329,7 +329,7 @@ Exit_:
 
             If obj_att Is Nothing Then obj_att = EH_ActiveObject.BakeGeometryDefaultAttributes
 
-            Return iDoc.AddBrepObject(Me.BRep)
+            Return iDoc.AddBrepObject(Me.BRep, obj_att)
         End Function
 
         Overrides Function Write_WRM(ByVal iWriter As Archive.IEH_ArchiveWriter) As Boolean
