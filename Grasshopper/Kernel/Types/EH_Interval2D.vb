@@ -218,11 +218,11 @@ Namespace Kernel.Types
     Public Sub Reverse(ByVal dir As Integer)
 
       If (dir = 0) Then
-        ' This swaps the bounds by addition and subtraction instead of a temporary. Example: u0=1
-        ' and u1=4 become 5 and 1, then 4 and 1.
-        m_u0 += m_u1 : m_u1 = m_u0 - m_u1 : m_u0 -= m_u1
+        ' This swaps the bounds through a temporary. Example: u0=1
+        ' and u1=4 become 4 and 1.
+        Dim t As Double = m_u0 : m_u0 = m_u1 : m_u1 = t
       ElseIf (dir = 1) Then
-        m_v0 += m_v1 : m_v1 = m_v0 - m_v1 : m_v0 -= m_v1
+        Dim t As Double = m_v0 : m_v0 = m_v1 : m_v1 = t
       Else
         ASSERT_Util.ASSERT(False, "Invalid direction specifier: " & dir)
       End If
