@@ -29,6 +29,8 @@ Public Class MeshTests
     att.m_layer_index = 3
     Dim box As New EH_Box(New OnBoundingBox(P(0, 0, 0), P(2, 4, 6)))
     Assert.Equal(3, New EH_Brep(box.BRep).AddToDocument(RMA.Rhino.RhUtil.RhinoApp().ActiveDoc(), att).Attributes().m_layer_index)
+    Dim mesh As EH_Mesh = Out(Solve("Component_MeshBRep", box.BRep, Nothing), 0)(0)
+    Assert.Equal(3, mesh.AddToDocument(RMA.Rhino.RhUtil.RhinoApp().ActiveDoc(), att).Attributes().m_layer_index)
   End Sub
 
 End Class

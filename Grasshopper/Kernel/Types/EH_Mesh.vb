@@ -317,7 +317,7 @@ Namespace Kernel.Types
         Public Overrides Function AddToDocument(ByVal iDoc As MRhinoDoc, Optional ByVal obj_att As IRhinoObjectAttributes = Nothing) As IRhinoObject
             If Not LoadGeometry() Then Return Nothing
             If obj_att Is Nothing Then obj_att = EH_ActiveObject.BakeGeometryDefaultAttributes()
-            Return iDoc.AddMeshObject(Mesh)
+            Return iDoc.AddMeshObject(Mesh, obj_att)
         End Function
 
         Public Overrides Function Write_WRM(ByVal iWriter As Archive.IEH_ArchiveWriter) As Boolean
