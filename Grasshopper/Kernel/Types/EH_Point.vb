@@ -190,13 +190,14 @@ Namespace Kernel.Types
       If (Me.ReferenceType() = EH_PointRefType.coordinate) Then Return DialogResult.None ' Never show dialogs for points defined as coordinates.
       If (Me.ReferenceType() = EH_PointRefType.unset) Then Return DialogResult.None
 
-      Dim box_editor As New EH_PointCurveParamEditor
-      box_editor.LoadPoint(Me)
-      If (owner Is Nothing) Then
-        Return box_editor.ShowDialog()
-      Else
-        Return box_editor.ShowDialog(owner)
-      End If
+      Using box_editor As New EH_PointCurveParamEditor
+        box_editor.LoadPoint(Me)
+        If (owner Is Nothing) Then
+          Return box_editor.ShowDialog()
+        Else
+          Return box_editor.ShowDialog(owner)
+        End If
+      End Using
 
     End Function
     ''' <summary>
@@ -1684,6 +1685,7 @@ Namespace Kernel.Types
           Case IRhinoGet.result.object
             refBrepID = gBrp.Object(0).ObjectUuid
             face = gBrp.Object(0).Face()
+            If (face Is Nothing) Then Exit Select
             '-------------------------------------------------
             ' Tag "default" face for iterative style picking.
             '-------------------------------------------------
