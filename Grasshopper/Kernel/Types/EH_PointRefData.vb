@@ -106,6 +106,7 @@ Public Class EH_PointRefData
 
     m_RefParam(0) = srf.Domain(0).NormalizedParameterAt(u)
     m_RefParam(1) = srf.Domain(1).NormalizedParameterAt(v)
+    Return True
 
   End Function
 #End Region
