@@ -284,11 +284,12 @@ Proxy:  Dim proxyObject As New MRhinoBrepObject
     Private m_UV_LUT As New SortedDictionary(Of String, Boolean) 'Surface UV -> Trimmed Surface UV LUT
 
     ''' <summary>
-    ''' m_Surface must already be loaded; this method does not call LoadGeometry. Bounds get a 1e-10
+    ''' Geometry is loaded first; returns False when none can be loaded. Bounds get a 1e-10
     ''' slack, so on a domain of [0,1] u = 1.00000000005 passes but 1.0000001 fails.
     ''' </summary>
     Function IsPointOnDomain(ByVal u As Double, ByVal v As Double) As Boolean
       Const tol As Double = 0.0000000001
+      If Not LoadGeometry() Then Return False
       Dim i As OnInterval = m_Surface.m_S(0).Domain(0)
       If i.Min - tol > u Then Return False
       If i.Max + tol < u Then Return False
