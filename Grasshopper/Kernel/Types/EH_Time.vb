@@ -194,23 +194,24 @@ Namespace Kernel.Types
         Dim value As DateTime
 
         'Catch special keywords.
+        Dim _now As DateTime = DateTime.Now
         Select Case [in].ToUpperInvariant()
           ' Keywords are compared after ToUpperInvariant, so "now" and "Now" both match, and they
           ' are checked before culture-dependent parsing. A Nothing input throws at
           ' ToUpperInvariant. NOW keeps whole seconds only, and every keyword result has
           ' DateTimeKind.Unspecified.
-          Case "NOW" : Me.m_owner.Value = New DateTime(DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day, DateTime.Now.Hour, DateTime.Now.Minute, DateTime.Now.Second) : Return True
-          Case "TODAY" : Me.m_owner.Value = New DateTime(DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day) : Return True
+          Case "NOW" : Me.m_owner.Value = New DateTime(_now.Year, _now.Month, _now.Day, _now.Hour, _now.Minute, _now.Second) : Return True
+          Case "TODAY" : Me.m_owner.Value = New DateTime(_now.Year, _now.Month, _now.Day) : Return True
           ' YESTERDAY and TOMORROW keep the current hour and drop minutes and seconds: at 14:37
           ' they give 14:00 one day earlier or later.
-          Case "YESTERDAY" : Me.m_owner.Value = New DateTime(DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day, DateTime.Now.Hour, 0, 0) : Me.m_owner.Value = Me.m_owner.Value - New TimeSpan(24, 0, 0) : Return True
-          Case "TOMORROW" : Me.m_owner.Value = New DateTime(DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day, DateTime.Now.Hour, 0, 0) : Me.m_owner.Value = Me.m_owner.Value + New TimeSpan(24, 0, 0) : Return True
+          Case "YESTERDAY" : Me.m_owner.Value = New DateTime(_now.Year, _now.Month, _now.Day, _now.Hour, 0, 0) : Me.m_owner.Value = Me.m_owner.Value - New TimeSpan(24, 0, 0) : Return True
+          Case "TOMORROW" : Me.m_owner.Value = New DateTime(_now.Year, _now.Month, _now.Day, _now.Hour, 0, 0) : Me.m_owner.Value = Me.m_owner.Value + New TimeSpan(24, 0, 0) : Return True
           ' The 5-minute keywords drop the current seconds first, so 10:42:50 becomes 10:37:00 or
           ' 10:47:00.
-          Case "5MINSAGO", "5MINUTESAGO", "5 MINUTES AGO" : Me.m_owner.Value = New DateTime(DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day, DateTime.Now.Hour, DateTime.Now.Minute, 0) : Me.m_owner.Value = Me.m_owner.Value - New TimeSpan(0, 5, 0) : Return True
-          Case "5MINSFROMNOW", "5MINUTESFROMNOW", "5 MINUTES FROM NOW" : Me.m_owner.Value = New DateTime(DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day, DateTime.Now.Hour, DateTime.Now.Minute, 0) : Me.m_owner.Value = Me.m_owner.Value + New TimeSpan(0, 5, 0) : Return True
+          Case "5MINSAGO", "5MINUTESAGO", "5 MINUTES AGO" : Me.m_owner.Value = New DateTime(_now.Year, _now.Month, _now.Day, _now.Hour, _now.Minute, 0) : Me.m_owner.Value = Me.m_owner.Value - New TimeSpan(0, 5, 0) : Return True
+          Case "5MINSFROMNOW", "5MINUTESFROMNOW", "5 MINUTES FROM NOW" : Me.m_owner.Value = New DateTime(_now.Year, _now.Month, _now.Day, _now.Hour, _now.Minute, 0) : Me.m_owner.Value = Me.m_owner.Value + New TimeSpan(0, 5, 0) : Return True
           ' Noon of the current day.
-          Case "LUNCH", "LUNCHTIME" : Me.m_owner.Value = New DateTime(DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day, 12, 0, 0) : Return True
+          Case "LUNCH", "LUNCHTIME" : Me.m_owner.Value = New DateTime(_now.Year, _now.Month, _now.Day, 12, 0, 0) : Return True
         End Select
 
         ' DateTime.TryParse uses the current culture, so the same text can parse differently on
@@ -336,7 +337,7 @@ Namespace Kernel.Types
           ' [1;9999] is the year range the DateTime constructor accepts.
           value = Math.Min(value, 9999) : value = Math.Max(value, 1)
           Dim _oValue As DateTime = Me.m_owner.Value
-          Me.m_owner.Value = New DateTime(value, _oValue.Month, _oValue.Day, _oValue.Hour, _oValue.Minute, _oValue.Second, _oValue.Millisecond, _oValue.Kind)
+          Me.m_owner.Value = New DateTime(value, _oValue.Month, Math.Min(_oValue.Day, DateTime.DaysInMonth(value, _oValue.Month)), _oValue.Hour, _oValue.Minute, _oValue.Second, _oValue.Millisecond, _oValue.Kind)
         End Set
       End Property
 
@@ -348,7 +349,7 @@ Namespace Kernel.Types
         Set(ByVal value As Integer)
           value = Math.Min(value, 12) : value = Math.Max(value, 1)
           Dim _oValue As DateTime = Me.m_owner.Value
-          Me.m_owner.Value = New DateTime(_oValue.Year, value, _oValue.Day, _oValue.Hour, _oValue.Minute, _oValue.Second, _oValue.Millisecond, _oValue.Kind)
+          Me.m_owner.Value = New DateTime(_oValue.Year, value, Math.Min(_oValue.Day, DateTime.DaysInMonth(_oValue.Year, value)), _oValue.Hour, _oValue.Minute, _oValue.Second, _oValue.Millisecond, _oValue.Kind)
         End Set
       End Property
 
