@@ -84,10 +84,9 @@ Public Class EH_UndoServer
         If m_undostack.Count = 0 Then Return rc
 
         For Each A As IEH_UndoAction In m_undostack.ToArray
-            ' Each entry is converted to EH_ComplexUndoRecord; an entry of any other
-            ' IEH_UndoAction type makes this conversion throw InvalidCastException.
-            Dim Ar As EH_ComplexUndoRecord = A
-            rc.Add(Ar.Name)
+            ' Each entry's name is read through IEH_UndoAction, so simple and complex
+            ' records are both listed.
+            rc.Add(A.Name)
         Next
 
         Return rc
@@ -103,8 +102,7 @@ Public Class EH_UndoServer
         If m_redostack.Count = 0 Then Return rc
 
         For Each A As IEH_UndoAction In m_redostack.ToArray
-            Dim Ar As EH_ComplexUndoRecord = A
-            rc.Add(Ar.Name)
+            rc.Add(A.Name)
         Next
 
         Return rc
@@ -195,10 +193,11 @@ Public Class EH_UndoServer
     Public Function DisplayRecords() As DialogResult
         ' The dialog shows a snapshot taken before it opens, and ShowDialog blocks until it
         ' closes.
-        Dim RB As New Grasshopper.GUI.EH_UndoRecordBrowser
-        RB.LoadUndoRecords(Me)
-        Grasshopper.GUI.EH_FormPlacementUtil.CenterFormOnScreen(RB, True)
-        Return RB.ShowDialog
+        Using RB As New Grasshopper.GUI.EH_UndoRecordBrowser
+            RB.LoadUndoRecords(Me)
+            Grasshopper.GUI.EH_FormPlacementUtil.CenterFormOnScreen(RB, True)
+            Return RB.ShowDialog
+        End Using
 
     End Function
     Public Sub Clear()
@@ -237,6 +236,7 @@ Public Class EH_UndoServer
 
         ' Any new record makes the redo history invalid, so redo is cleared right after the push.
         m_undostack.Push(action)
+        TrimUndoStack()
         Me.ClearRedo()
         m_newrecord = Nothing
 
@@ -297,6 +297,7 @@ Public Class EH_UndoServer
 
         ' Redo history is cleared only when a non-empty record is actually committed.
         m_undostack.Push(m_newrecord)
+        TrimUndoStack()
         m_newrecord = Nothing
 
         Me.ClearRedo()
@@ -312,6 +313,18 @@ Public Class EH_UndoServer
     ''' This is non-Nothing exactly while a complex record is open; RecordingInProgress reads it.
     ''' </summary>
     Protected m_newrecord As EH_ComplexUndoRecord
+
+    ''' <summary>
+    ''' Drops the oldest undo records so that no more than MaxRecords remain.
+    ''' </summary>
+    Private Sub TrimUndoStack()
+        If m_undostack.Count <= m_max Then Exit Sub
+        Dim arr As IEH_UndoAction() = m_undostack.ToArray
+        m_undostack.Clear()
+        For i As Integer = m_max - 1 To 0 Step -1
+            m_undostack.Push(arr(i))
+        Next
+    End Sub
 
 #End Region
 
