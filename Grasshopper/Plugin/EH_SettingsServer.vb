@@ -38,6 +38,7 @@ Namespace Plugin
           m_Table.Add(nSetting.key, nSetting)
         End If
       Next
+      key.Close()
 
     End Sub
     Public Sub WritePersistentSettings()
@@ -363,7 +364,7 @@ Namespace Plugin
 
       Public Sub WriteToRegistry(ByVal iBasePath As String)
         ' CreateSubKey opens the key, or creates it if it is absent.
-        Dim nRegKey As RegistryKey = Registry.CurrentUser.CreateSubKey(iBasePath)
+        Using nRegKey As RegistryKey = Registry.CurrentUser.CreateSubKey(iBasePath)
 
         Select Case typ
           ' Unknown entries are skipped, and entries with a key but no value write nothing.
@@ -404,6 +405,7 @@ Namespace Plugin
             nRegKey.SetValue(key, nS)
           Case Else
         End Select
+        End Using
 
       End Sub
       Public Function ReadFromRegistry(ByVal iBasePath As String, ByVal iKey As String) As Boolean
@@ -412,7 +414,12 @@ Namespace Plugin
           Dim nKey As RegistryKey = Registry.CurrentUser.OpenSubKey(iBasePath)
           If nKey Is Nothing Then Return False
 
-          Dim nValue As Object = nKey.GetValue(iKey)
+          Dim nValue As Object
+          Try
+            nValue = nKey.GetValue(iKey)
+          Finally
+            nKey.Close()
+          End Try
           If nValue Is Nothing Then Return False
 
           Dim nStr As String = String.Format("{0}", nValue)
@@ -437,7 +444,7 @@ Namespace Plugin
             ' parsing. For example, "dbl-0,5" is parsed as "0.5". Text that already holds a dot is
             ' left as is.
             If (Not (nVal.Contains("."))) Then nVal = nVal.Replace(",", ".")
-            typ = EH_SettingsType._double : val = System.Convert.ToDouble(nVal)
+            typ = EH_SettingsType._double : val = System.Convert.ToDouble(nVal, System.Globalization.CultureInfo.InvariantCulture)
           ElseIf nStr.StartsWith("str-", StringComparison.OrdinalIgnoreCase) Then
             typ = EH_SettingsType._string : val = System.Convert.ToString(nVal)
           ElseIf nStr.StartsWith("chr-", StringComparison.OrdinalIgnoreCase) Then
