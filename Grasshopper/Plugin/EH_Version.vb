@@ -108,7 +108,7 @@ Public Class EH_Version
         iWriter.WriteInt32(Me.Major)
         iWriter.WriteInt32(Me.Minor)
         iWriter.WriteInt32(Me.Revision)
-        Return Nothing
+        Return True
     End Function
     Public Function Read_WRM(ByVal iReader As Archive.IEH_ArchiveReader) As Boolean Implements Archive.IEH_Serializable.Read_WRM
         m_Major = iReader.ReadInt32
