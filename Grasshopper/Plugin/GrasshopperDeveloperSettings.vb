@@ -29,8 +29,10 @@ Public Class GrasshopperDeveloperSettings
       Return result.failure
     End If
 
-    Dim DevSettings As New EH_DeveloperSettings
-    Dim res As DialogResult = DevSettings.ShowDialog(RMA.Rhino.RhUtil.RhinoApp.MainWnd)
+    Dim res As DialogResult
+    Using DevSettings As New EH_DeveloperSettings
+      res = DevSettings.ShowDialog(RMA.Rhino.RhUtil.RhinoApp.MainWnd)
+    End Using
     If res = Windows.Forms.DialogResult.OK Then
       Return result.success
     Else
