@@ -31,6 +31,7 @@ Namespace MeshUtil
       Me.m_fRelativeTolerance = other.m_fRelativeTolerance
       Me.m_bSimplePlanes = other.m_bSimplePlanes
       Me.m_fTolerance = other.m_fTolerance
+      Me.m_fAspectRatio = other.m_fAspectRatio
     End Sub
 
 #Region "Duplication"
