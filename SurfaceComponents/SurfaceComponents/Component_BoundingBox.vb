@@ -71,6 +71,8 @@ Public Class Component_BoundingBox
                 oUnion.Union(oBoX)
             Next
 
+            If oUnion Is Nothing Then Exit Sub
+
             Dim psBOX As New EH_Box(oUnion)
             iData.SetData(0, psBOX)
         Else
