@@ -72,19 +72,19 @@ Public Class Component_BoxEvaluate
         ' Include depends only on the parameters, not on the computed point.
         If iWpar.Value < 0 Or iWpar.Value > 1 Then oBool = False
 
-        ' pM is the common base for all three coordinates; pX, py and pz each give the far value
-        ' along x, y and z.
+        ' pM is the common base for all three coordinates; pX, py and pz are the far corners
+        ' along the box's u, v and w edges.
         Dim pM As On3dPoint = eB.A
         Dim pX As On3dPoint = eB.B
         Dim py As On3dPoint = eB.D
         Dim pz As On3dPoint = eB.E
 
 
-        ' Each coordinate is interpolated in its own world component: pM.x = 0, pX.x = 4 and u =
-        ' 0.25 give dX = 1; u = 1.5 gives 6 and Include False.
-        Dim dX As Double = pM.x + (iUpar.Value * (pX.x - pM.x))
-        Dim dY As Double = pM.y + (iVpar.Value * (py.y - pM.y))
-        Dim dZ As Double = pM.z + (iWpar.Value * (pz.z - pM.z))
+        ' The point is pM plus u, v and w times the three box edges, so it follows the box's own
+        ' axes; u = 1.5 lies beyond the box and gives Include False.
+        Dim dX As Double = pM.x + (iUpar.Value * (pX.x - pM.x)) + (iVpar.Value * (py.x - pM.x)) + (iWpar.Value * (pz.x - pM.x))
+        Dim dY As Double = pM.y + (iUpar.Value * (pX.y - pM.y)) + (iVpar.Value * (py.y - pM.y)) + (iWpar.Value * (pz.y - pM.y))
+        Dim dZ As Double = pM.z + (iUpar.Value * (pX.z - pM.z)) + (iVpar.Value * (py.z - pM.z)) + (iWpar.Value * (pz.z - pM.z))
 
 
         ' The output plane keeps the box plane's axes; only the origin moves to the computed
