@@ -121,6 +121,7 @@ Namespace SurfaceComponents
 
             'extrude border curve to create the side faces
             Dim side_face_outer As OnSurface = RhUtil.RhinoExtrudeCurveStraight(rCurves(0), iDir)
+            If side_face_outer Is Nothing Then AddRuntimeMessage(EH_RuntimeMessageLevel.Error, "Border curve could not be extruded.") : Return Nothing
 
             'join all parallel faces into a single brep
             Return RhUtil.RhinoJoinBreps(New OnBrep() {iBase, side_face_outer.BrepForm, mBase}, RhUtil.RhinoApp.ActiveDoc.AbsoluteTolerance)
