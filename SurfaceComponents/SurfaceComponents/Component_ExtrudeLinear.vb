@@ -184,6 +184,7 @@ Namespace SurfaceComponents
 
             'extrude border curve to create the side faces
             Dim side_face_outer As OnSurface = RhUtil.RhinoExtrudeCurveStraight(rCurves(0), axLine.Direction)
+            If side_face_outer Is Nothing Then AddRuntimeMessage(EH_RuntimeMessageLevel.Error, "Border curve could not be extruded.") : Return Nothing
 
             'join all parallel faces into a single brep
             Return RhUtil.RhinoJoinBreps(New OnBrep() {mBase, side_face_outer.BrepForm, mUpper}, RhUtil.RhinoApp.ActiveDoc.AbsoluteTolerance)
