@@ -114,6 +114,7 @@ Namespace SurfaceComponents
 
             'extrude border curve to create the side faces
             Dim side_face_outer As OnSurface = RhUtil.RhinoExtrudeCurveToPoint(rCurves(0), iTip)
+            If side_face_outer Is Nothing Then AddRuntimeMessage(EH_RuntimeMessageLevel.Error, "Border curve could not be extruded to the tip.") : Return Nothing
 
             'join all parallel faces into a single brep
             Return RhUtil.RhinoJoinBreps(New OnBrep() {iBase, side_face_outer.BrepForm}, RhUtil.RhinoApp.ActiveDoc.AbsoluteTolerance)
