@@ -87,6 +87,7 @@ Public Class Component_LoftSurface_OBSOLETE
           ' when the angle is over 90 degrees. Opposite tangents give 2, and the section is
           ' reversed to run the same way as the previous one.
           If startTan_2.DistanceTo(curTan) > Math.Sqrt(2) Then crv.Reverse()
+          crv.GetClosestPoint(startPt, t)
 
           Dim distStartPt As Double = crv.PointAtStart().DistanceTo(crv.PointAt(t))
           Dim crvlength As Double
@@ -219,6 +220,7 @@ Public Class Component_LoftSurface
           Dim startTan_2 As On3dPoint = startTan
           Dim curTan As On3dPoint = crv.TangentAt(t)
           If startTan_2.DistanceTo(curTan) > Math.Sqrt(2) Then crv.Reverse()
+          crv.GetClosestPoint(startPt, t)
 
           Dim distStartPt As Double = crv.PointAtStart().DistanceTo(crv.PointAt(t))
           Dim crvlength As Double
