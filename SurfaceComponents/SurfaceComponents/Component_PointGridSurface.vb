@@ -51,7 +51,7 @@ Namespace SurfaceComponents
 
       ' Point counts per direction, U then V; 12 points with U = 4 give {4, 3}.
       Dim hOrder() As Integer = New Integer() {uCount, V}
-      Dim vOrder() As Integer = New Integer() {3, 3}
+      Dim vOrder() As Integer = New Integer() {Math.Min(3, uCount.Value - 1), Math.Min(3, V - 1)}
       Dim bClosed() As Boolean = New Boolean() {False, False}
 
       'Transfer the points into a 3d pointlist.
