@@ -87,9 +87,11 @@ Public Class Component_Sweep2Surface
     Rail2.Append(geoRail2.Curve.DuplicateCurve())
     If Rail1.IsValid() = False Then
       Me.AddRuntimeMessage(EH_RuntimeMessageLevel.Error, "MRhinoPolyEdge1 is invalid")
+      Exit Sub
     End If
     If Rail2.IsValid() = False Then
       Me.AddRuntimeMessage(EH_RuntimeMessageLevel.Error, "MRhinoPolyEdge2 is invalid")
+      Exit Sub
     End If
 
     'simple test to ensure that both rails are the same, ie., either both opened or both closed
