@@ -58,6 +58,7 @@ namespace CurveComponents
 
       // A runs to C and passes through B. The plane and radius come from the resulting arc.
       OnArc arc = new OnArc(pA, pB, pC);
+      if (!arc.IsValid()) { return; }
 
       iData.SetData(0, arc);
       iData.SetData(1, arc.plane);
