@@ -49,9 +49,9 @@ namespace CurveComponents
       if (!ptB.LoadGeometry()) { return; }
       if (!ptC.LoadGeometry()) { return; }
 
-      // The points are passed on without any check for coincident or collinear points. Whatever
-      // circle results is output as it is.
+      // Coincident or collinear points give no valid circle, and nothing is output.
       OnCircle crv = new OnCircle(ptA.Point, ptB.Point, ptC.Point);
+      if (!crv.IsValid()) { return; }
 
       iData.SetData(0, crv);
       // The plane comes from the constructed circle, so its origin is the circle centre.
