@@ -644,6 +644,7 @@ Namespace ScriptComponents
                 ' Any result implementing IEnumerable is spread item by item into its output;
                 ' anything else is added as one item. Index i matches because out is
                 ' m_OutputParams and results start at 2.
+                c.Add(String.Format("      If ({0} IsNot Nothing) Then", varName))
                 c.Add(String.Format("      If (GetType(IEnumerable).IsAssignableFrom({0}.GetType())) Then", varName))
                 c.Add(String.Format("        'iterate over collection and assign items individually", New Object() {}))
                 c.Add(String.Format("        Dim __num_{0} As IEnumerable = DirectCast({0}, IEnumerable)", varName))
@@ -654,6 +655,7 @@ Namespace ScriptComponents
                 c.Add(String.Format("        'assign direct", New Object() {}))
                 c.Add(String.Format("        out({0}).AddVolatileData({1})", i, varName))
                 c.Add(String.Format("      End If", New Object() {}))
+                c.Add("      End If")
             Next
 
             'End user's code with catch block
@@ -908,15 +910,16 @@ Namespace ScriptComponents
 
             If (sdg.ShowDialog = DialogResult.OK) Then
                 Try
-                    Dim writer As New StreamWriter(sdg.FileName)
-                    writer.Write(source)
-                    writer.Close()
+                    Using writer As New StreamWriter(sdg.FileName)
+                        writer.Write(source)
+                    End Using
 
                     RMA.Rhino.RhUtil.RhinoApp.Print("Visual Basic code written to: " & sdg.FileName & vbCrLf)
                 Catch ex As Exception
                     RMA.Rhino.RhUtil.RhinoApp.Print("Visual Basic code could not be written..." & vbCrLf)
                 End Try
             End If
+            sdg.Dispose()
 
         End Sub
 
