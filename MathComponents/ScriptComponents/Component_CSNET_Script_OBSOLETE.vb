@@ -984,6 +984,7 @@ Namespace ScriptComponents
             Call RhUtil.RhinoApp().Print("csharp code could not be written..." & vbCrLf)
           End Try
       End Select
+      diag.Dispose()
     End Sub
 
 
