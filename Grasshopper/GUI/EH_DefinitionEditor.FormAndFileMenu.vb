@@ -143,13 +143,13 @@ DialogReadingDone:
         ' The location is clamped to the working area of the screen that contains it. With a right
         ' edge of 1920 and a width of 720, X = 1500 becomes 1200.
         Dim r As Rectangle = Screen.GetWorkingArea(Me.Location)
-        If Me.Location.X < 0 Then
-            Me.Location = New Point(0, _
+        If Me.Location.X < r.Left Then
+            Me.Location = New Point(r.Left, _
                                     Me.Location.Y)
         End If
-        If Me.Location.Y < 0 Then
+        If Me.Location.Y < r.Top Then
             Me.Location = New Point(Me.Location.X, _
-                                    0)
+                                    r.Top)
         End If
         If Me.Location.X > r.Right - Me.Width Then
             Me.Location = New Point(r.Right - Me.Width, _
