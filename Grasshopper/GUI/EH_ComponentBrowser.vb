@@ -162,8 +162,8 @@ Public Class EH_ComponentBrowser
 		Dim difference As Integer = pnlResults.Height - currentHeight
 		' The box grows or shrinks upward so its bottom edge stays put. With a 23-pixel panel and
 		' three hits showing (1 + 0 + 3 × 26 = 79), the difference is -56, so Top moves up 56 and
-		' Height grows by 56. Top is clamped at 0, after which the bottom edge moves instead.
-		Me.SetBounds(Me.Left, Math.Max(Me.Top + difference, 0), Me.Width, Me.Height - difference)
+		' Height grows by 56. Top is clamped at the working area's top, after which the bottom edge moves instead.
+		Me.SetBounds(Me.Left, Math.Max(Me.Top + difference, Screen.FromPoint(m_basepoint).WorkingArea.Top), Me.Width, Me.Height - difference)
 		Call Me.Refresh()
 	End Sub
 
