@@ -159,13 +159,13 @@ Namespace Kernel.Specialized
 
       Try
         Dim fs As System.IO.FileStream = New FileStream(m_stream_path, FileMode.Create)
-        Dim sw As System.IO.StreamWriter = New StreamWriter(fs)
+        Using sw As System.IO.StreamWriter = New StreamWriter(fs)
         For Each item As EH_String In m_VolatileData
           If (item Is Nothing) Then Continue For
           sw.WriteLine(item.Value)
         Next
         sw.Close()
-        sw.Dispose()
+        End Using
 
         Return True
 
