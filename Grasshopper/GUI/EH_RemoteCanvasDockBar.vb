@@ -238,6 +238,12 @@ Public Class EH_RemoteCanvasDockBar
 
   End Sub
 
+  Private m_bold_toolbar_font As System.Drawing.Font
+  Private Function BoldToolbarFont() As System.Drawing.Font
+    If (m_bold_toolbar_font Is Nothing) Then m_bold_toolbar_font = New System.Drawing.Font(tlbDefAccess.Font, FontStyle.Bold)
+    Return m_bold_toolbar_font
+  End Function
+
   Private Sub btnPreviewSettings_DropDownOpening(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnPreviewSettings.DropDownOpening
 
     Dim iDef As EH_Definition = EH_InstanceServer.DefinitionServer.ActiveDefinition
@@ -247,17 +253,17 @@ Public Class EH_RemoteCanvasDockBar
       Case EH_ConduitMode.disabled
         ' The bold item marks the current preview mode; an unlisted mode leaves the fonts
         ' unchanged.
-        btnNoPreview.Font = New System.Drawing.Font(tlbDefAccess.Font, FontStyle.Bold)
+        btnNoPreview.Font = BoldToolbarFont()
         btnWireframePreview.Font = tlbDefAccess.Font
         btnShadedPreview.Font = tlbDefAccess.Font
       Case EH_ConduitMode.wireframe
         btnNoPreview.Font = tlbDefAccess.Font
-        btnWireframePreview.Font = New System.Drawing.Font(tlbDefAccess.Font, FontStyle.Bold)
+        btnWireframePreview.Font = BoldToolbarFont()
         btnShadedPreview.Font = tlbDefAccess.Font
       Case EH_ConduitMode.shaded
         btnNoPreview.Font = tlbDefAccess.Font
         btnWireframePreview.Font = tlbDefAccess.Font
-        btnShadedPreview.Font = New System.Drawing.Font(tlbDefAccess.Font, FontStyle.Bold)
+        btnShadedPreview.Font = BoldToolbarFont()
     End Select
 
   End Sub
