@@ -107,6 +107,7 @@ Public Class EH_DefinitionProperties
         GUI.EH_FormPlacementUtil.CenterFormOnCursor(prp, True)
         ' Modal, so this call blocks until the editor is closed.
         prp.ShowDialog()
+        prp.Dispose()
     End Sub
 
 
