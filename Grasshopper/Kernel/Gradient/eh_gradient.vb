@@ -460,6 +460,7 @@ Namespace Kernel.Gradient
         OnSelectionChanged()
         OnGradientChanged(False)
       End If
+      form.Dispose()
     End Sub
 #End Region
 
