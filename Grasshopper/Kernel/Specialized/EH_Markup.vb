@@ -238,6 +238,7 @@ Namespace Kernel.Specialized
                 Dialog.ReadAttributes(SavedAttributes) : Dialog.WriteAttributes(Attributes)
                 EH_InstanceServer.RegenCanvas()
             End If
+            Dialog.Dispose()
         End Sub
 
         Private Sub Menu_AttributesChanged(ByVal sender As EH_MarkupAttributesDialog)
