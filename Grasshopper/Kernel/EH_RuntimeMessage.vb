@@ -96,7 +96,7 @@ Public NotInheritable Class EH_LogServer
   Public Shared Function CreateHTML(ByVal bIncludeInfo As Boolean, ByVal bIncludeWarnings As Boolean, ByVal bIncludeErrors As Boolean) As String
     Dim html As New List(Of String)
 
-    html.Add("<!-- <!DOCTYPE HTML PUBLIC ""-//W3C//DTD HTML 4.0 Transitional//EN"">")
+    html.Add("<!DOCTYPE HTML PUBLIC ""-//W3C//DTD HTML 4.0 Transitional//EN"">")
     html.Add("<HTML>")
     html.Add("<HEAD>")
     html.Add("  <META HTTP-EQUIV=""CONTENT-TYPE"" CONTENT=""text/html; charset=windows-1252"">")
