@@ -560,7 +560,10 @@ Namespace GUI.Canvas
 
     Public Sub Internal_RenderGrips_01(ByVal G As System.Drawing.Graphics)
       ' Elements(0) is the horizontal scale of the transform. Below half zoom, grips are skipped.
-      If G.Transform.Elements(0) < 0.5F Then Return
+      Dim xform As Matrix = G.Transform
+      Dim scaleX As Single = xform.Elements(0)
+      xform.Dispose()
+      If scaleX < 0.5F Then Return
 
       Dim R As Integer = 5
       Dim r2 As Integer = 3
@@ -613,7 +616,10 @@ Namespace GUI.Canvas
     Public Sub Internal_RenderOutlines_03(ByVal G As System.Drawing.Graphics)
       G.DrawPath(Pens.Black, Me.OuterPath)
       ' The lighter inner contour is drawn only above half zoom.
-      If G.Transform.Elements(0) > 0.5F Then
+      Dim xform As Matrix = G.Transform
+      Dim scaleX As Single = xform.Elements(0)
+      xform.Dispose()
+      If scaleX > 0.5F Then
         G.DrawPath(Me.InnerContourPen, Me.InnerPath)
       End If
     End Sub
@@ -623,21 +629,27 @@ Namespace GUI.Canvas
     Public Sub Internal_RenderText_04(ByVal G As System.Drawing.Graphics, ByVal bSelected As Boolean)
       If String.IsNullOrEmpty(Me.m_Text) Then Return
       ' Captions are skipped at or below 0.4 zoom.
-      If G.Transform.Elements(0) <= 0.4 Then Return
+      Dim xform As Matrix = G.Transform
+      Dim scaleX As Single = xform.Elements(0)
+      xform.Dispose()
+      If scaleX <= 0.4 Then Return
       Me.Internal_RenderText_04(G, EH_UI_Box.TextColor(Me.Palette, bSelected))
     End Sub
     Public Sub Internal_RenderText_04(ByVal G As System.Drawing.Graphics, ByVal cOverride As System.Drawing.Color)
       If (String.IsNullOrEmpty(Me.m_Text)) Then Return
       ' This overload repeats the empty-text and zoom checks because it can also be called
       ' directly.
-      If (G.Transform.Elements(0) <= 0.4) Then Return
+      Dim xform As Matrix = G.Transform
+      Dim scaleX As Single = xform.Elements(0)
+      xform.Dispose()
+      If (scaleX <= 0.4) Then Return
 
       Dim br As Brush = New SolidBrush(cOverride)
       Select Case Me.m_Orientation
         Case EH_Box_TextOrientation.Horizontal
           ' ClearType grid fitting is used only at a scale of exactly 1. Any zoom falls back to
           ' plain anti-aliasing.
-          If (G.Transform.Elements(0) = 1.0F) Then
+          If (scaleX = 1.0F) Then
             G.TextRenderingHint = TextRenderingHint.ClearTypeGridFit
           Else
             G.TextRenderingHint = TextRenderingHint.AntiAlias
@@ -654,7 +666,7 @@ Namespace GUI.Canvas
         Case EH_Box_TextOrientation.Vertical
           ' The transform is saved and put back after the rotated caption, so later drawing is not
           ' rotated.
-          Dim m0 As Matrix = G.Transform.Clone
+          Dim m0 As Matrix = G.Transform
           Dim m1 As Matrix = m0.Clone
 
           Dim TP As PointF = Me.TextPos
@@ -666,6 +678,7 @@ Namespace GUI.Canvas
           G.DrawString(Me.m_Text, Me.m_Font, br, 0, 0)
 
           G.Transform = m0
+          m0.Dispose() : m1.Dispose()
           Exit Select
       End Select
       br.Dispose()
