@@ -750,10 +750,13 @@ Namespace Kernel.Gradient
       g.SmoothingMode = SmoothingMode.None
       ' Elements(0) is the horizontal scale of the transform. The bar is drawn only above a scale
       ' of 0.5.
-      If (g.Transform.Elements(0) > 0.5) Then
+      Dim xform As Matrix = g.Transform
+      Dim scaleX As Single = xform.Elements(0)
+      xform.Dispose()
+      If (scaleX > 0.5) Then
         'Only draw a measure bar when there is enough space
-        Dim scorlight As Int32 = EH_UI_Box.InterpolateAlphaGradient(0.5, 1.0, 0, 100, g.Transform.Elements(0))
-        Dim scordark As Int32 = EH_UI_Box.InterpolateAlphaGradient(0.5, 1.0, 0, 120, g.Transform.Elements(0))
+        Dim scorlight As Int32 = EH_UI_Box.InterpolateAlphaGradient(0.5, 1.0, 0, 100, scaleX)
+        Dim scordark As Int32 = EH_UI_Box.InterpolateAlphaGradient(0.5, 1.0, 0, 120, scaleX)
         Dim plig As Pen = New Pen(Color.FromArgb(scorlight, Color.Black))
         Dim pdar As Pen = New Pen(Color.FromArgb(scordark, Color.White))
         g.DrawLine(plig, dest.Left + 1, ty - 1, dest.Right - 1, ty - 1)
