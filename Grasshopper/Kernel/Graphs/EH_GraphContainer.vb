@@ -332,9 +332,12 @@ Namespace Kernel.Graphs
     Protected Sub Internal_Render_TextTag(ByVal g As Graphics, ByVal graphrec As RectangleF, ByVal lowerright As Boolean, ByVal tag As String)
       ' Elements(0) is the horizontal scale of the transform. Tags use ClearType at 1:1,
       ' antialiasing at other zooms, and are skipped below 0.6.
-      If (g.Transform.Elements(0) = 1.0F) Then
+      Dim xform As Drawing2D.Matrix = g.Transform
+      Dim scaleX As Single = xform.Elements(0)
+      xform.Dispose()
+      If (scaleX = 1.0F) Then
         g.TextRenderingHint = Drawing.Text.TextRenderingHint.ClearTypeGridFit
-      ElseIf g.Transform.Elements(0) < 0.6F Then
+      ElseIf scaleX < 0.6F Then
         Return
       Else
         g.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAlias
@@ -343,7 +346,7 @@ Namespace Kernel.Graphs
       Dim f_ft As SolidBrush = Nothing
       Dim p_ft As Pen = Nothing
       ' This call creates the three GDI objects, and this method disposes them after drawing.
-      Me.Internal_Render_TagGDIObjects(g.Transform.Elements(0), f_bg, f_ft, p_ft)
+      Me.Internal_Render_TagGDIObjects(scaleX, f_bg, f_ft, p_ft)
 
       Dim size As SizeF = g.MeasureString(tag, EH_FontServer.Small)
       Dim tag_rect As Drawing.Rectangle
