@@ -159,6 +159,7 @@ Namespace Kernel.Parameters
 
             For i As Integer = 0 To m_VolatileData.Count - 1
                 Dim srf As EH_Surface = m_VolatileData(i)
+                If srf Is Nothing Then Continue For
                 ' Invalid surfaces are kept as they are and are not rescaled.
                 If Not srf.IsValid Then Continue For
                 ' This is an exact comparison, so only domains of precisely 0..1 in both
