@@ -167,6 +167,7 @@ Public Class Param_Circle
 		' A circle with zero radius is skipped. A negative radius is baked as its absolute value,
 		' so a radius of -2.5 is baked as 2.5.
 		For Each circle As EH_Circle In m_VolatileData
+			If circle Is Nothing Then Continue For
 			If circle.radius = 0 Then
 				'Rhinoceros does not accept zero radius def_circles
 				Continue For

@@ -176,6 +176,7 @@ Public Class Param_Line
 		End If
 
 		For Each line As EH_Line In m_VolatileData
+			If line Is Nothing Then Continue For
 			' Zero-length lines are not baked.
 			If line.Length = 0 Then
 				Continue For
