@@ -505,6 +505,14 @@ Namespace GUI.Canvas
 
 #Region "Render Layers"
 
+    ''' <summary>
+    ''' Horizontal scale of G's transform, Elements(0). G.Transform returns a copy, which is disposed here.
+    ''' </summary>
+    Public Shared Function TransformScale(ByVal G As System.Drawing.Graphics) As Single
+      Using xform As Matrix = G.Transform
+        Return xform.Elements(0)
+      End Using
+    End Function
     Public Shared Function InterpolateAlphaGradient(ByVal t0 As Double, ByVal t1 As Double, ByVal a0 As Integer, ByVal a1 As Integer, ByVal t As Double) As Integer
       ' Values outside [t0, t1] clamp to the end alphas. Example: t0 0, t1 10, a0 0, a1 200 and t
       ' 5 give 100.
@@ -560,9 +568,7 @@ Namespace GUI.Canvas
 
     Public Sub Internal_RenderGrips_01(ByVal G As System.Drawing.Graphics)
       ' Elements(0) is the horizontal scale of the transform. Below half zoom, grips are skipped.
-      Dim xform As Matrix = G.Transform
-      Dim scaleX As Single = xform.Elements(0)
-      xform.Dispose()
+      Dim scaleX As Single = TransformScale(G)
       If scaleX < 0.5F Then Return
 
       Dim R As Integer = 5
@@ -616,9 +622,7 @@ Namespace GUI.Canvas
     Public Sub Internal_RenderOutlines_03(ByVal G As System.Drawing.Graphics)
       G.DrawPath(Pens.Black, Me.OuterPath)
       ' The lighter inner contour is drawn only above half zoom.
-      Dim xform As Matrix = G.Transform
-      Dim scaleX As Single = xform.Elements(0)
-      xform.Dispose()
+      Dim scaleX As Single = TransformScale(G)
       If scaleX > 0.5F Then
         G.DrawPath(Me.InnerContourPen, Me.InnerPath)
       End If
@@ -629,9 +633,7 @@ Namespace GUI.Canvas
     Public Sub Internal_RenderText_04(ByVal G As System.Drawing.Graphics, ByVal bSelected As Boolean)
       If String.IsNullOrEmpty(Me.m_Text) Then Return
       ' Captions are skipped at or below 0.4 zoom.
-      Dim xform As Matrix = G.Transform
-      Dim scaleX As Single = xform.Elements(0)
-      xform.Dispose()
+      Dim scaleX As Single = TransformScale(G)
       If scaleX <= 0.4 Then Return
       Me.Internal_RenderText_04(G, EH_UI_Box.TextColor(Me.Palette, bSelected))
     End Sub
@@ -639,9 +641,7 @@ Namespace GUI.Canvas
       If (String.IsNullOrEmpty(Me.m_Text)) Then Return
       ' This overload repeats the empty-text and zoom checks because it can also be called
       ' directly.
-      Dim xform As Matrix = G.Transform
-      Dim scaleX As Single = xform.Elements(0)
-      xform.Dispose()
+      Dim scaleX As Single = TransformScale(G)
       If (scaleX <= 0.4) Then Return
 
       Dim br As Brush = New SolidBrush(cOverride)

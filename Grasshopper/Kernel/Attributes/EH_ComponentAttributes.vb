@@ -338,9 +338,7 @@ Namespace Kernel.Attributes
           If iCanvas.Viewport.Zoom > 0.4 Then
             ' Element 0 is the horizontal scale of the transform. ClearType grid fitting is used
             ' only when it is exactly 1.
-            Dim xform As Matrix = g.Transform
-            Dim scaleX As Single = xform.Elements(0)
-            xform.Dispose()
+            Dim scaleX As Single = EH_UI_Box.TransformScale(g)
             If scaleX = 1.0F Then
               g.TextRenderingHint = Drawing.Text.TextRenderingHint.ClearTypeGridFit
             Else

@@ -750,9 +750,7 @@ Namespace Kernel.Gradient
       g.SmoothingMode = SmoothingMode.None
       ' Elements(0) is the horizontal scale of the transform. The bar is drawn only above a scale
       ' of 0.5.
-      Dim xform As Matrix = g.Transform
-      Dim scaleX As Single = xform.Elements(0)
-      xform.Dispose()
+      Dim scaleX As Single = EH_UI_Box.TransformScale(g)
       If (scaleX > 0.5) Then
         'Only draw a measure bar when there is enough space
         Dim scorlight As Int32 = EH_UI_Box.InterpolateAlphaGradient(0.5, 1.0, 0, 100, scaleX)

@@ -332,9 +332,7 @@ Namespace Kernel.Graphs
     Protected Sub Internal_Render_TextTag(ByVal g As Graphics, ByVal graphrec As RectangleF, ByVal lowerright As Boolean, ByVal tag As String)
       ' Elements(0) is the horizontal scale of the transform. Tags use ClearType at 1:1,
       ' antialiasing at other zooms, and are skipped below 0.6.
-      Dim xform As Drawing2D.Matrix = g.Transform
-      Dim scaleX As Single = xform.Elements(0)
-      xform.Dispose()
+      Dim scaleX As Single = GUI.Canvas.EH_UI_Box.TransformScale(g)
       If (scaleX = 1.0F) Then
         g.TextRenderingHint = Drawing.Text.TextRenderingHint.ClearTypeGridFit
       ElseIf scaleX < 0.6F Then
