@@ -36,16 +36,11 @@ Public Class Component_DivideInterval
         ' The spacing keeps the interval's sign. For example, 0 to 10 with Count 4 gives 2.5 and
         ' segments [0,2.5], [2.5,5], [5,7.5] and [7.5,10].
         Dim dSpacing As Double = (sInterval.Value.m_t(1) - sInterval.Value.m_t(0)) / Count.Value
-        ' An interval whose start equals its end gives Count segments of zero length.
-        If dSpacing = 0 Then
-            For i As Int32 = 1 To Count.Value
-                iData.SetData(0, New EH_Interval(sInterval.Value.m_t(0), sInterval.Value.m_t(0)))
-            Next
-            Return
-        End If
-        ' Pulling the limit back by a tenth of a spacing stops rounding from adding a segment that
-        ' starts at the end. A negative spacing makes the loop count down.
-        For fnumber As Double = sInterval.Value.m_t(0) To sInterval.Value.m_t(1) - (0.1 * dSpacing) Step dSpacing
+        ' Segments are counted by index, as in Divide Interval², so rounding cannot add a segment
+        ' that starts at the end. An interval whose start equals its end gives Count segments of
+        ' zero length, and a negative spacing makes the segments count down.
+        For i As Integer = 0 To Count.Value - 1
+            Dim fnumber As Double = sInterval.Value.m_t(0) + i * dSpacing
             Dim sInt As New EH_Interval(fnumber, fnumber + dSpacing)
             iData.SetData(0, sInt)
         Next
