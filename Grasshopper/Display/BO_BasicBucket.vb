@@ -515,16 +515,15 @@ Namespace Display
 
         ''' <summary>
         ''' The state is set to inprogress before any work so that readers can see meshing has
-        ''' started. With no originals the state jumps straight to completed and no meshes are
-        ''' built.
+        ''' started. With no originals the state jumps straight to completed with an empty mesh
+        ''' list.
         ''' </summary>
         Sub BeginMeshing(ByVal engine As EH_ThreadMesher) Implements IEH_BucketMesher.BeginMeshing
 
             m_meshing_state = EH_BucketMesherState.inprogress
+            m_meshes = New List(Of OnMesh)
             If m_originals Is Nothing Then m_meshing_state = EH_BucketMesherState.completed : Exit Sub
             If m_originals.Count = 0 Then m_meshing_state = EH_BucketMesherState.completed : Exit Sub
-
-            m_meshes = New List(Of OnMesh)
 
             For Each B In m_originals
 

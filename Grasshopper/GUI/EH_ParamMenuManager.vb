@@ -115,7 +115,8 @@ Public Class EH_ParamMenuManager
     End Sub
 
     Private Sub RequestNewItem()
-        If (String.IsNullOrEmpty(txtNewName.Text)) Then Exit Sub
+        ' The grey placeholder text is no name.
+        If (String.IsNullOrEmpty(txtNewName.Text) OrElse txtNewName.ForeColor = SystemColors.ControlDark) Then Exit Sub
 
         Dim args As New EH_UIParamConstructorEventArgs
         args.m_name = txtNewName.Text

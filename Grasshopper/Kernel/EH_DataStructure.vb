@@ -257,7 +257,7 @@ Namespace Kernel
 #Region "properties"
     Public ReadOnly Property Kind() As EH_DataStructureKind Implements IEH_DataStructure.Kind
       Get
-        ' m_D is checked first, so a node holding both lists, as Flatten leaves it, reports Leaf.
+        ' m_D is checked first, so a node holding both lists reports Leaf.
         If (m_D IsNot Nothing) Then Return EH_DataStructureKind.Leaf
         If (m_C IsNot Nothing) Then Return EH_DataStructureKind.Twig
         Return EH_DataStructureKind.Empty
@@ -388,12 +388,13 @@ Namespace Kernel
     ''' </summary>
     Public Sub Flatten()
       ' Data is collected depth first in branch order and appended after any data already on this
-      ' level. The branches themselves stay in place.
+      ' level. The branches are then dropped.
       If (m_C Is Nothing) Then Return
       If (m_D Is Nothing) Then m_D = New List(Of T)
       For Each B As EH_DataStructure(Of T) In m_C
         If (B IsNot Nothing) Then B.Flatten_Recursive(m_D)
       Next
+      m_C = Nothing
     End Sub
     Private Sub Flatten_Recursive(ByVal list As List(Of T))
       If (m_D IsNot Nothing) Then list.AddRange(m_D)

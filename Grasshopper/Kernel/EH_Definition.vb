@@ -962,10 +962,10 @@ Namespace Kernel
             Next
             Return out
         End Function
-        Public Shared Function FilterInactive(ByVal [in] As List(Of IEH_DefinitionObject)) As List(Of IEH_ActiveObject)
-            Dim out As New List(Of IEH_ActiveObject)
+        Public Shared Function FilterInactive(ByVal [in] As List(Of IEH_DefinitionObject)) As List(Of IEH_DefinitionObject)
+            Dim out As New List(Of IEH_DefinitionObject)
             For Each item As IEH_DefinitionObject In [in]
-                If TypeOf item Is IEH_ActiveObject = False Then out.Add(DirectCast(item, IEH_ActiveObject))
+                If TypeOf item Is IEH_ActiveObject = False Then out.Add(item)
             Next
             Return out
         End Function
@@ -997,7 +997,7 @@ Namespace Kernel
         Public Function ActiveObjects() As List(Of IEH_ActiveObject)
             Return EH_Definition.FilterActive(m_Objects)
         End Function
-        Public Function InactiveObjects() As List(Of IEH_ActiveObject)
+        Public Function InactiveObjects() As List(Of IEH_DefinitionObject)
             Return EH_Definition.FilterInactive(m_Objects)
         End Function
 #End Region

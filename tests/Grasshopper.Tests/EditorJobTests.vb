@@ -116,4 +116,47 @@ Public Class EditorJobTests
     Assert.True(Math.Abs(p.X - 100.0F) < 1000.0F AndAlso Math.Abs(p.Y - 100.0F) < 1000.0F, p.ToString())
   End Sub
 
+  <Fact> Public Sub UndoRecordUndoesItsLastActionFirstAndKeepsWiresWhenASourceIsGone()
+    Dim def = EH_Definition.EmitNewDefinition()
+    Dim a = Num(def, 1.0), b = Num(def, 2.0), t = Num(def)
+    Dim start = t.Attributes.Pivot
+    Dim record As New Undo.EH_ComplexUndoRecord("Move")
+    For Each x In {10.0F, 20.0F}
+      record.AddAction(New Undo.EH_MoveAction(t.Attributes))
+      t.Attributes.Pivot = New Drawing.PointF(x, 0)
+    Next
+    Assert.True(record.PerformUndo(def))
+    Assert.Equal(start, t.Attributes.Pivot)
+    Assert.True(record.PerformRedo(def))
+    Assert.Equal(New Drawing.PointF(20, 0), t.Attributes.Pivot)
+
+    ' The wire to a is recorded, then t is rewired to b and a is deleted.
+    t.AddSource(a)
+    Dim wire As New Undo.EH_ConnectionAction(t, "Wire")
+    t.RemoveAllSources()
+    t.AddSource(b)
+    Assert.True(def.RemoveObject(a, False, False))
+    Assert.Throws(Of Undo.EH_UndoException)(Function() wire.PerformUndo(def))
+    Assert.Same(b, t.Sources.Single())
+  End Sub
+
+  <Fact> Public Sub ShadedPreviewOfBrepsWithoutGeometryDrawsNoFaces()
+    ' A Brep parameter whose referenced objects are gone hands its preview an empty list.
+    Dim bucket As New Grasshopper.Display.EH_BRepBucket(New Parameters.Param_BRep, New List(Of RMA.OpenNURBS.OnBrep))
+    bucket.BeginMeshing(Nothing)
+    Dim conduit As New Grasshopper.Display.EH_Conduit(EH_Definition.EmitNewDefinition()) With {.Mode = Grasshopper.Display.EH_ConduitMode.shaded}
+    bucket.Draw(conduit, Grasshopper.Display.EH_ConduitChannel.faces)
+  End Sub
+
+  <Fact> Public Sub LineAnglesInTheCollectionEditorTurnTheLineAsTheyRead()
+    Dim line As New Types.EH_Line(New RMA.OpenNURBS.OnLine(New RMA.OpenNURBS.On3dPoint(0, 0, 0), New RMA.OpenNURBS.On3dPoint(3, 0, 4)))
+    Dim proxy = DirectCast(line.EmitProxy(), Types.EH_Line.EH_LineProxy)
+    ' Writing back what was read (rounded to 4 decimals) leaves the line as it was.
+    proxy.XYAngle = proxy.XYAngle
+    proxy.ZAngle = proxy.ZAngle
+    Assert.Equal({3.0, 0.0, 4.0}, {Math.Round(line.to.x, 3), Math.Round(line.to.y, 3), Math.Round(line.to.z, 3)})
+    proxy.ZAngle = 90
+    Assert.Equal(90.0, proxy.ZAngle)
+  End Sub
+
 End Class

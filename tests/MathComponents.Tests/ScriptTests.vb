@@ -51,4 +51,23 @@ Public Class ScriptTests
     Assert.Contains(Out(c, 0), Function(s) s.ToString().StartsWith("Error: "))
   End Sub
 
+  <Fact> Public Sub InputMenuAddsAVariableOnlyForATypedName()
+    ' Input parameters in the component's menu: a name box beside an add button.
+    Dim c = Make("VB.NET Script")
+    Dim menu As New Windows.Forms.ContextMenuStrip
+    Assert.True(c.AppendToInstanceMenu(menu))
+    Dim inputs = menu.Items.OfType(Of Windows.Forms.ToolStripMenuItem).Single(Function(m) m.Text = "Input parameters")
+    Dim manager = inputs.DropDownItems.OfType(Of Windows.Forms.ToolStripControlHost).First().Control
+    Dim box = manager.Controls.Find("txtNewName", True).Single(), add = manager.Controls.Find("lblAdd", True).Single()
+    Dim raise = Sub(ctl As Windows.Forms.Control, name As String, e As EventArgs) GetType(Windows.Forms.Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(ctl, {e})
+    Dim count = c.InputParams.Count
+    ' The grey placeholder in the box is no name.
+    raise(add, "OnMouseClick", New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, 0, 0, 0))
+    Assert.Equal(count, c.InputParams.Count)
+    raise(box, "OnGotFocus", EventArgs.Empty)
+    box.Text = "z"
+    raise(add, "OnMouseClick", New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, 0, 0, 0))
+    Assert.Equal("z", c.InputParams.Last().NickName)
+  End Sub
+
 End Class

@@ -486,6 +486,7 @@ Namespace Kernel.Specialized
             rc = MyBase.Read(reader)
 
             m_Marks = New List(Of OnPolyline)
+            m_Box = Nothing
 
             Dim markCount As Integer
             markCount = reader.GetInt32("MarkCount")

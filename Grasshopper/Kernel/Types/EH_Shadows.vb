@@ -725,9 +725,11 @@ Namespace Kernel.Types
         End Get
         Set(ByVal value As Double)
           Dim A As Double = Math.PI * (value / 180)
-          ' The tangent's z component is kept. Unitising and then scaling by the current length
-          ' keeps both the start point and the length.
-          Dim L As On3dVector = New On3dVector(Math.Cos(A), Math.Sin(A), Me.m_owner.Tangent.z)
+          ' As in the getter, the angle runs from +Y toward +X. The tangent's z component and its
+          ' horizontal length are kept, so the elevation stays. Unitising and then scaling by the
+          ' current length keeps both the start point and the length.
+          Dim H As Double = Math.Sqrt(Me.m_owner.Tangent.x ^ 2 + Me.m_owner.Tangent.y ^ 2)
+          Dim L As On3dVector = New On3dVector(H * Math.Sin(A), H * Math.Cos(A), Me.m_owner.Tangent.z)
           If L.Unitize = False Then
             ' When the new direction cannot be unitised, setting the current endpoints leaves the
             ' line as it is.
@@ -761,10 +763,13 @@ Namespace Kernel.Types
           value = Math.Min(value, 90)
           value = Math.Max(value, -90)
           Dim A As Double = Math.PI * (value / 180)
-          ' The x and y of the current tangent are kept. A vertical line has none, so setting 0
-          ' gives a zero vector, unitising fails and the line is left unchanged.
+          ' The direction of the current tangent's x and y is kept and scaled by the cosine. A
+          ' vertical line has none, so setting 0 gives a zero vector, unitising fails and the line
+          ' is left unchanged.
+          Dim H As New On3dVector(Me.m_owner.Tangent.x, Me.m_owner.Tangent.y, 0)
+          H.Unitize()
           Dim V As On3dVector = _
-          New On3dVector(Me.m_owner.Tangent.x, Me.m_owner.Tangent.y, Math.Sin(A))
+          New On3dVector(H.x * Math.Cos(A), H.y * Math.Cos(A), Math.Sin(A))
           If V.Unitize = False Then
             Me.m_owner.Set(Me.m_owner.from, Me.m_owner.to)
           Else

@@ -160,9 +160,9 @@ Namespace Kernel.Undo
       Dim rc As Boolean = True
       ' The flag is recomputed on every run as the OR of all child flags.
       m_flag = False
-      ' Records are undone in insertion order and redone in reverse order. VB's And does not
+      ' Records are undone in reverse order and redone in insertion order. VB's And does not
       ' short-circuit, so every record still runs after one fails.
-      For i As Integer = 0 To m_records.Count - 1
+      For i As Integer = m_records.Count - 1 To 0 Step -1
         rc = rc And m_records(i).PerformUndo(doc)
         m_flag = m_flag Or m_records(i).SolutionExpired
       Next
@@ -172,7 +172,7 @@ Namespace Kernel.Undo
     Public Function PerformRedo(ByVal doc As EH_Definition) As Boolean Implements IEH_UndoAction.PerformRedo
       Dim rc As Boolean = True
       m_flag = False
-      For i As Integer = m_records.Count - 1 To 0 Step -1
+      For i As Integer = 0 To m_records.Count - 1
         rc = rc And m_records(i).PerformRedo(doc)
         m_flag = m_flag Or m_records(i).SolutionExpired
       Next
@@ -338,15 +338,18 @@ Namespace Kernel.Undo
         old_sources.Add(source.InstanceGuid)
       Next
 
-      ' All sources are removed before the stored ones are looked up. A missing source throws
-      ' after earlier ones are re-added, and m_sources is swapped only once every source was
-      ' found.
-      target.RemoveAllSources()
+      ' The stored sources are looked up before any wire is removed, so a missing source throws
+      ' with the target still wired as it was.
+      Dim new_sources As New List(Of IEH_Param)
       For Each id As Guid In m_sources
         Dim src As IEH_Param = doc.FindParameter(id)
         If src Is Nothing Then
           ThrowUndoException("Source parameter {{{0}}} could not be found.", id)
         End If
+        new_sources.Add(src)
+      Next
+      target.RemoveAllSources()
+      For Each src As IEH_Param In new_sources
         target.AddSource(src)
       Next
 
